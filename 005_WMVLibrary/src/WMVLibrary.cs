@@ -20,6 +20,41 @@ namespace WMVLibrary
         ASF_E_NOTFOUND = unchecked((int)0xC00D07F0)
     }
 
+    public enum WMT_ATTR_DATATYPE
+    {
+        WMT_TYPE_DWORD = 0,
+        WMT_TYPE_STRING = 1,
+        WMT_TYPE_BINARY = 2,
+        WMT_TYPE_BOOL = 3,
+        WMT_TYPE_QWORD = 4,
+        WMT_TYPE_WORD = 5,
+        WMT_TYPE_GUID = 6
+    }
+
+    public enum WMT_CODEC_INFO_TYPE : uint
+    {
+        WMT_CODECINFO_AUDIO = 0,
+        WMT_CODECINFO_VIDEO = 1,
+        WMT_CODECINFO_UNKNOWN = 0xFFFFFFFF
+    }
+
+    [ComImport,
+      Guid("203CFFE3-2E18-4fdf-B59D-6E71530534CF"),
+      InterfaceType(ComInterfaceType.InterfaceIsIUnknown)
+    ]
+    public interface IWMMetadataEditor2
+    {
+        //IWMMetadataEditor
+        void Open([In, MarshalAs(UnmanagedType.LPWStr)] String pwszFilename);
+        void Close();
+        void Flush();
+        //IWMMetadataEditor2
+        void OpenEx(
+            [In, MarshalAs(UnmanagedType.LPWStr)] String pwszFilename,
+            [In] uint dwDesiredAccess,
+            [In] uint dwShareMode);
+    }
+
     [ComImport,
       Guid("15CC68E3-27CC-4ECD-B222-3F5D02D80BD5"),
       InterfaceType(ComInterfaceType.InterfaceIsIUnknown)
