@@ -22,7 +22,6 @@ Imports System.Security.Cryptography
 Imports MetaX.My.Resources
 
 Partial Module [Global]
-    Friend Const crlf As String = ControlChars.CrLf
 
     ''' <summary>
     ''' Clears every MP4 tag this tool writes. Returns False if the file cannot be opened, if the

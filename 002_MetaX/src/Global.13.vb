@@ -458,14 +458,14 @@ Partial Module [Global]
     ''' "NoNic" when the WMI query throws.
     ''' </summary>
     Public Function getMacAddress() As String
-        Dim mc As Management.ManagementClass
+        Dim mc As System.Management.ManagementClass
         ' Create Management class object
         getMacAddress = ""
         Try
-            mc = New Management.ManagementClass("Win32_NetworkAdapterConfiguration")
+            mc = New System.Management.ManagementClass("Win32_NetworkAdapterConfiguration")
             ' Create ManagementObjectCollection to loop over all network adapters
-            Dim moc As Management.ManagementObjectCollection = mc.GetInstances()
-            For Each mo As Management.ManagementObject In moc
+            Dim moc As System.Management.ManagementObjectCollection = mc.GetInstances()
+            For Each mo As System.Management.ManagementObject In moc
 
                 ' Once an address is found, the remaining adapters are still enumerated but
                 ' ignored.
@@ -490,14 +490,14 @@ Partial Module [Global]
     ''' none was found or the query failed.
     ''' </summary>
     Public Function getCPU_ID() As String
-        Dim mc As Management.ManagementClass
+        Dim mc As System.Management.ManagementClass
         ' Create Management class object
         getCPU_ID = ""
         Try
-            mc = New Management.ManagementClass("Win32_Processor")
+            mc = New System.Management.ManagementClass("Win32_Processor")
             ' Create ManagementObjectCollection to loop over all processors
-            Dim moc As Management.ManagementObjectCollection = mc.GetInstances()
-            For Each mo As Management.ManagementObject In moc
+            Dim moc As System.Management.ManagementObjectCollection = mc.GetInstances()
+            For Each mo As System.Management.ManagementObject In moc
 
                 If getCPU_ID = "" Then
                     If Not mo.Properties Is Nothing AndAlso Not mo.Properties("ProcessorId").Value Is Nothing Then

@@ -23,10 +23,10 @@ Partial Module [Global]
     End Function
     Friend Function AvailableVM() As Integer
         Dim availableMem, totalMem As UInt64
-        Dim lookfor As New Management.ManagementScope("\\.\ROOT\cimv2")
+        Dim lookfor As New System.Management.ManagementScope("\\.\ROOT\cimv2")
         Dim q As New System.Management.ObjectQuery("SELECT * FROM Win32_OperatingSystem")
-        Dim searcher As New Management.ManagementObjectSearcher(lookfor, q)
-        Dim managementObjectCollection As Management.ManagementObjectCollection = searcher.Get()
+        Dim searcher As New System.Management.ManagementObjectSearcher(lookfor, q)
+        Dim managementObjectCollection As System.Management.ManagementObjectCollection = searcher.Get()
         For Each managementObject As System.Management.ManagementObject In managementObjectCollection
             totalMem = managementObject.Item("TotalVirtualMemorySize")
             availableMem = managementObject.Item("FreeVirtualMemory")
@@ -484,10 +484,6 @@ Partial Module [Global]
         Next
         countryRatings.Add(newCR)
     End Sub
-    Public Structure CountryRating
-        Public name, abbr As String
-        Public ratings() As knownRatingsData
-    End Structure
     Friend Sub ReadRatings()
         Dim ratList() As String
         Dim cr As CountryRating

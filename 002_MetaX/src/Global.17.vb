@@ -6,7 +6,6 @@ Imports System.Xml
 
 Partial Module [Global]
 
-	Friend Const crlf As String = vbCr & vbLf
 
 
 #Region "CSV File utilities"

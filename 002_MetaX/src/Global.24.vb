@@ -9,18 +9,6 @@ Imports System.Text
 Partial Friend Module [Global]
 
 
-#Region "Constants"
-    ''' <summary>
-    ''' Compared against JsonReader.TokenType, so 13 matches JsonToken.EndObject and the parsers
-    ''' below use it to mean "one object has closed".
-    ''' </summary>
-    Friend Const CSVColCover As Int32 = 13
-    ''' <summary>
-    ''' Compared against JsonReader.TokenType, so 14 matches JsonToken.EndArray and the parsers
-    ''' below use it to mean "the current array has closed".
-    ''' </summary>
-    Friend Const CSVColKind As Int32 = 14
-#End Region
 
 #Region "Global Variables"
 

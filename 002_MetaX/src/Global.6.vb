@@ -17,7 +17,6 @@ Imports HtmlAgilityPack
 Imports System.Data.OleDb
 Imports System.Media
 Imports System.Threading.Thread
-Imports Interop.ITDETECTORLib
 Partial Module [Global]
     Private Function RemoveThumb(ByVal s As String) As String
         ' Without a "[" the string is returned unchanged, even if it contains a "]".
