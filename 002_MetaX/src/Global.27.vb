@@ -390,7 +390,8 @@ Partial Module [Global]
     Public Delegate Sub ExportPreferencesCallback(s As String)
 
     ''' <summary>
-    ''' Values are explicit and must fit in a Byte. Max sits one past IMDB, the last field.
+    ''' Values are explicit and must fit in a Byte. Max sits one past IMDB, the last field; the
+    ''' record markers MLFlag, Bitvector and endCode follow it.
     ''' </summary>
     Friend Enum FieldNumber As Byte
         EndOfFile = 0
@@ -454,6 +455,9 @@ Partial Module [Global]
         KodiNFO = 58
         IMDB = 59
         Max = 60
+        MLFlag = 61
+        Bitvector = 62
+        endCode = 63
     End Enum
 
     Public Delegate Function FileCopyCallback(src As String, dest As String) As Boolean

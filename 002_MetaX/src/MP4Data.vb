@@ -462,6 +462,116 @@ Class MP4Data
         Return True
     End Function
 
+    ''' <summary>
+    ''' Reads one field number and its value as Write and FieldWrite store them. Returns False at
+    ''' endCode and at the archive's EndOfFile byte. An unknown field number throws, since its
+    ''' width is unknown.
+    ''' </summary>
+    Friend Function FieldRead(br As BinaryReader) As Boolean
+        Dim fn As FieldNumber = br.ReadByte
+        Select Case fn
+            Case FieldNumber.endCode, FieldNumber.EndOfFile : Return False
+            Case FieldNumber.Title : Title = br.ReadString
+            Case FieldNumber.Kind : Kind = br.ReadString
+            Case FieldNumber.Director : Director = br.ReadString
+            Case FieldNumber.Producer : Producer = br.ReadString
+            Case FieldNumber.Screenwriter : Screenwriter = br.ReadString
+            Case FieldNumber.Actors : Actors = br.ReadString
+            Case FieldNumber.Cast : Cast = br.ReadString
+            Case FieldNumber.MovieDate : MovieDate = br.ReadString
+            Case FieldNumber.Rating : Rating = br.ReadString
+            Case FieldNumber.Genre : Genre = br.ReadString
+            Case FieldNumber.TVShow : TVShow = br.ReadString
+            Case FieldNumber.TVSeason : TVSeason = br.ReadInt32
+            Case FieldNumber.TVEpisodeID : TVEpisodeID = br.ReadString
+            Case FieldNumber.TVEpisode : TVEpisode = br.ReadInt32
+            Case FieldNumber.TVNetwork : TVNetwork = br.ReadString
+            Case FieldNumber.ShortDescription : ShortDescription = br.ReadString
+            Case FieldNumber.LongDescription : LongDescription = br.ReadString
+            Case FieldNumber.HD : HD = br.ReadByte
+            Case FieldNumber.CNID : CNID = br.ReadInt32
+            Case FieldNumber.TVSeriesDescription : TVSeriesDescription = br.ReadString
+            Case FieldNumber.ASIN : ASIN = br.ReadString
+            Case FieldNumber.FeedURL : CoverArtURL = br.ReadString
+            Case FieldNumber.EpisodeURL : EpisodeURL = br.ReadString
+            Case FieldNumber.Category : Category = br.ReadString
+            Case FieldNumber.Keyword : Keyword = br.ReadString
+            Case FieldNumber.Advisory : Advisory = br.ReadByte
+            Case FieldNumber.Podcast : Podcast = br.ReadByte
+            Case FieldNumber.Copyright : Copyright = br.ReadString
+            Case FieldNumber.Tracks : Tracks = ReadTrackDisk(br)
+            Case FieldNumber.Disks : Disks = ReadTrackDisk(br)
+            Case FieldNumber.Grouping : Grouping = br.ReadString
+            Case FieldNumber.EncodingTool : EncodingTool = br.ReadString
+            Case FieldNumber.EncodedBy : EncodedBy = br.ReadString
+            Case FieldNumber.Comment : Comment = br.ReadString
+            Case FieldNumber.Gapless : Gapless = br.ReadByte
+            Case FieldNumber.Compilation : Compilation = br.ReadByte
+            Case FieldNumber.Album : album = br.ReadString
+            Case FieldNumber.AlbumArtist : albumArtist = br.ReadString
+            Case FieldNumber.SortName : SortName = br.ReadString
+            Case FieldNumber.SortArtist : SortArtist = br.ReadString
+            Case FieldNumber.SortAlbumArtist : SortAlbumArtist = br.ReadString
+            Case FieldNumber.SortAlbum : SortAlbum = br.ReadString
+            Case FieldNumber.SortShow : SortShow = br.ReadString
+            Case FieldNumber.Chapters
+                ReDim Chapters(br.ReadInt32 - 1)
+                For i As Integer = 0 To Chapters.Length - 1
+                    Chapters(i).number = br.ReadInt32
+                    Chapters(i).title = br.ReadString
+                    ' Hours, minutes and seconds, in that order.
+                    Chapters(i).duration = New TimeSpan(br.ReadInt32, br.ReadInt32, br.ReadInt32)
+                Next
+            Case FieldNumber.Cover : Cover = br.ReadBytes(br.ReadInt32)
+            ' A library record's flag byte is the MLFlag setting of the writer; it has no field here.
+            Case FieldNumber.MLFlag : br.ReadByte()
+            Case FieldNumber.Filename : Filename = br.ReadString
+            Case FieldNumber.Duration : duration = TimeSpan.FromSeconds(br.ReadDouble)
+            Case FieldNumber.offset : offset = br.ReadUInt32
+            Case FieldNumber.Bitvector
+                Dim bv As New BitVector(60)
+                bv.Read(br)
+                KindToggle = bv.GetBit(2) : TitleToggle = bv.GetBit(1) : ActorsToggle = bv.GetBit(6)
+                CastToggle = bv.GetBit(7) : MovieDateToggle = bv.GetBit(8) : RatingToggle = bv.GetBit(9)
+                GenreToggle = bv.GetBit(10) : ShortDescriptionToggle = bv.GetBit(16)
+                LongDescriptionToggle = bv.GetBit(17) : CoverToggle = bv.GetBit(19) : DirectorToggle = bv.GetBit(3)
+                TVShowToggle = bv.GetBit(11) : TVSeasonToggle = bv.GetBit(12) : TVEpisodeIDToggle = bv.GetBit(13)
+                TVEpisodeToggle = bv.GetBit(14) : TVNetworkToggle = bv.GetBit(15)
+                TVSeriesDescriptionToggle = bv.GetBit(56) : ProducerToggle = bv.GetBit(4)
+                ScreenWriterToggle = bv.GetBit(5) : FeedURLToggle = bv.GetBit(20) : EpisodeURLToggle = bv.GetBit(21)
+                CategoryToggle = bv.GetBit(22) : KeywordToggle = bv.GetBit(23) : CopyrightToggle = bv.GetBit(26)
+                TracksToggle = bv.GetBit(27) : DisksToggle = bv.GetBit(28) : GroupingToggle = bv.GetBit(29)
+                EncodingToolToggle = bv.GetBit(30) : EncodedByToggle = bv.GetBit(51) : CommentToggle = bv.GetBit(31)
+                AlbumToggle = bv.GetBit(49) : AlbumArtistToggle = bv.GetBit(50) : SortNameToggle = bv.GetBit(34)
+                SortArtistToggle = bv.GetBit(35) : SortAlbumArtistToggle = bv.GetBit(36)
+                SortAlbumToggle = bv.GetBit(37) : SortShowToggle = bv.GetBit(38) : ChaptersToggle = bv.GetBit(39)
+                AdvisoryToggle = bv.GetBit(24) : PodcastToggle = bv.GetBit(25) : GaplessToggle = bv.GetBit(32)
+                CompilationToggle = bv.GetBit(33) : HDToggle = bv.GetBit(45) : CNIDToggle = bv.GetBit(46)
+            Case Else
+                Throw New InvalidDataException("Unknown field number " & CInt(fn))
+        End Select
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Reads index and total at the width of trackDisk's own fields, the width FieldWrite used.
+    ''' </summary>
+    Private Shared Function ReadTrackDisk(br As BinaryReader) As trackDisk
+        Dim td As trackDisk
+        td.index = ReadAtWidthOf(br, td.index)
+        td.total = ReadAtWidthOf(br, td.total)
+        Return td
+    End Function
+
+    Private Shared Function ReadAtWidthOf(br As BinaryReader, v As Object) As Object
+        Select Case Type.GetTypeCode(v.GetType)
+            Case TypeCode.Int16 : Return br.ReadInt16
+            Case TypeCode.UInt16 : Return br.ReadUInt16
+            Case TypeCode.Byte : Return br.ReadByte
+            Case Else : Return br.ReadInt32
+        End Select
+    End Function
+
 
     ''' <summary>
     ''' Writes one record as field-number/value pairs ending with endCode. Only toggled fields are
