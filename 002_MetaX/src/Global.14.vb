@@ -168,7 +168,7 @@ Partial Module [Global]
         Dim test As JsonTextReader
         Dim verNumber As Integer
         Try
-            myStr = New StringReader(DownloadTextFromUrl("https://www.updates.example/downloads/MetaXVersionV3"))
+            myStr = New StringReader(DownloadTextFromUrl(DLSource & "MetaXVersionV3"))
             test = New JsonTextReader(myStr)
         Catch ex As Exception
             LogError("Could not open version file, " & ex.Message)
@@ -279,7 +279,7 @@ Partial Module [Global]
         Try
             Dim req As System.Net.WebRequest
             System.Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls12
-            req = System.Net.WebRequest.Create("https://www.updates.example/downloads/" & fn)
+            req = System.Net.WebRequest.Create(DLSource & fn)
             req.Method = "GET"
             Dim remoteResponse As System.Net.WebResponse = req.GetResponse()
             Dim rd As IO.BinaryReader = New IO.BinaryReader(remoteResponse.GetResponseStream())

@@ -636,7 +636,7 @@ Partial Module [Global]
 
     Friend Const ChapterDBAPIKey As String = "YOUR_CHAPTERDB_API_KEY"
     Friend Const ChapterDBUserName As String = "sampleuser.example.com"
-    Friend Const ChapterDBURLRoot As String = "https://chapterdb.plex.tv"
+    Friend ChapterDBURLRoot As String
     Friend Const ChapterDBSearch As String = "/browse?Criteria.Title="
 
     ' where profiles are saved by name for each of the apps that are supported

@@ -132,6 +132,7 @@ Partial Public Class MainForm
         myGuid = GetGUID()
 
         DLSource = My.Settings.Download
+        ReadServiceSettings()
 
         Dim temp As String = ""
         For i As Integer = 0 To 50
