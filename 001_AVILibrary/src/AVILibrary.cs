@@ -221,6 +221,7 @@ namespace AVILibrary
 
             // Reset offsets here for subsequent file reads.
             JunkOffset = infoOffset = secondaryInfoOffset = -1;
+            JunkListSizeOffset = JunkListSize = 0;
 
             // Opened for read and write in both cases. When keepOpen is false the stream is
             // released by closing the reader.
@@ -774,8 +775,6 @@ namespace AVILibrary
         /// <param name="tag2">The orginal tags.</param>
         private static void MergeTags(ref AVITags tag1, AVITags tag2)
         {
-            // MergeTags has no block for cast, so an existing cast value is not carried over
-            // unless the caller sets castToggle.
             if (!tag1.nameToggle)
             {
                 if (tag2.name != null)
@@ -791,6 +790,14 @@ namespace AVILibrary
                 {
                     tag1.artist = tag2.artist;
                     tag1.artistToggle = true;
+                }
+            }
+            if (!tag1.castToggle)
+            {
+                if (tag2.cast != null)
+                {
+                    tag1.cast = tag2.cast;
+                    tag1.castToggle = true;
                 }
             }
             if (!tag1.screenwriterToggle)

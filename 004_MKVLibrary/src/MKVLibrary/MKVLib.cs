@@ -714,6 +714,8 @@ namespace MKVLibrary
             listOfUnknownTags = new List<tagData>();
 
             title = muxingApp = writingApp = "";
+            duration = durationLength = 0;
+            SegmentUID = null;
 
             br = new BinaryReader(File.Open(filename, FileMode.Open, FileAccess.Read, FileShare.ReadWrite));
             if (!readOnly)
@@ -899,7 +901,8 @@ namespace MKVLibrary
             SafeWriteString(new byte[] { 0x57, 0x41 }, writingApp);
 
             ba = new byte[] { 0x44, 0x89 };
-            bw.Write(ba);
+            if (durationLength != 0)
+                bw.Write(ba);
             WriteDuration();
 
             //write new title
@@ -963,9 +966,10 @@ namespace MKVLibrary
             //Check for title
             if (tags.name != null)
             {
-                if (titleOffset != -1 && tags.name.Length == title.Length)
+                int nameLen = encoding.GetByteCount(tags.name), titleLen = encoding.GetByteCount(title ?? "");
+                if (titleOffset != -1 && nameLen == titleLen)
                     WriteString(titleOffset, tags.name);
-                else if (titleOffset != -1 && tags.name.Length + 3 <= title.Length)
+                else if (titleOffset != -1 && nameLen + 3 <= titleLen)
                 {
                     WriteInfo(tags.name, segmentInfoOffset);
                 }
@@ -980,9 +984,9 @@ namespace MKVLibrary
                     CreateVoid(segmentInfoOffset, len, true);
 
                     if (title == null)
-                        len += (tags.name.Length + 2 + GetDataSizeLength(tags.name.Length));
+                        len += (nameLen + 2 + GetDataSizeLength(nameLen));
                     else
-                        len += tags.name.Length - title.Length;
+                        len += nameLen - titleLen;
 
                     insertedVoid.offset = 0;
 
