@@ -91,7 +91,7 @@ namespace WMVLibrary
         void AddMarker(
             [In, MarshalAs(UnmanagedType.LPWStr)] String pszName,
             [In] UInt64 pcnsMarkerNameTime);
-        void RemoveMarker([In] UInt64 pcnsMarkerNameTime);
+        void RemoveMarker([In] ushort wIndex);
         void GetScriptCount([Out] out ushort pcScripts);
         void GetScript(
             [In] ushort wIndex,
@@ -140,7 +140,7 @@ namespace WMVLibrary
             [In] WMT_ATTR_DATATYPE Type,
             [In] ushort wLangIndex,
             [In, MarshalAs(UnmanagedType.LPArray)] byte[] pValue,
-            [In] UInt64 dwLength);
+            [In] uint dwLength);
         void AddAttribute(
             [In] ushort wStreamNum,
             [In, MarshalAs(UnmanagedType.LPWStr)] String pszName,
@@ -148,7 +148,7 @@ namespace WMVLibrary
             [In] WMT_ATTR_DATATYPE Type,
             [In] ushort wLangIndex,
             [In, MarshalAs(UnmanagedType.LPArray)] byte[] pValue,
-            [In] UInt64 dwLength);
+            [In] uint dwLength);
         void DeleteAttribute(
             [In] ushort wStreamNum,
             [In] ushort wIndex);
@@ -193,7 +193,6 @@ namespace WMVLibrary
 
             WriteTags(tags, currentTags);
 
-            metadataEditor.Close();
             metadataEditor.Flush();
             metadataEditor = null;
         }
@@ -543,7 +542,7 @@ namespace WMVLibrary
         private static void coreWriteTag(string name, byte[] data, WMT_ATTR_DATATYPE type)
         {
             ushort index = 0;
-            UInt64 length = (UInt64)data.Length;
+            uint length = (uint)data.Length;
             bool exists;
 
             try
@@ -655,16 +654,16 @@ namespace WMVLibrary
                 Marshal.WriteByte(data, i, cd.data[i]);
             }
 
-            byte[] picData = new byte[17];
+            byte[] picData = new byte[5 + 3 * IntPtr.Size];
 
             MemoryStream picStream = new MemoryStream(picData);
             BinaryWriter picWriter = new BinaryWriter(picStream);
 
-            picWriter.Write(mimeType.ToInt32());
+            picWriter.Write(BitConverter.GetBytes(mimeType.ToInt64()), 0, IntPtr.Size);
             picWriter.Write((byte)3);
-            picWriter.Write(strDescription.ToInt32());
+            picWriter.Write(BitConverter.GetBytes(strDescription.ToInt64()), 0, IntPtr.Size);
             picWriter.Write((UInt32)cd.data.Length);
-            picWriter.Write((UInt32)data.ToInt32());
+            picWriter.Write(BitConverter.GetBytes(data.ToInt64()), 0, IntPtr.Size);
 
             picWriter.Close();
             picStream.Close();
@@ -681,11 +680,11 @@ namespace WMVLibrary
             MemoryStream dataStream = new MemoryStream(bytearray);
             BinaryReader dataReader = new BinaryReader(dataStream);
 
-            picture.MIMEType     = Marshal.PtrToStringUni(new IntPtr(dataReader.ReadInt32()));
+            picture.MIMEType     = Marshal.PtrToStringUni(new IntPtr(IntPtr.Size == 8 ? dataReader.ReadInt64() : dataReader.ReadInt32()));
             picture.pictureType  = dataReader.ReadByte();
-            picture.description  = Marshal.PtrToStringUni(new IntPtr(dataReader.ReadInt32()));
+            picture.description  = Marshal.PtrToStringUni(new IntPtr(IntPtr.Size == 8 ? dataReader.ReadInt64() : dataReader.ReadInt32()));
             picture.dataLen      = (ulong)dataReader.ReadInt32();
-            IntPtr mem = (IntPtr)dataReader.ReadInt32();
+            IntPtr mem = new IntPtr(IntPtr.Size == 8 ? dataReader.ReadInt64() : dataReader.ReadInt32());
             Array.Resize(ref picture.data, (int)picture.dataLen);
             for (int i = 0; i < (int)picture.dataLen; i++)
             {
