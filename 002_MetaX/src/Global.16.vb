@@ -160,11 +160,11 @@ writeok:
             ' Under Option Compare Text these extension tests ignore case, so ".MKV" matches.
             ' Every other extension, including .mp4 and .m4v, goes to the MP4 writer.
             If Path.GetExtension(threadMPD.Filename) = ".mkv" Then
-                writeThread = New Threading.Thread(AddressOf MKVLibrary.MKV.WriteMKVTags)
+                writeThread = New Threading.Thread(Sub() MKVWrite())
             ElseIf Path.GetExtension(threadMPD.Filename) = ".avi" Then
-                writeThread = New Threading.Thread(AddressOf AVILibrary.AVI.WriteAVITags)
+                writeThread = New Threading.Thread(Sub() AVIWrite())
             ElseIf Path.GetExtension(threadMPD.Filename) = ".wmv" Then
-                writeThread = New Threading.Thread(AddressOf WMVLibrary.WMV.WriteWMVTags)
+                writeThread = New Threading.Thread(Sub() WMVWrite())
             Else
                 writeThread = New Threading.Thread(AddressOf WriteMP4File)
             End If
