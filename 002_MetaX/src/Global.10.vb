@@ -476,7 +476,6 @@ Partial Module [Global]
             threadStatus = False
             Exit Sub
         End Try
-        threadStatus = True
     End Sub
     ''' <summary>
     ''' Re-encodes cover as JPEG into mw, using jpgEncoder and myEncoderParameters, which must
