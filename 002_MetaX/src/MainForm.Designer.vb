@@ -301,8 +301,8 @@ Partial Class MainForm
         '
         'tsbOpen
         '
-        resources.ApplyResources(Me.tsbOpen, "tsbOpen")
         Me.tsbOpen.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        resources.ApplyResources(Me.tsbOpen, "tsbOpen")
         Me.tsbOpen.Margin = New System.Windows.Forms.Padding(0, 1, 10, 2)
         Me.tsbOpen.Name = "tsbOpen"
         '
@@ -348,15 +348,15 @@ Partial Class MainForm
         '
         'tsbToggle
         '
-        resources.ApplyResources(Me.tsbToggle, "tsbToggle")
         Me.tsbToggle.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        resources.ApplyResources(Me.tsbToggle, "tsbToggle")
         Me.tsbToggle.Margin = New System.Windows.Forms.Padding(0, 1, 15, 2)
         Me.tsbToggle.Name = "tsbToggle"
         '
         'tsbWrite
         '
-        resources.ApplyResources(Me.tsbWrite, "tsbWrite")
         Me.tsbWrite.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        resources.ApplyResources(Me.tsbWrite, "tsbWrite")
         Me.tsbWrite.Margin = New System.Windows.Forms.Padding(0, 1, 15, 2)
         Me.tsbWrite.Name = "tsbWrite"
         '
@@ -379,15 +379,15 @@ Partial Class MainForm
         '
         'tsbPreferences
         '
-        resources.ApplyResources(Me.tsbPreferences, "tsbPreferences")
         Me.tsbPreferences.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        resources.ApplyResources(Me.tsbPreferences, "tsbPreferences")
         Me.tsbPreferences.Margin = New System.Windows.Forms.Padding(5, 1, 15, 2)
         Me.tsbPreferences.Name = "tsbPreferences"
         '
         'tsbHelp
         '
-        resources.ApplyResources(Me.tsbHelp, "tsbHelp")
         Me.tsbHelp.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        resources.ApplyResources(Me.tsbHelp, "tsbHelp")
         Me.tsbHelp.Name = "tsbHelp"
         '
         'gbSearch
