@@ -128,7 +128,7 @@ Partial Module [Global]
         End If
         ' NumericUpDown.Value throws ArgumentOutOfRangeException outside the control's
         ' Minimum..Maximum, so menuItemSize must lie in that range.
-        p.nudPercentage.Value = menuItemSize
+        p.nudMenuSize.Value = menuItemSize
 
         ' Absent and unparsable values both fall back to 1280. The same pattern below uses 1920.
         s = GetSetting(sectionName, "frameWidth720p")

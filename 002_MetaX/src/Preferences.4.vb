@@ -541,7 +541,7 @@ Partial Public Class Preferences
         End If
     End Sub
 
-    Private Sub btnClearUserGenres_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnClearUserGenres_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClearUserGenres.Click
         If MsgBox(My.Resources.LA_Strings.LA_String451, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
             ' The file name is relative, so it resolves against the current directory.
             If File.Exists("usergenres.DB") Then File.Delete("usergenres.DB")

@@ -466,7 +466,7 @@ Partial Public Class Preferences
     ''' <summary>
     ''' Mirror of cbKodiFilename_CheckedChanged, sharing the same dualCB guard.
     ''' </summary>
-    Private Sub cbUseGenericNames_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub cbUseGenericNames_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles cbUseGenericNames.CheckedChanged
         If dualCB Then Exit Sub
         dualCB = True
         cbKodiFilename.Checked = False
