@@ -375,10 +375,10 @@ Partial Module [Global]
     Friend Const ArchiveName As String = "archive.mxa"
     Friend Const RatingsName As String = "CountryRatings.txt"
 
-    Friend userGenres As Collection
-    Friend deletedGenres As Collection
+    Friend userGenres As New Collection
+    Friend deletedGenres As New Collection
 
-    Friend archive As ArchiveCollection
+    Friend archive As New ArchiveCollection
 
     Friend Const GetVideoArt As String = "http://getvideoartwork.com/index.php?action=gallery&g2_view=search.SearchScan&g2_form[useDefaultSettings]=1&g2_return=/index.php%3Faction%3Dgallery%26g2_ion%3Dgallery&g2_returnName=albumhttp://getvideoartwork.com/index.php?action=search"
 
@@ -397,8 +397,8 @@ Partial Module [Global]
     Friend iniFileSW As StreamWriter
     Friend iniFileData As Dictionary(Of String, String)
 
-    Friend CSVFileFieldNames() As String ' variable so can be changed to international name
-    Friend fieldCols() As Integer  ' Column numbers
+    Friend CSVFileFieldNames() As String = {"filename", "title", "artist", "date", "rating", "genre", "longdescription", "shortdescription", "director", "studio", "album", "albumartist", "actors", "cover", "kind"} ' variable so can be changed to international name
+    Friend fieldCols(CSVColKind) As Integer  ' Column numbers
 
     ' Storage for the data
     Friend Const CSVColFilename As Integer = 0
@@ -418,7 +418,7 @@ Partial Module [Global]
     '  Don't change column numbers below this. Can be used in presets
     Friend Const CSVColKind As Integer = 14
 
-    Friend txt1(), txt2(), txt3() As Integer
+    Friend txt1() As Integer = {82, 101, 103, 77, 97, 105, 108}, txt2() As Integer = {82, 101, 103, 78, 97, 109, 101}, txt3() As Integer = {82, 101, 103, 75, 101, 121}
 
     Friend VMMinimum As Integer
 
@@ -427,7 +427,7 @@ Partial Module [Global]
 
     ' other settings
 
-    Friend sectionName As String
+    Friend sectionName As String = "Preferences"
 
     ' used for automatic enhancing an mp4 file for streaming over network if not already done
 
@@ -459,13 +459,14 @@ Partial Module [Global]
 
     Friend MovieRegExString As String
 
-    Friend HDStrings() As String
+    Friend HDStrings() As String = {"SD", "720p", "1080p"}
 
-    Friend standardGenres() As String
+    Friend standardGenres() As String = {"Action & Adventure", "Animation", "Anime", "Classics", "Comedy", "Documentary", "Drama", "Foreign", "Horror", "Independent",
+        "Kids & Family", "Music", "Musicals", "Nonfiction", "Reality TV", "Romance", "Sci-Fi & Fantasy", "Short Films", "Special Interest", "Sports", "Thriller", "Western"}
 
-    Friend replacementStrings As Hashtable
+    Friend replacementStrings As New Hashtable
 
-    Friend ratingStarValues() As Integer
+    Friend ratingStarValues() As Integer = {0, 1, 25, 50, 75, 99}
 
     Friend peopleSepChar As String
 
@@ -482,7 +483,7 @@ Partial Module [Global]
 
     Friend TVDBDied, TMDBDied, iTunesDied, TVMazeDied As Boolean
 
-    Friend searchOrder() As Integer
+    Friend searchOrder() As Integer = {SearchTypes.Local, SearchTypes.TVDB, SearchTypes.TMDB, SearchTypes.iTunes, SearchTypes.TVMaze}
 
     Friend threadMPD As MP4Data
     Friend threadStatus As Boolean
@@ -552,22 +553,36 @@ Partial Module [Global]
 
     Friend mp As MoviePlayer
 
-    Friend tagText() As String
+    Friend tagText(3) As String
     Friend flagLabels() As String
     Friend MLFlag As Byte
 
     Friend versionFileData As String
 
     ' regular expression strings
-    Friend TVRemovalStrings As List(Of String) ' When comparing filenames after removing TV show and squeezing spaces out of name
-    Friend MovieRemovalStrings As List(Of String) ' see above
+    Friend TVRemovalStrings As New List(Of String) ' When comparing filenames after removing TV show and squeezing spaces out of name
+    Friend MovieRemovalStrings As New List(Of String) ' see above
 
     Friend formFont As Font ' Font used by Xml Mapper and Language Control Dialog
 
-    Friend LanguageCodes() As ISOCode    ' Not all languages codes supported by iTunes, but all in code
-    Friend Language6292Codes() As ISOCode    ' ISO-639-2 codes to support subtitles
+    Friend LanguageCodes() As ISOCode = {New ISOCode("en", "English"), New ISOCode("de", "German"), New ISOCode("fr", "French"), New ISOCode("es", "Spanish"),
+        New ISOCode("it", "Italian"), New ISOCode("nl", "Dutch"), New ISOCode("sv", "Swedish"), New ISOCode("da", "Danish"), New ISOCode("no", "Norwegian"),
+        New ISOCode("fi", "Finnish"), New ISOCode("pt", "Portuguese"), New ISOCode("pl", "Polish"), New ISOCode("cs", "Czech"), New ISOCode("hu", "Hungarian"),
+        New ISOCode("el", "Greek"), New ISOCode("tr", "Turkish"), New ISOCode("ru", "Russian"), New ISOCode("he", "Hebrew"), New ISOCode("ja", "Japanese"),
+        New ISOCode("ko", "Korean"), New ISOCode("zh", "Chinese")}    ' Not all languages codes supported by iTunes, but all in code
+    Friend Language6292Codes() As ISOCode = {New ISOCode("eng", "English"), New ISOCode("deu", "German"), New ISOCode("fra", "French"), New ISOCode("spa", "Spanish"),
+        New ISOCode("ita", "Italian"), New ISOCode("nld", "Dutch"), New ISOCode("swe", "Swedish"), New ISOCode("dan", "Danish"), New ISOCode("nor", "Norwegian"),
+        New ISOCode("fin", "Finnish"), New ISOCode("por", "Portuguese"), New ISOCode("pol", "Polish"), New ISOCode("ces", "Czech"), New ISOCode("hun", "Hungarian"),
+        New ISOCode("ell", "Greek"), New ISOCode("tur", "Turkish"), New ISOCode("rus", "Russian"), New ISOCode("heb", "Hebrew"), New ISOCode("jpn", "Japanese"),
+        New ISOCode("kor", "Korean"), New ISOCode("zho", "Chinese")}    ' ISO-639-2 codes to support subtitles
 
-    Friend searchCountries() As searchCountryStruct
+    Friend searchCountries() As searchCountryStruct = {New searchCountryStruct("United States", "US", "USA"), New searchCountryStruct("United Kingdom", "UK", "GBR"),
+        New searchCountryStruct("Germany", "DE", "DEU"), New searchCountryStruct("France", "FR", "FRA"), New searchCountryStruct("Canada", "CA", "CAN"),
+        New searchCountryStruct("Australia", "AU", "AUS"), New searchCountryStruct("New Zealand", "NZ", "NZL"), New searchCountryStruct("Ireland", "IE", "IRL"),
+        New searchCountryStruct("Italy", "IT", "ITA"), New searchCountryStruct("Spain", "ES", "ESP"), New searchCountryStruct("Netherlands", "NL", "NLD"),
+        New searchCountryStruct("Austria", "AT", "AUT"), New searchCountryStruct("Switzerland", "CH", "CHE"), New searchCountryStruct("Sweden", "SE", "SWE"),
+        New searchCountryStruct("Denmark", "DK", "DNK"), New searchCountryStruct("Norway", "NO", "NOR"), New searchCountryStruct("Finland", "FI", "FIN"),
+        New searchCountryStruct("Brazil", "BR", "BRA"), New searchCountryStruct("Mexico", "MX", "MEX"), New searchCountryStruct("Japan", "JP", "JPN")}
 
     Friend searchCountry As searchCountryStruct
 
@@ -585,30 +600,34 @@ Partial Module [Global]
     ' cover art Caches - all automatically increased by subroutines below as items are searched and found.
 
     ' saves the TVDB paths for the covers in the entire season. Saves several seconds for each query.
-    Friend TVDBCachedPosters As Dictionary(Of Integer, TVDBSeasonAltCovers) ' index is seriesID, season
+    Friend TVDBCachedPosters As New Dictionary(Of Integer, TVDBSeasonAltCovers) ' index is seriesID, season
 
     ' holds cover size and typeCode for covers found on ITMS. typeCode 0 means search for square cover
     ' tyeCode 1 means search for non-square cover. Uses artist|title as key
-    Friend retrievedCovers As Dictionary(Of String, RetrievedCover) ' Key is iTunes ID
+    Friend retrievedCovers As New Dictionary(Of String, RetrievedCover) ' Key is iTunes ID
 
     ' boilerplate for iTunes search
     Friend iTunesURL As String
     Friend iTunesArtURL As String
 
     ' Translation of seasonStrings
-    Friend seasonStrings() As SeasonTranslate
+    Friend seasonStrings() As SeasonTranslate = {New SeasonTranslate("fr_FR", "Saison"), New SeasonTranslate("fr_CA", "Saison"), New SeasonTranslate("fr_CH", "Saison"),
+        New SeasonTranslate("de_DE", "Staffel"), New SeasonTranslate("de_AT", "Staffel"), New SeasonTranslate("de_CH", "Staffel"), New SeasonTranslate("es_ES", "Temporada"),
+        New SeasonTranslate("es_MX", "Temporada"), New SeasonTranslate("it_IT", "Stagione"), New SeasonTranslate("it_CH", "Stagione"), New SeasonTranslate("nl_NL", "Seizoen"),
+        New SeasonTranslate("sv_SE", "Säsong"), New SeasonTranslate("da_DK", "Sæson"), New SeasonTranslate("no_NO", "Sesong"), New SeasonTranslate("fi_FI", "Kausi"),
+        New SeasonTranslate("pt_BR", "Temporada")}
     Friend TVDBDefaultLanguage As ISOCode
     Friend TVDBMirror As String
     Friend TVDBServerTime As Integer
-    Friend TVDBSeriesCache As Dictionary(Of Integer, TVDBCachedSeriesData)
+    Friend TVDBSeriesCache As New Dictionary(Of Integer, TVDBCachedSeriesData)
     Friend TVDBAPIKey As String
     Friend TVDBRoot As String
     Friend TVDBToken As String
-    Friend iTunesSeriesCache As Dictionary(Of String, TVDBCachedSeriesData)
-    Friend TMDBSeriesCache As Collection
-    Friend TVDBSeasonPosterCache As Collection 'key is id number of season poster collection
-    Friend TVDBSeasonsCache As Collection 'key is id number of season collection
-    Friend CoverArtURLCache As Collection ' used for searching itunes
+    Friend iTunesSeriesCache As New Dictionary(Of String, TVDBCachedSeriesData)
+    Friend TMDBSeriesCache As New Collection
+    Friend TVDBSeasonPosterCache As New Collection 'key is id number of season poster collection
+    Friend TVDBSeasonsCache As New Collection 'key is id number of season collection
+    Friend CoverArtURLCache As New Collection ' used for searching itunes
 
     Friend iTunesSearchStarted As Boolean
 
@@ -620,17 +639,17 @@ Partial Module [Global]
     Private TMDBRootURL As String
     Private TMDBImageURL As String
 
-    Friend TMDBSeriesCovers As Dictionary(Of String, List(Of String)) ' key is search url, list is series ID numbers
+    Friend TMDBSeriesCovers As New Dictionary(Of String, List(Of String)) ' key is search url, list is series ID numbers
 
     ' TVMaze options
     Private TVMazeRootURL As String
 
-    Friend TVMazeSeriesCache As Collection
-    Friend TVMazeSeasonPosterCache As Collection
-    Friend TVMazeSeasonsCache As Collection
+    Friend TVMazeSeriesCache As New Collection
+    Friend TVMazeSeasonPosterCache As New Collection
+    Friend TVMazeSeasonsCache As New Collection
 
-    Friend TVMazeDVDOrderCache As Dictionary(Of Integer, List(Of TVMazeDVDOrder))
-    Friend TMDBDVDOrderCache As Dictionary(Of String, List(Of TVMazeDVDOrder))
+    Friend TVMazeDVDOrderCache As New Dictionary(Of Integer, List(Of TVMazeDVDOrder))
+    Friend TMDBDVDOrderCache As New Dictionary(Of String, List(Of TVMazeDVDOrder))
 
     ' ChapterDB sutff
 
@@ -644,7 +663,7 @@ Partial Module [Global]
     Friend ProfileCollection As Hashtable
 
     Friend countryRatingNames() As String
-    Friend countryRatings As List(Of CountryRating)
+    Friend countryRatings As New List(Of CountryRating)
 
     ' ratings
     Friend MyMovieRatings(,) As NumberToRating
@@ -776,8 +795,8 @@ Partial Module [Global]
     Friend returnAdultTitles As Boolean
     Friend prefResizeCoverHeight, prefResizeCoverWidth, prefResizeCoverPercentage, menuItemSize As Integer ' menuItemSize 0=small, 1=medium, 2=large
 
-    Friend frameWidth720p As Integer
-    Friend frameWidth1280p As Integer
+    Friend frameWidth720p As Integer = 1280
+    Friend frameWidth1280p As Integer = 1920
 
     Friend defaultFileType As String
     Friend thisDefaultFileType As String
@@ -786,7 +805,7 @@ Partial Module [Global]
     Friend taggedDirMovie As String
     Friend taggedDirAlternate As String
 
-    Friend virtualMpd As MP4Data
+    Friend virtualMpd As New MP4Data
 
     Friend regChecked As Boolean
 
@@ -809,16 +828,16 @@ Partial Module [Global]
     Friend MP4DebugLevel As Integer
 
 
-    Friend dateString As String
+    Friend dateString As String = "yyyy-MM-dd"
 
     Friend coverArtFilename As String
 
     Friend myEncoder As Imaging.Encoder
-    Friend myEncoderParameters As Imaging.EncoderParameters
-    Friend myEncoderParameter As Imaging.EncoderParameter
+    Friend myEncoderParameters As New Imaging.EncoderParameters(1)
+    Friend myEncoderParameter As New Imaging.EncoderParameter(Imaging.Encoder.Quality, 90L)
     Friend jpgEncoder As Imaging.ImageCodecInfo
 
-    Friend lockSetButtonText As Object
+    Friend lockSetButtonText As New Object
 
     ' Copied from http://www.fileformat.info/info/unicode/category/So/list.htm
     Friend invalidFileCharReplacement As String
@@ -827,7 +846,7 @@ Partial Module [Global]
 
     Friend Const GW_HWNDNEXT As Integer = 2
 
-    Friend Declare Function FindWindowA Lib "user32.dll" (ByVal lpClassName As String, ByVal lpWindowName As String) As IntPtr
+    Friend Declare Function FindWindowA Lib "user32.dll" (ByVal lpClassName As IntPtr, ByVal lpWindowName As String) As IntPtr
     Friend Declare Function SetForegroundWindow Lib "user32.dll" (ByVal hwnd As IntPtr) As Boolean
     Friend Declare Function GetForegroundWindow Lib "user32.dll" () As IntPtr
     Friend Declare Function BringWindowToTop Lib "user32.dll" (ByVal hwnd As IntPtr) As Boolean

@@ -51,6 +51,7 @@ Partial Public Class MainForm
 
         ' Set before anything that may call TimerOn or marshal through theForm.
         theForm = Me
+        SearchButtonText = btnSearchGo.Text
 
         lvResults.ListViewItemSorter = New ListViewSorter
 
@@ -312,6 +313,8 @@ Partial Public Class MainForm
         resultsImageList.Images.Add("5", bmptemp6)
         resultsImageList.Images.Add("6", bmptemp7)
         lvResults.SmallImageList = resultsImageList
+        ' Mono copies the images into the lists only when their handles are made, so before the disposes.
+        Dim imageListHandles() As IntPtr = {smallImageList.Handle, resultsImageList.Handle}
         bmptemp1.Dispose()
 
         bmptemp2.Dispose()
