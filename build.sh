@@ -10,10 +10,12 @@ export MONO_IOMAP=all
 status=0
 log=$(mktemp)
 for dll in tests/*/bin/Release/net48/*Tests.dll; do
+    # MetaX's tests get a HOME of their own: Mono keeps the registry there, the program My Documents.
+    home=$HOME; case $dll in */MetaXTests.dll) home=$(mktemp -d) ;; esac
     if [ -n "${DISPLAY:-}" ]; then
-        mono "$runner" "$dll" -noshadow | tee -a "$log" || status=1
+        HOME=$home mono "$runner" "$dll" -noshadow | tee -a "$log" || status=1
     else
-        xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$dll" -noshadow | tee -a "$log" || status=1
+        HOME=$home xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$dll" -noshadow | tee -a "$log" || status=1
     fi
 done
 # One closing line for all test projects: "N passed, N failed".

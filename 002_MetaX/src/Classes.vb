@@ -497,13 +497,13 @@ Public Class RecycleBin
         Dim dirname As String
         Dim id As String = ""
         If d = "" OrElse d.Length < 2 Then Return False
-        ' Only the drive letter part is kept, e.g. "D:\Videos" becomes "D:".
-        d = d.Substring(0, 2)
+        ' Only the drive letter part is kept, e.g. "D:\Videos" becomes "D:" ("/" under Mono).
+        d = Left(Path.GetPathRoot(d), 2)
         Try
             id = Path.GetTempFileName
             ' The temp file is used only when it is on the same drive. Otherwise a random name in
             ' that drive's root is written.
-            If d <> Path.GetPathRoot(id).Substring(0, 2) Then id = d & "\" & Path.GetRandomFileName
+            If d <> Left(Path.GetPathRoot(id), 2) Then id = d & "\" & Path.GetRandomFileName
             dirname = IO.Path.GetPathRoot(id)
         Catch ex As Exception
             MsgBox(My.Resources.LA_Strings.LA_String654 & d & My.Resources.LA_Strings.LA_String655 & id)
@@ -522,7 +522,7 @@ Public Class RecycleBin
         Try
             Dim x = RecycleBin.GetDriveRecycleBinInfo(dirname)
             Dim items As Integer = x.Items
-            My.Computer.FileSystem.DeleteFile(id, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, _
+            FileIO.FileSystem.DeleteFile(id, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, _
                                               Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin)
             x = RecycleBin.GetDriveRecycleBinInfo(dirname)
             ' An unchanged item count means the delete bypassed the recycle bin. On success the

@@ -1,7 +1,7 @@
 /* Stand-in for the few kernel32, user32 and shell32 functions that MetaX calls (Windows DLLs
  * can't be had here). Mono maps those DLL names to this library through dllmap entries in
  * MetaX.exe.config. Debug output goes to the error stream, free disk space comes from statvfs,
- * the recycle bin is the desktop trash folder; there are no other windows to find. */
+ * the recycle bin is the desktop trash folder, windows are found and raised through Xlib. */
 #include <dirent.h>
 #include <stdint.h>
 #include <stdio.h>
@@ -23,10 +23,39 @@ int GetDiskFreeSpaceEx(const char *path, uint64_t *avail, uint64_t *total, uint6
     return 1;
 }
 
-void *FindWindowA(const char *cls, const char *name) { return NULL; }
+/* Xlib, declared here: only libX11.so.6 (which Mono's Windows Forms use) is needed. */
+typedef unsigned long XID;
+void *XOpenDisplay(const char *);
+XID XDefaultRootWindow(void *);
+int XQueryTree(void *, XID, XID *, XID *, XID **, unsigned *);
+int XFetchName(void *, XID, char **);
+int XFree(void *);
+int XRaiseWindow(void *, XID);
+int XFlush(void *);
+static void *dpy;
+
+/* The first window titled name among w's children, then among theirs (a window manager's frames). */
+static XID find(XID w, const char *name, int depth)
+{
+    XID r, p, *kids = NULL, found = 0;
+    unsigned n, i;
+    char *t;
+    if (!XQueryTree(dpy, w, &r, &p, &kids, &n)) return 0;
+    for (i = 0; i < n && !found; i++)
+        if (XFetchName(dpy, kids[i], &t)) { if (!strcmp(t, name)) found = kids[i]; XFree(t); }
+    for (i = 0; i < n && !found && depth > 1; i++) found = find(kids[i], name, depth - 1);
+    if (kids) XFree(kids);
+    return found;
+}
+
+void *FindWindowA(const char *cls, const char *name)
+{
+    if (!name || (!dpy && !(dpy = XOpenDisplay(NULL)))) return NULL;
+    return (void *)find(XDefaultRootWindow(dpy), name, 2);
+}
 int SetForegroundWindow(void *h) { return 0; }
 void *GetForegroundWindow(void) { return NULL; }
-int BringWindowToTop(void *h) { return 0; }
+int BringWindowToTop(void *h) { if (!dpy || !h) return 0; XRaiseWindow(dpy, (XID)h); XFlush(dpy); return 1; }
 long GetWindowTextA(void *h, char *s, long n) { return 0; }
 void *GetParent(void *h) { return NULL; }
 void *GetWindow(void *h, long cmd) { return NULL; }
