@@ -10,10 +10,10 @@ python3 stubs/services/services.py "$port" >/dev/null 2>&1 &
 services=$!
 trap 'kill $services 2>/dev/null' EXIT
 local="http://127.0.0.1:$port"
-sed -i -e "s|https://api4.thetvdb.com/v4/|$local/v4/|; s|https://api.themoviedb.org/3/|$local/3/|" \
+sed -e "s|https://api4.thetvdb.com/v4/|$local/v4/|; s|https://api.themoviedb.org/3/|$local/3/|" \
     -e "s|https://api.tvmaze.com/|$local/tvmaze/|; s|https://itunes.apple.com/search?|$local/search?|" \
     -e "s|https://chapterdb.plex.tv|$local|; s|https://www.updates.example/downloads/|$local/downloads/|" \
-    "$out/MetaX.exe.config"
+    002_MetaX/src/App.config > "$out/MetaX.exe.config"
 export MONO_IOMAP=all
 if [ -n "${DISPLAY:-}" ]; then
     mono "$out/MetaX.exe" "$@"

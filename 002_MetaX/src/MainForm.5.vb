@@ -36,10 +36,11 @@ Partial Public Class MainForm
                 Return False
             End If
 
-            ' Anything not starting with "/" is a file name. Files are opened only after every
-            ' switch has been read, so switches apply wherever they appear.
+            ' Anything not starting with "/", or naming an existing file or folder (an absolute
+            ' path under Mono), is a file name. Files are opened only after every switch has been
+            ' read, so switches apply wherever they appear.
             Dim firstChar As Char = args(iniCount).ToCharArray()(0)
-            If firstChar = "/" Then
+            If firstChar = "/" AndAlso Not IO.File.Exists(args(iniCount)) AndAlso Not IO.Directory.Exists(args(iniCount)) Then
 
                 Select Case Char.ToUpper(args(iniCount).ToCharArray()(1))
                     Case "?", "H"
