@@ -567,10 +567,10 @@ Partial Module [Global]
 
 
     Friend Function titleFromFileName(ByVal s As String) As String
-        Dim j As Int32 = s.LastIndexOf("\"c)
-        ' Takes the text between the last backslash and the last dot. The path needs an extension
-        ' after the last backslash, or Substring throws. "C:\Films\TheDarkKnight.m4v" gives
-        ' "TheDarkKnight", then "The Dark Knight".
+        Dim j As Int32 = s.LastIndexOfAny({"\"c, "/"c})
+        ' Takes the text between the last path separator and the last dot. The path needs an
+        ' extension after the last separator, or Substring throws. "C:\Films\TheDarkKnight.m4v"
+        ' gives "TheDarkKnight", then "The Dark Knight".
         s = s.Substring(j + 1, s.LastIndexOf("."c) - j - 1)
 
         'if there aren't any spaces, CamelCase will be introduced between words.

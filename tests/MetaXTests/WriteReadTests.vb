@@ -1,0 +1,158 @@
+''' <summary>Writing queue entries and reading back what the program wrote (issues 8 and 13).</summary>
+Public Class WriteReadTests
+    Private Shared Function Queue(f As MainForm, file As String) As ListViewItem
+        Return OnUI(Function()
+                        f.OpenMovieFiles({file}, "Movie")
+                        Return f.lvQueue.Items(f.lvQueue.Items.Count - 1)
+                    End Function)
+    End Function
+
+    Private Shared Function ReadBack(file As String) As MP4Data
+        Dim canceled As Boolean
+        Select Case Path.GetExtension(file)
+            Case ".mkv" : Return ReadMKV(file, canceled)
+            Case ".avi" : Return ReadAVI(file, canceled)
+            Case ".wmv" : Return ReadWMV(file, canceled)
+            Case Else : Return ReadMP4(file, canceled)
+        End Select
+    End Function
+
+    Private Shared Function Heat(mpd As MP4Data) As MP4Data
+        With mpd
+            .Title = "Heat" : .TitleToggle = True
+            .Actors = "Al Pacino, Robert De Niro" : .ActorsToggle = True
+            .MovieDate = "1995-12-15" : .MovieDateToggle = True
+            .Genre = "Crime, Drama" : .GenreToggle = True
+            .Rating = "R" : .RatingToggle = True
+            .Director = "Michael Mann" : .DirectorToggle = True
+        End With
+        Return mpd
+    End Function
+
+    ' A trial user writes the entry as the Write button does; the file's own reader gives back the
+    ' fields, and the chapters and cover where the format holds them (not AVI).
+    <Theory>
+    <InlineData("mp4")>
+    <InlineData("mkv")>
+    <InlineData("avi")>
+    <InlineData("wmv")>
+    Public Sub QueueEntryOfEachFormatIsWrittenAndReadBack(ext As String)
+        Dim f = MainWindow()
+        Dim lvi = Queue(f, MakeMedia(ext))
+        Dim mpd = Heat(DirectCast(lvi.Tag, MP4Data))
+        mpd.Chapters = {New chapterData With {.number = 1, .title = "Start", .duration = TimeSpan.FromMilliseconds(400)},
+                        New chapterData With {.number = 2, .title = "End", .duration = TimeSpan.FromMilliseconds(600)}}
+        mpd.Cover = BitmapToByteArray(New Drawing.Bitmap(8, 8))
+        mpd.ChaptersToggle = True : mpd.CoverToggle = True
+        useCount = 0
+        Assert.True(OnUI(Function() f.WriteSelectedEntry(lvi)))
+        Assert.Equal(1, useCount)
+
+        Dim back = ReadBack(mpd.Filename)
+        Assert.Equal({"Heat", "Al Pacino, Robert De Niro", "1995-12-15", "Crime, Drama", "R"},
+                     {back.Title, back.Actors, back.MovieDate, back.Genre, back.Rating})
+        If ext = "avi" Then Return
+        Assert.Equal("Michael Mann", back.Director)
+        Assert.Equal({"Start", "End"}, back.Chapters.Select(Function(c) c.title))
+        Assert.Equal({400.0, 600.0}, back.Chapters.Select(Function(c) c.duration.TotalMilliseconds))
+        Assert.Equal(mpd.Cover, back.Cover)
+    End Sub
+
+    ' A file with no title tag is queued under the name of the file.
+    <Fact>
+    Public Sub UntaggedFileIsQueuedUnderItsName()
+        Dim lvi = Queue(MainWindow(), MakeMedia("mkv", "Blade Runner"))
+        Assert.Equal("Blade Runner", DirectCast(lvi.Tag, MP4Data).Title)
+    End Sub
+
+    ' With renaming on, the entry is written under its format's name, and the NFO and WDTV XML
+    ' written beside it are read back by the queue's Import NFO and Import XML.
+    <Fact>
+    Public Sub SidecarsWrittenWithTheEntryAreReadBack()
+        Dim f = MainWindow()
+        Dim lvi = Queue(f, MakeMedia("mp4"))
+        Dim mpd = Heat(DirectCast(lvi.Tag, MP4Data))
+        Dim saved = {fileTagMovie, writeNFOFile, writeWDTVXMLFile}, format = fileTagMovieFormat
+        Try
+            fileTagMovie = True : fileTagMovieFormat = "%1 (%2)"
+            writeNFOFile = True : writeWDTVXMLFile = True
+            useCount = 0
+            Assert.True(OnUI(Function() f.WriteSelectedEntry(lvi)))
+        Finally
+            fileTagMovie = saved(0) : writeNFOFile = saved(1) : writeWDTVXMLFile = saved(2) : fileTagMovieFormat = format
+        End Try
+        Assert.Equal("Heat (1995).mp4", Path.GetFileName(mpd.Filename))
+        Assert.True(File.Exists(mpd.Filename))
+
+        Dim nfo As New MP4Data With {.Filename = mpd.Filename}, xml As New MP4Data With {.Filename = mpd.Filename}
+        OnUI(Sub()
+                 ReadNFOFile(nfo)
+                 ReadXMLFile(xml)
+             End Sub)
+        For Each back In {nfo, xml}
+            Assert.Equal({"Heat", "1995-12-15", "Crime, Drama", "R", "Michael Mann", "Al Pacino, Robert De Niro"},
+                         {back.Title, back.MovieDate, back.Genre, back.Rating, back.Director, back.Actors})
+            Assert.True(back.TitleToggle AndAlso back.GenreToggle AndAlso back.ActorsToggle)
+        Next
+        Assert.Equal("Movie", nfo.Kind)
+    End Sub
+
+    ' A movie is renamed by the movie format in its own folder; a TV episode by the episode format
+    ' into the folder for tagged TV shows.
+    <Fact>
+    Public Sub GetDestFNRenamesMoviesAndEpisodes()
+        MainWindow()
+        Dim saved = {fileTagMovie, fileTagTVShow, saveTaggedInDirTV, twoDigits}
+        Dim formats = {fileTagMovieFormat, fileTagTVShowFormat, taggedDirTV}
+        Try
+            fileTagMovie = True : fileTagMovieFormat = "%1 (%2)"
+            fileTagTVShow = True : fileTagTVShowFormat = "%3 S%4E%5 %6" : twoDigits = True
+            saveTaggedInDirTV = True : taggedDirTV = "/srv/TV/"
+            Assert.Equal("/films/Heat (1995).mkv", GetDestFN(Heat(New MP4Data With {.Filename = "/films/heat.mkv", .Kind = "Movie"})))
+            Dim ep As New MP4Data With {.Filename = "/in/lost.mp4", .Kind = "TV Show", .TVShow = "Lost", .TVSeason = 1, .TVEpisode = 5, .TVEpisodeID = "White Rabbit"}
+            Assert.Equal("/srv/TV/Lost S01E05 White Rabbit.mp4", GetDestFN(ep))
+        Finally
+            fileTagMovie = saved(0) : fileTagTVShow = saved(1) : saveTaggedInDirTV = saved(2) : twoDigits = saved(3)
+            fileTagMovieFormat = formats(0) : fileTagTVShowFormat = formats(1) : taggedDirTV = formats(2)
+        End Try
+    End Sub
+
+    ' A preset saved as the Presets dialog saves it reads back with its values and check marks.
+    <Fact>
+    Public Sub PresetReadsBackWhatPresetsSaved()
+        MainWindow()
+        Dim pst As New MP4Data With {.Title = "Nature", .Genre = "Documentary", .GenreToggle = True, .Director = "David Attenborough", .Rating = "PG"}
+        Dim name = "WriteReadTests" & Guid.NewGuid().ToString("N")
+        Using bw As New BinaryWriter(New FileStream(DBPath & name & ".pst", FileMode.Create))
+            pst.Write(bw, True)
+        End Using
+        Dim back = ReadPST(name)
+        File.Delete(DBPath & name & ".pst")
+        Assert.Equal({"Nature", "Documentary", "David Attenborough", "PG"}, {back.Title, back.Genre, back.Director, back.Rating})
+        Assert.True(back.GenreToggle)
+        Assert.False(back.DirectorToggle)
+        Assert.Null(ReadPST(name))
+    End Sub
+
+    ' Each chapter importer reads its format: chapters last until the next one starts, the last
+    ' one until the end (the file's length, or the length the file gives).
+    <Fact>
+    Public Sub ChapterFilesAreRead()
+        Dim mpd = DirectCast(Queue(MainWindow(), MakeMedia("mkv")).Tag, MP4Data)
+        Dim dir = Path.GetDirectoryName(mpd.Filename) & "/"
+        File.WriteAllLines(Path.ChangeExtension(mpd.Filename, ".ogg.txt"), {"CHAPTER01=00:00:00.000", "CHAPTER01NAME=Start", "CHAPTER02=00:00:00.400", "CHAPTER02NAME=End"})
+        File.WriteAllText(dir & "mkv.xml", "<Chapters><EditionEntry><ChapterAtom><ChapterTimeStart>00:00:00.000000000</ChapterTimeStart>" &
+            "<ChapterDisplay><ChapterString>Start</ChapterString></ChapterDisplay></ChapterAtom><ChapterAtom><ChapterTimeStart>00:00:00.400000000</ChapterTimeStart>" &
+            "<ChapterTimeEnd>00:00:02.000000000</ChapterTimeEnd><ChapterDisplay><ChapterString>End</ChapterString></ChapterDisplay></ChapterAtom></EditionEntry></Chapters>")
+        File.WriteAllText(dir & "grabber.xml", "<chapterInfo><source><duration>00:00:03.000</duration></source><chapters>" &
+            "<chapter time=""00:00:00.000"" name=""Start"" /><chapter time=""00:00:00.400"" name=""End"" /></chapters></chapterInfo>")
+        File.WriteAllLines(dir & "metax.txt", {"1. Start [00:00:00.4000000]", "2. End [00:00:00.6000000]"})
+
+        Assert.True(mpd.duration > TimeSpan.FromSeconds(0.9))
+        For Each t In {Tuple.Create(OnUI(Function() GetOGGChapterInfo(mpd)), mpd.duration), Tuple.Create(GetXMLChapterInfo(mpd, dir & "mkv.xml"), TimeSpan.FromSeconds(2)),
+                       Tuple.Create(GetXMLChapterGrabber(mpd, dir & "grabber.xml"), TimeSpan.FromSeconds(3)), Tuple.Create(GetMetaXChapterInfo(mpd, dir & "metax.txt"), TimeSpan.FromSeconds(1))}
+            Assert.Equal({"1 Start", "2 End"}, t.Item1.Select(Function(c) c.number & " " & c.title))
+            Assert.Equal({TimeSpan.FromSeconds(0.4), t.Item2 - TimeSpan.FromSeconds(0.4)}, t.Item1.Select(Function(c) c.duration))
+        Next
+    End Sub
+End Class
