@@ -59,11 +59,11 @@ Partial Public Class MainForm
 
         ElseIf e.ColumnIndex = 3 Then
 
-            ' The first chapter must start at zero. Any other value is reset.
+            ' The first chapter must start at zero. Any other value is reset; zero needs nothing more.
             If row = 0 AndAlso ToDuration(dgvChapters.Rows.Item(row).Cells(3).Value.ToString()) <> New TimeSpan(0) Then
                 LogError(My.Resources.LA_Strings.LA_String614)
                 dgvChapters.Rows.Item(row).Cells(3).Value = (New TimeSpan(0)).ToString()
-            Else
+            ElseIf row > 0 Then
                 myDur = ToDuration(dgvChapters.Rows.Item(row).Cells(3).Value.ToString())
 
                 If myDur.TotalSeconds >= 0 Then
