@@ -24,14 +24,14 @@ namespace CSharpTests
 
         static byte[] Seek(uint id, int pos) => E(0x4DBB, E(0x53AB, Id(id)), E(0x53AC, B(pos >> 8, pos)));
 
-        // A small MKV: SeekHead, Void, Info (Title; with full: Duration 1000 ms and a SegmentUID), Tracks, Tags (ARTIST), Cluster.
+        // A small MKV: SeekHead, Void, Info (Title; with full: Duration 1000 ms and a SegmentUID), Tracks, Tags (ARTIST, IMDB), Cluster.
         static string Mkv(bool full = true)
         {
             var info = E(0x1549A966, E(0x2AD7B1, B(0x0F, 0x42, 0x40)), E(0x7BA9, S("Old Title Info")),
                 full ? E(0x4489, B(0x44, 0x7A, 0, 0)).Concat(E(0x73A4, new byte[16].Select((_, i) => (byte)(i + 1)).ToArray())).ToArray() : new byte[0],
                 E(0x4D80, S("hand")), E(0x5741, S("hand")));
             var tracks = E(0x1654AE6B, E(0xAE, E(0xD7, B(1)), E(0x73C5, B(1)), E(0x83, B(1)), E(0x86, S("V_UNCOMPRESSED"))));
-            var tags = E(0x1254C367, E(0x7373, E(0x63C0, E(0x68CA, B(50))), E(0x67C8, E(0x45A3, S("ARTIST")), E(0x4487, S("Old Artist")))));
+            var tags = E(0x1254C367, E(0x7373, E(0x63C0, E(0x68CA, B(50))), E(0x67C8, E(0x45A3, S("ARTIST")), E(0x4487, S("Old Artist"))), E(0x67C8, E(0x45A3, S("IMDB")), E(0x4487, S("tt0001")))));
             var start = E(0x114D9B74, Seek(0x1549A966, 0), Seek(0x1654AE6B, 0), Seek(0x1254C367, 0)).Length + 200;
             var file = Path.GetTempFileName();
             File.WriteAllBytes(file, E(0x1A45DFA3, E(0x4282, S("matroska"))).Concat(E(0x18538067,
@@ -67,7 +67,7 @@ namespace CSharpTests
 
         static void Valid(string file) => Valid(File.ReadAllBytes(file), 0, new FileInfo(file).Length);
 
-        // Read; write title, chapters and cover; read back (the artist read at first stays).
+        // Read; write title, chapters and cover; read back (the artist and IMDB read at first stay).
         [Fact]
         public void ReadWriteChaptersAndCover()
         {
@@ -80,7 +80,7 @@ namespace CSharpTests
             MKVLib.WriteMKV(file, new MKVLib.MKVTags { name = "New", nameToggle = true, chapters = chapters, chaptersToggle = true, coverArt = cover, coverArtToggle = true });
             Valid(file);
             tags = MKVLib.ReadMKVTags(file);
-            Assert.Equal(new[] { "New", "Old Artist" }, new[] { tags.name, tags.artist });
+            Assert.Equal(new[] { "New", "Old Artist", "tt0001" }, new[] { tags.name, tags.artist, tags.IMDB });
             Assert.Equal(new[] { "One 0-400", "Two 400-1000" }, tags.chapters.Select(c => $"{c.title} {c.startTime}-{c.endTime}"));
             Assert.Equal(cover.data, tags.coverArt.data);
             File.Delete(file);

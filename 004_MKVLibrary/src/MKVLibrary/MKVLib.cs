@@ -2818,6 +2818,12 @@ namespace MKVLibrary
                 tag1.keywords = tag2.keywords;
                 tag1.keywordsToggle = true;
             }
+
+            if (tag1.IMDBToggle == false && tag2.IMDB != null)
+            {
+                tag1.IMDB = tag2.IMDB;
+                tag1.IMDBToggle = true;
+            }
         }
 
 
