@@ -694,11 +694,6 @@ namespace WMVLibrary
 
         private static void WriteChapters(chapData[] chapters)
         {
-            if (chapters == null)
-            {
-                return;
-            }
-
             ushort markerCount;
 
             header.GetMarkerCount(out markerCount);
@@ -718,7 +713,8 @@ namespace WMVLibrary
                 }
             }
 
-            for (markerCount = 0; markerCount < chapters.Length; markerCount++)
+            // No chapters (the program's strip) leaves no markers.
+            for (markerCount = 0; chapters != null && markerCount < chapters.Length; markerCount++)
             {
                 header.AddMarker(chapters[markerCount].title, (UInt64)chapters[markerCount].duration.Ticks);
             }

@@ -35,7 +35,7 @@ namespace CSharpTests
             File.Delete(file);
         }
 
-        // Written tags read back (ffprobe reads the file and its markers too); a second write changes what it names and keeps the rest.
+        // Written tags read back (ffprobe reads the file and its markers too); a second write changes what it names and keeps the rest; no chapters clear the markers.
         [Fact]
         public void WrittenTagsReadBack()
         {
@@ -62,6 +62,9 @@ namespace CSharpTests
             Assert.Equal(new[] { "New Title", null }, new[] { tags.title, tags.genre });
             Assert.Equal(jpeg, tags.coverArt.data);
             Assert.Equal("Only", tags.chapters.Single().title);
+
+            mainClass.WriteWMVTags(file, new mainClass.WMVTags { chaptersToggle = true });
+            Assert.Empty(mainClass.ReadWMVTags(file).chapters ?? new mainClass.chapData[0]);
             File.Delete(file);
         }
 
