@@ -17,6 +17,7 @@ for dll in tests/*/bin/Release/net48/*Tests.dll; do
     else
         HOME=$home xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$dll" -noshadow | tee -a "$log" || status=1
     fi
+    [ "$home" = "$HOME" ] || rm -rf "$home"
 done
 # One closing line for all test projects: "N passed, N failed".
 sed -n 's/.*Total: \([0-9]*\), Errors: \([0-9]*\), Failed: \([0-9]*\), Skipped: \([0-9]*\).*/\1 \2 \3 \4/p' "$log" |

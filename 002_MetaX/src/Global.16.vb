@@ -166,7 +166,7 @@ writeok:
             ElseIf Path.GetExtension(threadMPD.Filename) = ".wmv" Then
                 writeThread = New Threading.Thread(Sub() WMVWrite())
             Else
-                writeThread = New Threading.Thread(AddressOf WriteMP4File)
+                writeThread = New Threading.Thread(Sub() MP4V2Write())
             End If
             writeThread.SetApartmentState(Threading.ApartmentState.STA)
             writeThread.Start()

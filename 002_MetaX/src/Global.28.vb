@@ -79,8 +79,8 @@ Partial Module [Global]
     End Sub
 
     ''' <summary>
-    ''' Asks on the form's thread. With noConfirms set, as during auto tagging, nothing is shown and
-    ''' the question counts as answered Yes (or OK).
+    ''' Asks on the form's thread. With the NoConfirms preference set nothing is shown and the
+    ''' question counts as answered Yes (or OK).
     ''' </summary>
     Friend Function MyMsgBox(ByVal s As String, ByVal ms As MsgBoxStyle, ByVal t As String) As DialogResult
         If noConfirms Then
@@ -408,15 +408,13 @@ Partial Module [Global]
     End Sub
 
     ''' <summary>
-    ''' Drops the entry's cover and cover addresses and the cached covers of its series.
+    ''' Drops the entry's cover and cover addresses.
     ''' </summary>
     Friend Sub PurgeCovers(ByVal mpd As MP4Data)
         mpd.Cover = Nothing
         mpd.CoverArtURL = ""
         mpd.iTunesCoverArt = Nothing
         mpd.iTunesCoverArtURL = ""
-        If TVDBCachedPosters IsNot Nothing Then TVDBCachedPosters.Remove(mpd.CNID)
-        If TMDBSeriesCovers IsNot Nothing Then TMDBSeriesCovers.Remove(CStr(mpd.CNID))
     End Sub
 #End Region
 

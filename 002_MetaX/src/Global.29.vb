@@ -8,13 +8,6 @@ Partial Module [Global]
 #Region "Writers"
 
     ''' <summary>
-    ''' Runs the MP4 writer on threadMPD; WriteMPD starts it on its own thread.
-    ''' </summary>
-    Friend Sub WriteMP4File()
-        MP4V2Write(False)
-    End Sub
-
-    ''' <summary>
     ''' Writes tags from the shared threadMPD to its MKV file, in the pattern of AVIWrite and
     ''' WMVWrite. The outcome is reported through threadStatus, and killSwitch is set on failure.
     ''' </summary>
@@ -252,17 +245,16 @@ Partial Module [Global]
     ''' <summary>
     ''' The index line of a library record: the lower-cased title, with season and episode for a
     ''' TV show or the date for a movie, then the record's offset in the library file, all
-    ''' separated by ChrW(12).
+    ''' separated by vbFormFeed.
     ''' </summary>
     Friend Function CreateIDXKey(ByVal mpd As MP4Data) As String
-        Dim sep As String = ChrW(12)
         Dim key As String = mpd.Title.Trim
         If mpd.Kind = "TV Show" Then
-            key &= sep & mpd.TVSeason & sep & mpd.TVEpisode
+            key &= vbFormFeed & mpd.TVSeason & vbFormFeed & mpd.TVEpisode
         ElseIf mpd.Kind = "Movie" Then
-            key &= sep & mpd.MovieDate
+            key &= vbFormFeed & mpd.MovieDate
         End If
-        Return key.ToLower & sep & mpd.offset
+        Return key.ToLower & vbFormFeed & mpd.offset
     End Function
 
     ''' <summary>
@@ -320,7 +312,7 @@ Partial Module [Global]
     Friend Function GetMovieLibraryDB() As Boolean
         flagLabels = New String(3) {}
         For i As Integer = 0 To 3
-            If tagText IsNot Nothing AndAlso tagText(i) <> "" Then flagLabels(i) = tagText(i)
+            If tagText(i) <> "" Then flagLabels(i) = tagText(i)
         Next
         If MLbw IsNot Nothing Then Return True
         Dim fn As String = If(MMDirectory <> "", MMDirectory, DBPath) & "MovieLibrary"

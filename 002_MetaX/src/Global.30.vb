@@ -26,7 +26,6 @@ Partial Module [Global]
         TMDBApiKey_amp = "&api_key=" & My.Settings.TMDBApiKey
         TVMazeRootURL = My.Settings.TVMazeRoot
         iTunesURL = My.Settings.iTunesURL
-        iTunesArtURL = My.Settings.iTunesArtURL
         ChapterDBURLRoot = My.Settings.ChapterDBURLRoot
     End Sub
 #End Region
@@ -311,16 +310,11 @@ Partial Module [Global]
             If picker.ShowDialog() <> DialogResult.OK OrElse picker.lbURLs.SelectedIndex < 0 Then Return Nothing
             best = picker.lbURLs.SelectedIndex
         End If
-        Dim starts As ArrayList = items(best).Chapters
-        Dim total As TimeSpan = If(duration > TimeSpan.Zero, duration, items(best).Duration)
-        Dim result(starts.Count - 1) As chapterData
-        For i As Integer = 0 To starts.Count - 1
-            result(i) = CType(starts(i), chapterData)
-            result(i).number = i + 1
-            Dim nextStart As TimeSpan = If(i < starts.Count - 1, CType(starts(i + 1), chapterData).duration, total)
-            result(i).duration = If(nextStart > result(i).duration, nextStart - result(i).duration, TimeSpan.Zero)
+        Dim titles As New List(Of String), starts As New List(Of TimeSpan)
+        For Each c As chapterData In items(best).Chapters
+            titles.Add(c.title) : starts.Add(c.duration)
         Next
-        Return result
+        Return StartsToChapters(titles, starts, If(duration > TimeSpan.Zero, duration, items(best).Duration))
     End Function
 #End Region
 
@@ -343,13 +337,12 @@ Partial Module [Global]
     ''' trial that has not used up maxUseCount.
     ''' </summary>
     Friend Function extraCheck() As Boolean
-        Return gauntlet AndAlso (registeredUser OrElse useCount < maxUseCount)
+        Return registeredUser OrElse useCount < maxUseCount
     End Function
 
     Friend Function AttachToITunes() As Boolean
         Try
             iTunesApp = New iTunesLib.iTunesApp
-            iTunesSrc = iTunesApp.LibrarySource
             lpc = iTunesApp.LibraryPlaylist
             Return True
         Catch ex As Exception

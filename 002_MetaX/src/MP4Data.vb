@@ -499,8 +499,8 @@ Class MP4Data
             Case FieldNumber.Advisory : Advisory = br.ReadByte
             Case FieldNumber.Podcast : Podcast = br.ReadByte
             Case FieldNumber.Copyright : Copyright = br.ReadString
-            Case FieldNumber.Tracks : Tracks = ReadTrackDisk(br)
-            Case FieldNumber.Disks : Disks = ReadTrackDisk(br)
+            Case FieldNumber.Tracks : Tracks.index = br.ReadInt16 : Tracks.total = br.ReadInt16
+            Case FieldNumber.Disks : Disks.index = br.ReadInt16 : Disks.total = br.ReadInt16
             Case FieldNumber.Grouping : Grouping = br.ReadString
             Case FieldNumber.EncodingTool : EncodingTool = br.ReadString
             Case FieldNumber.EncodedBy : EncodedBy = br.ReadString
@@ -552,26 +552,6 @@ Class MP4Data
         End Select
         Return True
     End Function
-
-    ''' <summary>
-    ''' Reads index and total at the width of trackDisk's own fields, the width FieldWrite used.
-    ''' </summary>
-    Private Shared Function ReadTrackDisk(br As BinaryReader) As trackDisk
-        Dim td As trackDisk
-        td.index = ReadAtWidthOf(br, td.index)
-        td.total = ReadAtWidthOf(br, td.total)
-        Return td
-    End Function
-
-    Private Shared Function ReadAtWidthOf(br As BinaryReader, v As Object) As Object
-        Select Case Type.GetTypeCode(v.GetType)
-            Case TypeCode.Int16 : Return br.ReadInt16
-            Case TypeCode.UInt16 : Return br.ReadUInt16
-            Case TypeCode.Byte : Return br.ReadByte
-            Case Else : Return br.ReadInt32
-        End Select
-    End Function
-
 
     ''' <summary>
     ''' Writes one record as field-number/value pairs ending with endCode. Only toggled fields are

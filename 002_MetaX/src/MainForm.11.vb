@@ -39,7 +39,6 @@ Partial Public Class MainForm
             lvi.ImageIndex = 0
             Return False
         End If
-        lvi.Tag = mpd
         lvi.Text = GetBaseName(mpd.Filename)
         lvi.ImageIndex = 2
         Return True

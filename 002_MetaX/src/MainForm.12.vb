@@ -1,6 +1,5 @@
 Option Compare Text
 
-Imports System.IO
 Imports System.Linq
 
 Partial Public Class MainForm

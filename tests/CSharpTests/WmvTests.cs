@@ -18,28 +18,21 @@ namespace CSharpTests
         }
 
         // A one-second WMV made by ffmpeg, with the tags of the given ffmpeg options.
-        static string Wmv(string options = "")
+        static string Wmv(string options)
         {
             var file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".wmv");
             Run("ffmpeg", "-v error -f lavfi -i color=c=black:s=64x64:d=1 " + options + " -c:v wmv2 " + file);
             return file;
         }
 
+        // Another writer's tags read; written tags read back (ffprobe reads the file and its markers too); a second write changes what it names and keeps the rest; no chapters clear the markers.
         [Fact]
-        public void ReadsTagsOfAnotherWriter()
+        public void ReadWriteAndReadBack()
         {
             var file = Wmv("-metadata title=\"Read Me\" -metadata genre=Drama");
             var tags = mainClass.ReadWMVTags(file);
             Assert.Equal(new[] { "Read Me", "Drama" }, new[] { tags.title, tags.genre });
             Assert.Equal(TimeSpan.FromSeconds(1), tags.duration);
-            File.Delete(file);
-        }
-
-        // Written tags read back (ffprobe reads the file and its markers too); a second write changes what it names and keeps the rest; no chapters clear the markers.
-        [Fact]
-        public void WrittenTagsReadBack()
-        {
-            var file = Wmv("-metadata genre=Drama");
             var jpeg = new byte[] { 0xFF, 0xD8, 1, 2, 3, 0xFF, 0xD9 };
             mainClass.WriteWMVTags(file, new mainClass.WMVTags
             {
@@ -48,7 +41,7 @@ namespace CSharpTests
                 chapters = new[] { new mainClass.chapData { title = "Start" }, new mainClass.chapData { title = "End", duration = TimeSpan.FromSeconds(0.5) } },
                 chaptersToggle = true
             });
-            var tags = mainClass.ReadWMVTags(file);
+            tags = mainClass.ReadWMVTags(file);
             Assert.Equal(new[] { "New Title", "Drama", "image/jpeg" }, new[] { tags.title, tags.genre, tags.coverArt.mimeType });
             Assert.Equal(75, tags.starRating);
             Assert.Equal(jpeg, tags.coverArt.data);

@@ -39,7 +39,7 @@ Public Class HandlerTests
     Public Sub FieldBoxDecidesWhetherTheFieldIsWritten()
         Dim f = MainWindow()
         OnUI(Sub() f.lvQueue.Items.Clear())
-        Dim lvi = OpenInQueue("Movie", MakeMedia("mp4", "boxes"))
+        Dim lvi = OpenInQueue(MakeMedia("mp4", "boxes"))
         Dim count = useCount
         Try
             useCount = 0
@@ -65,7 +65,7 @@ Public Class HandlerTests
     <Fact>
     Public Sub ChosenResultFillsTheEntryAndFields()
         Dim f = MainWindow()
-        Dim lvi = OpenInQueue("Movie", MakeMedia("mp4", "Harbor Lights"))
+        Dim lvi = OpenInQueue(MakeMedia("mp4", "Harbor Lights"))
         Search(4, 0, "Harbor Lights")
         OnUI(Sub()
                  f.lvResults.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "Harbor Lights (2015)").Selected = True

@@ -51,18 +51,6 @@ Public Class ServicesFixture
 End Class
 
 Friend Module OnlineSupport
-    ''' <summary>Opens the files into the queue as the Open command does, of the given kind, and selects only the last.</summary>
-    Friend Function OpenInQueue(kind As String, ParamArray files() As String) As ListViewItem
-        Dim f = MainWindow()
-        Return OnUI(Function()
-                        f.OpenMovieFiles(files, kind)
-                        Dim lvi = f.lvQueue.Items.Cast(Of ListViewItem).Last(Function(i) CType(i.Tag, MP4Data).Filename = files.Last())
-                        f.lvQueue.SelectedItems.Clear()
-                        lvi.Selected = True
-                        Return lvi
-                    End Function)
-    End Function
-
     ''' <summary>
     ''' The program's search (Search button) with only source src on (3 TVDB, 4 TMDB, 5 iTunes,
     ''' 6 TVMaze) for title, the selected entry of kind cmbKind index kind; returns what src listed.
@@ -92,7 +80,7 @@ Public Class OnlineTests
     <InlineData(5, 0, "Harbor Lights", "Harbor Lights (1987)|Harbor Lights (2015)")>
     <InlineData(6, 3, "Copper Street", "Copper Street (2018)")>
     Public Sub SearchListsCatalogMatchesAndNothingForUnknownTitle(src As Integer, kind As Integer, title As String, expected As String)
-        OpenInQueue("Movie", MakeMedia("mp4", title))
+        OpenInQueue(MakeMedia("mp4", title))
         Assert.Equal(expected.Split("|"c), Search(src, kind, title))
         Assert.Empty(Search(src, kind, "Qwzx Unheard Of"))
     End Sub

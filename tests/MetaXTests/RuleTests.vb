@@ -7,10 +7,7 @@ Public Class RuleTests
         Dim f = MainWindow()
         Dim file = MakeMedia("mp4")
         Dim canceled As Boolean
-        Dim lvi = OnUI(Function()
-                           f.OpenMovieFiles({file}, "Movie")
-                           Return f.lvQueue.Items(f.lvQueue.Items.Count - 1)
-                       End Function)
+        Dim lvi = OpenInQueue(file)
         Dim mpd = DirectCast(lvi.Tag, MP4Data)
         Assert.Equal("Try Again", userName)
         useCount = maxUseCount - 1 ' nine of the ten writes used

@@ -51,6 +51,18 @@ Friend Module Support
         Return main
     End Function
 
+    ''' <summary>Opens the file into the queue as a movie, as the Open command does, and selects only it.</summary>
+    Friend Function OpenInQueue(file As String) As ListViewItem
+        Dim f = MainWindow()
+        Return OnUI(Function()
+                        f.OpenMovieFiles({file}, "Movie")
+                        Dim lvi = f.lvQueue.Items.Cast(Of ListViewItem).Last(Function(i) CType(i.Tag, MP4Data).Filename = file)
+                        f.lvQueue.SelectedItems.Clear()
+                        lvi.Selected = True
+                        Return lvi
+                    End Function)
+    End Function
+
     Private Sub StartUI()
         Dim ready As New ManualResetEvent(False)
         Dim t As New Thread(Sub()

@@ -1,12 +1,5 @@
 ''' <summary>Writing queue entries and reading back what the program wrote (issues 8 and 13).</summary>
 Public Class WriteReadTests
-    Private Shared Function Queue(f As MainForm, file As String) As ListViewItem
-        Return OnUI(Function()
-                        f.OpenMovieFiles({file}, "Movie")
-                        Return f.lvQueue.Items(f.lvQueue.Items.Count - 1)
-                    End Function)
-    End Function
-
     Private Shared Function ReadBack(file As String) As MP4Data
         Dim canceled As Boolean
         Select Case Path.GetExtension(file)
@@ -38,7 +31,7 @@ Public Class WriteReadTests
     <InlineData("wmv")>
     Public Sub QueueEntryOfEachFormatIsWrittenAndReadBack(ext As String)
         Dim f = MainWindow()
-        Dim lvi = Queue(f, MakeMedia(ext))
+        Dim lvi = OpenInQueue(MakeMedia(ext))
         Dim mpd = Heat(DirectCast(lvi.Tag, MP4Data))
         mpd.Chapters = {New chapterData With {.number = 1, .title = "Start", .duration = TimeSpan.FromMilliseconds(400)},
                         New chapterData With {.number = 2, .title = "End", .duration = TimeSpan.FromMilliseconds(600)}}
@@ -61,7 +54,7 @@ Public Class WriteReadTests
     ' A file with no title tag is queued under the name of the file.
     <Fact>
     Public Sub UntaggedFileIsQueuedUnderItsName()
-        Dim lvi = Queue(MainWindow(), MakeMedia("mkv", "Blade Runner"))
+        Dim lvi = OpenInQueue(MakeMedia("mkv", "Blade Runner"))
         Assert.Equal("Blade Runner", DirectCast(lvi.Tag, MP4Data).Title)
     End Sub
 
@@ -70,7 +63,7 @@ Public Class WriteReadTests
     <Fact>
     Public Sub SidecarsWrittenWithTheEntryAreReadBack()
         Dim f = MainWindow()
-        Dim lvi = Queue(f, MakeMedia("mp4"))
+        Dim lvi = OpenInQueue(MakeMedia("mp4"))
         Dim mpd = Heat(DirectCast(lvi.Tag, MP4Data))
         Dim saved = {fileTagMovie, writeNFOFile, writeWDTVXMLFile}, format = fileTagMovieFormat
         Try
@@ -97,23 +90,21 @@ Public Class WriteReadTests
         Assert.Equal("Movie", nfo.Kind)
     End Sub
 
-    ' A movie is renamed by the movie format in its own folder; a TV episode by the episode format
-    ' into the folder for tagged TV shows.
+    ' A TV episode is renamed by the episode format into the folder for tagged TV shows (a movie,
+    ' renamed in its own folder, is in SidecarsWrittenWithTheEntryAreReadBack).
     <Fact>
-    Public Sub GetDestFNRenamesMoviesAndEpisodes()
+    Public Sub GetDestFNMovesEpisodesIntoTheTVFolder()
         MainWindow()
-        Dim saved = {fileTagMovie, fileTagTVShow, saveTaggedInDirTV, twoDigits}
-        Dim formats = {fileTagMovieFormat, fileTagTVShowFormat, taggedDirTV}
+        Dim saved = {fileTagTVShow, saveTaggedInDirTV, twoDigits}
+        Dim formats = {fileTagTVShowFormat, taggedDirTV}
         Try
-            fileTagMovie = True : fileTagMovieFormat = "%1 (%2)"
             fileTagTVShow = True : fileTagTVShowFormat = "%3 S%4E%5 %6" : twoDigits = True
             saveTaggedInDirTV = True : taggedDirTV = "/srv/TV/"
-            Assert.Equal("/films/Heat (1995).mkv", GetDestFN(Heat(New MP4Data With {.Filename = "/films/heat.mkv", .Kind = "Movie"})))
             Dim ep As New MP4Data With {.Filename = "/in/lost.mp4", .Kind = "TV Show", .TVShow = "Lost", .TVSeason = 1, .TVEpisode = 5, .TVEpisodeID = "White Rabbit"}
             Assert.Equal("/srv/TV/Lost S01E05 White Rabbit.mp4", GetDestFN(ep))
         Finally
-            fileTagMovie = saved(0) : fileTagTVShow = saved(1) : saveTaggedInDirTV = saved(2) : twoDigits = saved(3)
-            fileTagMovieFormat = formats(0) : fileTagTVShowFormat = formats(1) : taggedDirTV = formats(2)
+            fileTagTVShow = saved(0) : saveTaggedInDirTV = saved(1) : twoDigits = saved(2)
+            fileTagTVShowFormat = formats(0) : taggedDirTV = formats(1)
         End Try
     End Sub
 
@@ -138,7 +129,7 @@ Public Class WriteReadTests
     ' one until the end (the file's length, or the length the file gives).
     <Fact>
     Public Sub ChapterFilesAreRead()
-        Dim mpd = DirectCast(Queue(MainWindow(), MakeMedia("mkv")).Tag, MP4Data)
+        Dim mpd = DirectCast(OpenInQueue(MakeMedia("mkv")).Tag, MP4Data)
         Dim dir = Path.GetDirectoryName(mpd.Filename) & "/"
         File.WriteAllLines(Path.ChangeExtension(mpd.Filename, ".ogg.txt"), {"CHAPTER01=00:00:00.000", "CHAPTER01NAME=Start", "CHAPTER02=00:00:00.400", "CHAPTER02NAME=End"})
         File.WriteAllText(dir & "mkv.xml", "<Chapters><EditionEntry><ChapterAtom><ChapterTimeStart>00:00:00.000000000</ChapterTimeStart>" &

@@ -126,15 +126,6 @@ Namespace My
                 Return CType(Me("iTunesURL"), String)
             End Get
         End Property
-
-        <Global.System.Configuration.ApplicationScopedSettingAttribute(),
-         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),
-         Global.System.Configuration.DefaultSettingValueAttribute("https://itunes.apple.com/lookup?id=")>
-        Public ReadOnly Property iTunesArtURL() As String
-            Get
-                Return CType(Me("iTunesArtURL"), String)
-            End Get
-        End Property
     End Class
 End Namespace
 
