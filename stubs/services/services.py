@@ -14,7 +14,7 @@ CAT = json.load(open(sys.argv[2] if len(sys.argv) > 2 else os.path.join(HERE, "c
 BLANK = open(os.path.join(HERE, "blank.jpg"), "rb").read()
 L3 = {"en": "eng", "de": "deu", "fr": "fra", "es": "spa", "it": "ita", "nl": "nld", "sv": "swe", "ja": "jpn"}
 C3 = {"us": "usa", "gb": "gbr", "de": "deu", "fr": "fra", "ca": "can", "au": "aus"}
-TVDB_PAGE, TMDB_PAGE = 4, 20
+TVDB_PAGE = 4
 TOKENS = set()
 MOVIES = {m["id"]: m for m in CAT["movies"]}
 SERIES = {s["id"]: s for s in CAT["series"]}
@@ -110,14 +110,14 @@ class Handler(BaseHTTPRequestHandler):
                 date = x.get("date") or x["premiered"]
                 if not found(q.get("query"), *names(x)) or q.get("year") not in (None, "", date[:4]):
                     continue
-                r = {"objectID": "%s-%d" % (kind, x["id"]), "name": title(x), "first_air_time": date, "year": date[:4], "image_url": self.img("%s-%d" % (kind, x["id"])),
+                r = {"name": title(x), "first_air_time": date, "year": date[:4], "image_url": self.img("%s-%d" % (kind, x["id"])),
                      "overviews": {L3.get(l, l): tr(x, l, "overview") for l in langs(x)}, "translations": {L3.get(l, l): n for l, n in zip(langs(x), names(x))}}
                 if kind == "movie":
                     r.update(genres=x["genres"], director=x["director"], studios=[x["studio"]], overview=tr(x, lang, "overview"),
                              remote_ids=[{"id": x["imdb"], "sourceName": "IMDB"}])
                 r["tvdb_id"] = str(x["id"])
                 out.append(r)
-            return ok(out, links={"prev": None, "self": None, "next": None, "total_items": len(out), "page_size": 50})
+            return ok(out)
         if a[0] == "movies" and int(a[1]) in MOVIES:
             m = MOVIES[int(a[1])]
             people = [{"peopleType": "Actor", "personName": n, "name": c} for n, c in m["cast"]] + [{"peopleType": "Director", "personName": m["director"]}] + \
@@ -129,13 +129,12 @@ class Handler(BaseHTTPRequestHandler):
             s, sid = SERIES[int(a[1])], int(a[1])
             head = {"id": sid, "name": tr(s, lang, "name"), "image": self.img("series-%d" % sid), "firstAired": s["premiered"], "overview": tr(s, lang, "overview")}
             if a[2] == "episodes":
-                eps = [{"id": e["id"], "seriesId": sid, "name": tr(e, lang, "name"), "aired": e["aired"], "seasonNumber": k[0], "number": k[1],
+                eps = [{"id": e["id"], "name": tr(e, lang, "name"), "aired": e["aired"], "seasonNumber": k[0], "number": k[1],
                         "image": self.img("episode-%d" % e["id"]), "overview": tr(e, lang, "overview")} for k, e in episodes(s, a[3] == "dvd")]
                 page = int(q.get("page") or 0)
                 link = lambda n: "http://%s/v4/series/%d/episodes/%s?page=%d" % (self.headers.get("Host"), sid, a[3], n)
                 more = (page + 1) * TVDB_PAGE < len(eps)
-                return ok({"series": head, "episodes": eps[page * TVDB_PAGE:(page + 1) * TVDB_PAGE]},
-                          links={"prev": link(page - 1) if page else None, "self": link(page), "next": link(page + 1) if more else None, "total_items": len(eps), "page_size": TVDB_PAGE})
+                return ok({"series": head, "episodes": eps[page * TVDB_PAGE:(page + 1) * TVDB_PAGE]}, links={"next": link(page + 1) if more else None})
             seasons = sorted({e["season"] for e in s["episodes"]})
             people = [{"name": c, "peopleType": "Actor", "personName": n} for n, c in s["cast"]] + \
                      [{"name": "", "peopleType": "Executive Producer", "personName": n} for n in s["producers"]] + [{"name": "", "peopleType": "Creator", "personName": n} for n in s["creators"]]
@@ -162,17 +161,16 @@ class Handler(BaseHTTPRequestHandler):
         lang = (q.get("language") or "en")[:2]
         if a[0] == "configuration":
             base = "http://%s/t/p/" % self.headers.get("Host")
-            return {"images": {"base_url": base, "secure_base_url": base, "poster_sizes": ["w500", "original"]}}
+            return {"images": {"base_url": base}}
         if a[0] == "search":
             movie, year = a[1] == "movie", q.get("year") if a[1] == "movie" else q.get("first_air_date_year")
             hits = [x for x in (CAT["movies"] if movie else CAT["series"]) if found(q.get("query"), *names(x)) and year in (None, "", (x.get("date") or x.get("premiered"))[:4])]
-            page = int(q.get("page") or 1)
-            res = [{"adult": False, "genre_ids": [GENRES[g] for g in x["genres"]], "id": x["id"], "overview": tr(x, lang, "overview"),
+            res = [{"genre_ids": [GENRES[g] for g in x["genres"]], "id": x["id"], "overview": tr(x, lang, "overview"),
                     "poster_path": "/%s-%d.jpg" % ("movie" if movie else "tv", x["id"]), "vote_average": x["vote"],
-                    **({"title": tr(x, lang, "title"), "original_title": x["title"], "release_date": x["date"]} if movie else
-                       {"name": tr(x, lang, "name"), "original_name": x["name"], "first_air_date": x["premiered"], "origin_country": ["US"]})}
-                   for x in hits[(page - 1) * TMDB_PAGE:page * TMDB_PAGE]]
-            return {"page": page, "results": res, "total_pages": (len(hits) + TMDB_PAGE - 1) // TMDB_PAGE, "total_results": len(hits)}
+                    **({"title": tr(x, lang, "title"), "release_date": x["date"]} if movie else
+                       {"name": tr(x, lang, "name"), "first_air_date": x["premiered"], "origin_country": ["US"]})}
+                   for x in hits]
+            return {"results": res}
         if a[0] == "tv" and a[1] == "episode_group":
             s = SERIES.get(int(a[2][3:])) if a[2][3:].isdigit() else None
             if not s:
@@ -196,11 +194,11 @@ class Handler(BaseHTTPRequestHandler):
             return {"id": x["id"], "imdb_id": x["imdb"], "tvdb_id": x["id"]}
         if rest == ["episode_groups"]:
             dvd = any(e.get("dvd") for e in x["episodes"])
-            return {"results": [{"id": "dvd%d" % x["id"], "name": "DVD", "type": 3, "episode_count": len(x["episodes"]), "group_count": len({e["season"] for e in x["episodes"]})}] if dvd else [], "id": x["id"]}
+            return {"results": [{"id": "dvd%d" % x["id"], "name": "DVD", "type": 3}] if dvd else [], "id": x["id"]}
         if not rest:
             return {"id": x["id"], "name": tr(x, lang, "name"), "overview": tr(x, lang, "overview"), "first_air_date": x["premiered"], "vote_average": x["vote"],
                     "created_by": [{"id": i, "name": n} for i, n in enumerate(x["creators"])], "genres": [{"id": GENRES[g], "name": g} for g in x["genres"]],
-                    "networks": [{"id": 1, "name": x["network"]}], "poster_path": "/tv-%d.jpg" % x["id"], "episode_run_time": [x["runtime"]]}
+                    "networks": [{"id": 1, "name": x["network"]}], "poster_path": "/tv-%d.jpg" % x["id"]}
         eps = [e for e in x["episodes"] if str(e["season"]) == rest[1]]
         if rest[0] != "season" or not eps:
             return {"status_code": 34}, 404
@@ -229,7 +227,7 @@ class Handler(BaseHTTPRequestHandler):
         if media == "movie":
             for m in CAT["movies"]:
                 if found(term, *names(m)):
-                    res.append({"wrapperType": "track", "kind": "feature-movie", "trackId": m["id"], "artistName": m["director"], "trackName": tr(m, lang, "title"),
+                    res.append({"trackId": m["id"], "artistName": m["director"], "trackName": tr(m, lang, "title"),
                                 "primaryGenreName": m["genres"][0], "contentAdvisoryRating": m["ratings"].get(country, ""), "releaseDate": m["date"] + "T07:00:00Z",
                                 "shortDescription": tr(m, lang, "overview")[:60], "longDescription": tr(m, lang, "overview"), "artworkUrl100": self.img("movie-%d/100x100bb" % m["id"])})
         elif media == "tvShow":
@@ -238,31 +236,28 @@ class Handler(BaseHTTPRequestHandler):
                 for n in sorted({e["season"] for e in s["episodes"]}):
                     coll, art = "%s, Season %d" % (show, n), self.img("season-%d-%d/100x100bb" % (s["id"], n))
                     if entity == "tvSeason" and found(term, coll, "%s, Season %d" % (s["name"], n)):
-                        res.append(dict(common, wrapperType="collection", collectionType="TV Season", collectionId=s["id"] * 1000 + n, artistName=show, collectionName=coll,
+                        res.append(dict(common, artistName=show, collectionName=coll,
                                         copyright="%s %s" % (s["premiered"][:4], s["network"]), releaseDate=s["premiered"] + "T07:00:00Z", longDescription=tr(s, lang, "overview"), artworkUrl100=art))
                     for e in s["episodes"]:
                         if entity == "tvEpisode" and e["season"] == n and found(term, coll + " " + tr(e, lang, "name"), "%s Season %d %s" % (s["name"], n, e["name"])):
-                            res.append(dict(common, wrapperType="track", kind="tv-episode", artistName=show, collectionName=coll, trackId=e["id"], trackName=tr(e, lang, "name"),
+                            res.append(dict(common, artistName=show, collectionName=coll, trackId=e["id"], trackName=tr(e, lang, "name"),
                                             trackNumber=e["number"], releaseDate=e["aired"] + "T07:00:00Z", shortDescription=tr(e, lang, "overview")[:60],
                                             longDescription=tr(e, lang, "overview"), artworkUrl100=art))
         res = res[:int(q.get("limit") or 50)]
-        return {"resultCount": len(res), "results": res}
+        return {"results": res}
 
     # TVMaze: show search, show with embedded seasons/episodes/cast/crew, DVD alternate lists.
     def tvmaze(self, a, q):
-        show = lambda s: {"id": s["id"], "name": s["name"], "type": "Scripted", "language": "English", "genres": s["genres"], "runtime": s["runtime"], "premiered": s["premiered"],
-                          "rating": {"average": s["vote"]}, "network": {"id": 1, "name": s["network"], "country": {"code": "US"}}, "webChannel": None,
-                          "externals": {"imdb": s["imdb"], "thetvdb": s["id"]}, "image": {"medium": self.img("series-%d" % s["id"]), "original": self.img("series-%d" % s["id"])},
-                          "summary": "<p>%s</p>" % escape(s["overview"])}
+        show = lambda s: {"id": s["id"], "name": s["name"], "genres": s["genres"], "premiered": s["premiered"], "network": {"name": s["network"]}, "webChannel": None,
+                          "image": {"original": self.img("series-%d" % s["id"])}, "summary": "<p>%s</p>" % escape(s["overview"])}
         ep = lambda e: {"id": e["id"], "name": e["name"], "season": e["season"], "number": e["number"], "airdate": e["aired"], "image": {"original": self.img("episode-%d" % e["id"])},
                         "summary": "<p>%s</p>" % escape(e["overview"])}
         if a[:2] == ["search", "shows"]:
-            q_ = words(q.get("q"))
-            return [{"score": round(len(q_) / len(words(s["name"])), 3), "show": show(s)} for s in CAT["series"] if found(q.get("q"), s["name"])]
+            return [{"show": show(s)} for s in CAT["series"] if found(q.get("q"), s["name"])]
         if a[0] == "shows" and a[1].isdigit() and int(a[1]) in SERIES:
             s = SERIES[int(a[1])]
             if a[2:] == ["alternatelists"]:
-                return [{"id": 9000 + s["id"], "dvd_release": True, "verbatim_order": False, "language": None}] if any(e.get("dvd") for e in s["episodes"]) else []
+                return [{"id": 9000 + s["id"], "dvd_release": True}] if any(e.get("dvd") for e in s["episodes"]) else []
             out, emb = show(s), {}
             if "seasons" in q["embed"]:
                 emb["seasons"] = [{"id": s["id"] * 1000 + n, "number": n, "image": {"original": self.img("season-%d-%d" % (s["id"], n))}} for n in sorted({e["season"] for e in s["episodes"]})]
@@ -286,9 +281,9 @@ class Handler(BaseHTTPRequestHandler):
         out = ['<?xml version="1.0" encoding="utf-8"?>', "<results>"]
         for m in CAT["movies"]:
             if m.get("chapters") and found(search, *names(m)):
-                out.append('<chapterInfo xmlns="http://jvance.com/2008/ChapterGrabber" xml:lang="eng" version="2" confirmations="1"><title>%s</title><ref><chapterSetId>%d</chapterSetId></ref>'
-                           '<source><name>%s (%s)</name><type>DVD</type><duration>%02d:%02d:00</duration></source><chapters>%s</chapters></chapterInfo>'
-                           % (escape(m["title"]), m["id"], escape(m["title"]), m["date"][:4], m["runtime"] // 60, m["runtime"] % 60,
+                out.append('<chapterInfo xmlns="http://jvance.com/2008/ChapterGrabber"><title>%s</title><ref><chapterSetId>%d</chapterSetId></ref>'
+                           '<source><duration>%02d:%02d:00</duration></source><chapters>%s</chapters></chapterInfo>'
+                           % (escape(m["title"]), m["id"], m["runtime"] // 60, m["runtime"] % 60,
                               "".join("<chapter time=%s name=%s />" % (quoteattr(t), quoteattr(n)) for t, n in m["chapters"])))
         self.send("".join(out) + "</results>", ctype="application/xml")
 
