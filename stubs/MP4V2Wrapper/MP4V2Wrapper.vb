@@ -47,7 +47,6 @@ Public Class MP4V2Wrapper
     Private Shared ReadOnly TagSets As New Dictionary(Of IntPtr, TagEdits)
     Private Shared lastHandle As Integer
     <ThreadStatic> Private Shared current As TagEdits
-    Private Shared logLevel As Integer, logFile As String
 
     Private Class Mp4File
         Inherits TagLib.Mpeg4.File
@@ -518,14 +517,11 @@ Public Class MP4V2Wrapper
         version(s.Length + 2) = 0
     End Sub
 
+    ' Nothing here writes a log: the level and the log file are not kept.
     Public Shared Sub MP4LogSetLevel(level As Integer, logFile As Byte())
-        logLevel = level
-        MP4V2Wrapper.logFile = Str(logFile)
     End Sub
 
     Public Shared Function VBMP4SetDebugLevel(level As Integer, logFile As String) As Integer
-        logLevel = level
-        MP4V2Wrapper.logFile = logFile
         Return 1
     End Function
 

@@ -1,7 +1,7 @@
 /* Stand-in for the few kernel32, user32 and shell32 functions that MetaX calls (Windows DLLs
  * can't be had here). Mono maps those DLL names to this library through dllmap entries in
  * MetaX.exe.config. Debug output goes to the error stream, free disk space comes from statvfs,
- * the recycle bin is the desktop trash folder, windows are found and raised through Xlib. */
+ * the recycle bin is the desktop trash folder, a window is found and raised through Xlib. */
 #include <dirent.h>
 #include <stdint.h>
 #include <stdio.h>
@@ -9,7 +9,6 @@
 #include <string.h>
 #include <sys/stat.h>
 #include <sys/statvfs.h>
-#include <unistd.h>
 
 void OutputDebugString(const char *s) { if (s) { fputs(s, stderr); fputc('\n', stderr); } }
 
@@ -53,12 +52,7 @@ void *FindWindowA(const char *cls, const char *name)
     if (!name || (!dpy && !(dpy = XOpenDisplay(NULL)))) return NULL;
     return (void *)find(XDefaultRootWindow(dpy), name, 2);
 }
-int SetForegroundWindow(void *h) { return 0; }
-void *GetForegroundWindow(void) { return NULL; }
 int BringWindowToTop(void *h) { if (!dpy || !h) return 0; XRaiseWindow(dpy, (XID)h); XFlush(dpy); return 1; }
-long GetWindowTextA(void *h, char *s, long n) { return 0; }
-void *GetParent(void *h) { return NULL; }
-void *GetWindow(void *h, long cmd) { return NULL; }
 
 static void trash(char *buf, size_t n)
 {
@@ -87,21 +81,3 @@ int SHQueryRecycleBin(const char *root, SHQUERYRBINFO *info)
     closedir(d);
     return 0;
 }
-
-int SHEmptyRecycleBinA(void *hwnd, const char *root, int flags)
-{
-    char dir[4096], f[8192];
-    struct dirent *e;
-    DIR *d;
-    trash(dir, sizeof dir);
-    if (!(d = opendir(dir))) return 0;
-    while ((e = readdir(d)))
-        if (strcmp(e->d_name, ".") && strcmp(e->d_name, "..")) {
-            snprintf(f, sizeof f, "%s/%s", dir, e->d_name);
-            unlink(f);
-        }
-    closedir(d);
-    return 0;
-}
-
-long SHUpdateRecycleBinIcon(void) { return 0; }
