@@ -166,18 +166,18 @@ Public Class Copy
         SaveSetting(sectionName, "CopySource", Me.tbSource.Text)
         SaveSetting(sectionName, "CopyDest", Me.tbDestination.Text)
 
-        ' Both roots are lower-cased and end in "\", so ProcessDir can compare them and
-        ' ProcessFile can strip the prefix. For example, "C:\Videos" becomes "c:\videos\".
+        ' Both roots end in "\", so ProcessDir can compare them (Option Compare Text ignores case)
+        ' and ProcessFile can strip the prefix. For example, "C:\Videos" becomes "C:\Videos\".
         If (Not (Me.tbSource.Text.Substring(Me.tbSource.Text.Length - 1, 1) = "\")) Then
-            srcDir = Me.tbSource.Text.ToLower + "\"
+            srcDir = Me.tbSource.Text + "\"
         Else
-            srcDir = Me.tbSource.Text.ToLower
+            srcDir = Me.tbSource.Text
         End If
 
         If (Not (Me.tbDestination.Text.Substring(Me.tbDestination.Text.Length - 1, 1) = "\")) Then
-            destDir = Me.tbDestination.Text.ToLower + "\"
+            destDir = Me.tbDestination.Text + "\"
         Else
-            destDir = Me.tbDestination.Text.ToLower
+            destDir = Me.tbDestination.Text
         End If
 
         Me.lbItems.Items.Clear()

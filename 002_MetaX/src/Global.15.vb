@@ -160,7 +160,7 @@ Partial Module [Global]
 
         newMpd.lock = False
 
-        chp = GetChapterData(h)
+        chp = GetChapterData(h, newMpd)
 
         If Not chp Is Nothing Then
             ReDim Preserve newMpd.Chapters(chp.Length - 1)

@@ -66,12 +66,12 @@ Partial Module [Global]
 		pForm.pbFiles.Maximum = FL.Count
 		pForm.Show()
 		fCnt = 0
-		sw.Write("filename" & vbTab)
+		sw.Write("filename")
 		' Names go out in field-number order; ReadCSVHeader maps them back by name, not by
 		' position.
 		For fCnt2 = 1 To fieldCols.Length - 1
 			If fieldCols(fCnt2) <> 0 Then
-				sw.Write(CSVFileFieldNames(fCnt2) & vbTab)
+				sw.Write(vbTab & CSVFileFieldNames(fCnt2))
 			End If
 		Next
 		sw.WriteLine("")

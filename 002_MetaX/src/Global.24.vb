@@ -137,12 +137,12 @@ Partial Friend Module [Global]
                                                         jsonreader.Read()
                                                         peopleList.Append(CType(jsonreader.Value, String) & peopleSepChar & " ")
                                                 End Select
-                                            ElseIf jsonreader.TokenType = CSVColCover Then
+                                            ElseIf jsonreader.TokenType = CSVColKind Then
                                                 Exit While
                                             End If
                                         End While
-
-                                    ElseIf jsonreader.TokenType = CSVColKind Then
+                                    End If
+                                    If jsonreader.TokenType = CSVColKind Then
                                         ' Length 2 or less means no name was appended, so
                                         ' Screenwriter is left unset.
                                         If peopleList.Length <= 2 Then
@@ -169,12 +169,12 @@ Partial Friend Module [Global]
                                                         jsonreader.Read()
                                                         genreList.Append(CType(jsonreader.Value, String) & peopleSepChar & " ")
                                                 End Select
-                                            ElseIf jsonreader.TokenType = CSVColCover Then
+                                            ElseIf jsonreader.TokenType = CSVColKind Then
                                                 Exit While
                                             End If
                                         End While
-
-                                    ElseIf jsonreader.TokenType = CSVColKind Then
+                                    End If
+                                    If jsonreader.TokenType = CSVColKind Then
                                         ' Same rule as for creators: no genre names means Genre
                                         ' stays unset.
                                         If genreList.Length <= 2 Then
@@ -198,12 +198,12 @@ Partial Friend Module [Global]
                                                         jsonreader.Read()
                                                         studioList.Append(CType(jsonreader.Value, String) & peopleSepChar & " ")
                                                 End Select
-                                            ElseIf jsonreader.TokenType = CSVColCover Then
+                                            ElseIf jsonreader.TokenType = CSVColKind Then
                                                 Exit While
                                             End If
                                         End While
-
-                                    ElseIf jsonreader.TokenType = CSVColKind Then
+                                    End If
+                                    If jsonreader.TokenType = CSVColKind Then
                                         ' Same rule as for creators: no network names means Studio
                                         ' stays unset.
                                         If studioList.Length <= 2 Then

@@ -77,6 +77,7 @@ Partial Module [Global]
             series = New TVDBCachedSeriesData(True)
             series.showname = mpd.TVShow
             series.genre = mpd.Genre
+            series.network = mpd.Studio
 
             jsonText = GetJSONText(TMDBRootURL & "tv/" & CInt(id) & "/season/" & season & TMDBApiKey_question & "&language=" & TVDBDefaultLanguage.code & "&append_to_response=credits,images")
             ' An empty reply leaves nothing in the cache, so the next call for this season tries

@@ -488,12 +488,16 @@ Partial Module [Global]
 
     ''' <summary>
     ''' Chapters of an open MP4 file as MP4V2Wrapper.VBChapterData (number, title, length), or
-    ''' Nothing when it has none.
+    ''' Nothing when it has none; then the file's length goes to mpd.duration (the caller sums
+    ''' the chapters otherwise).
     ''' </summary>
-    Friend Function GetChapterData(ByVal h As IntPtr) As MP4V2Wrapper.VBChapterData()
+    Friend Function GetChapterData(ByVal h As IntPtr, ByVal mpd As MP4Data) As MP4V2Wrapper.VBChapterData()
         Dim ci As New MP4V2Wrapper.VBChapterInfo
         MP4V2Wrapper.VBMP4GetChapterInfo(h, ci)
-        If ci.chapters Is Nothing OrElse ci.chapters.Length = 0 Then Return Nothing
+        If ci.chapters Is Nothing OrElse ci.chapters.Length = 0 Then
+            mpd.duration = TimeSpan.FromSeconds(ci.duration)
+            Return Nothing
+        End If
         Return ci.chapters
     End Function
 

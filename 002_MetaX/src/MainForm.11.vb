@@ -26,7 +26,8 @@ Partial Public Class MainForm
 
     ''' <summary>
     ''' Writes one queue entry through WriteMPD. The icon shows it in progress (1), then done (2);
-    ''' a failed write puts it back to queued (0). The entry's text follows a renamed file.
+    ''' a failed write puts it back to queued (0). The entry's text follows a renamed file, and a
+    ''' written entry goes to the archive unless disableArchive is set.
     ''' </summary>
     Friend Function WriteSelectedEntry(ByVal lvi As ListViewItem) As Boolean
         Dim mpd As MP4Data = TryCast(lvi.Tag, MP4Data)
@@ -39,6 +40,7 @@ Partial Public Class MainForm
             lvi.ImageIndex = 0
             Return False
         End If
+        If Not disableArchive Then AddArchive(mpd)
         lvi.Text = GetBaseName(mpd.Filename)
         lvi.ImageIndex = 2
         Return True

@@ -125,6 +125,15 @@ Partial Public Class MainForm
     End Sub
 
     ''' <summary>
+    ''' A name typed over an entry is where the next Write puts the file, in the same folder.
+    ''' </summary>
+    Private Sub lvQueue_AfterLabelEdit(sender As Object, e As LabelEditEventArgs) Handles lvQueue.AfterLabelEdit
+        If e.Label Is Nothing Then Return
+        Dim q As MP4Data = CType(lvQueue.Items(e.Item).Tag, MP4Data)
+        q.NewFilename = IO.Path.Combine(IO.Path.GetDirectoryName(q.Filename), e.Label)
+    End Sub
+
+    ''' <summary>
     ''' The queue's menu hangs on its group box, so a right-click on the list opens it here.
     ''' </summary>
     Private Sub lvQueue_MouseDown(sender As Object, e As MouseEventArgs) Handles lvQueue.MouseDown

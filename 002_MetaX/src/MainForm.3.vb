@@ -348,6 +348,8 @@ Partial Public Class MainForm
         End Try
 
         formStartup = False
+        ' Edits in the chapter grid are handled from here on.
+        chapDecoding = False
 
         ' Captured before the saved window size is applied, so these values reflect the designer
         ' layout after the toolbar adjustment.

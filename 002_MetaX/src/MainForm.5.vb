@@ -321,7 +321,7 @@ Partial Public Class MainForm
 
                     Case Else
                         Usage()
-                        LogError(My.Resources.LA_Strings.LA_String505 & args(0).ToString)
+                        LogError(My.Resources.LA_Strings.LA_String505 & args(iniCount).ToString)
                         Return False
                 End Select
             Else

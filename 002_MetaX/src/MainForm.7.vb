@@ -304,7 +304,7 @@ Partial Public Class MainForm
 
                     results = Path.GetFileNameWithoutExtension(mp.NameFromFormat("File"))
                     ' The cover goes beside the video as <name from the "File" format>.jpg.
-                    results = Path.GetDirectoryName(mp.Filename) & "\" & results & ".jpg"
+                    results = Path.Combine(Path.GetDirectoryName(mp.Filename), results & ".jpg")
                     If File.Exists(results) Then
                         ' Answering No skips this item and leaves the existing file untouched.
                         If MyMsgBox(results & My.Resources.LA_Strings.LA_String248, MsgBoxStyle.YesNo, "") = System.Windows.Forms.DialogResult.Yes Then

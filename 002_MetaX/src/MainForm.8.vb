@@ -33,6 +33,8 @@ Partial Public Class MainForm
 
         ' The grid can have more rows than the item has chapters. Such rows are not written back.
         If row >= mpd.Chapters.Length Then Exit Sub
+        ' The handler's own writes to the grid must not raise it again.
+        chapDecoding = True
 
         If e.ColumnIndex = 1 Then
 
@@ -99,6 +101,7 @@ Partial Public Class MainForm
                 End If
             End If
         End If
+        chapDecoding = False
     End Sub
 
 #Region "Drag/drop"

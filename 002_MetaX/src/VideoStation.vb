@@ -100,7 +100,7 @@ Module VideoStation
 
         If Not File.Exists(fn) Then
             [of].CheckFileExists = True
-            [of].Filter = "vsMeta File (* .vsmeta)|* .vsmeta|All files(*.*)|*.*"
+            [of].Filter = "vsMeta File (*.vsmeta)|*.vsmeta|All files(*.*)|*.*"
             [of].Multiselect = False
             If [of].ShowDialog() = DialogResult.OK Then
                 fn = [of].FileName
@@ -607,7 +607,7 @@ Module VideoStation
             WriteStringTagVS(bw, TagNameToByte("TAG_CLASSIFICATION"), mpd.Rating)   ' TV-MA, PG-13, etc
             ' This record is always written, even for zero, which the reader treats as no rating.
             ' A StarRating of 4 is stored as 40.
-            WriteUIntTagVS(bw, TagNameToByte("TAG_RATING"), mpd.StarRating * 10)
+            WriteUIntTagVS(bw, TagNameToByte("TAG_RATING"), Math.Max(mpd.StarRating, 0) * 10)
             If Not mpd.Cover Is Nothing Then
                 bw.Write(TagNameToByte("TAG_EPISODE_THUMB_DATA"))
                 ' This is the extra byte that the reader skips before the thumbnail strings.
@@ -713,12 +713,12 @@ Module VideoStation
         Dim ms As New MemoryStream
         Dim bwTmp As New BinaryWriter(ms)
         Dim b As Byte() = {0}
-        If mpd.TVSeason <> 0 Then
+        If mpd.TVSeason > 0 Then
             ' CByte throws for values above 255. The Catch in WriteVideostationFile then ends the
             ' write, leaving the file only partly written.
             WriteByteTagVS(bwTmp, TagNameToByte("TAG2_SEASON"), CByte(mpd.TVSeason))
         End If
-        If mpd.TVSeason <> 0 Then
+        If mpd.TVEpisode > 0 Then
             WriteByteTagVS(bwTmp, TagNameToByte("TAG2_EPISODE"), CByte(mpd.TVEpisode))
         End If
         If mpd.MovieDate <> "" Then

@@ -215,7 +215,7 @@ Public Class frmArchive
                 biw.Write(10)
                 biw.Write(drc.Count)
                 For Each r In drc
-                    archive(r.Index + 1).Write(biw, True, False)
+                    RowRecord(r).Write(biw, True, False)
                 Next
                 biw.Write("")
                 biw.Close()
@@ -249,7 +249,7 @@ Public Class frmArchive
                     iVer = bir.ReadInt32
 
                     cnt = bir.ReadInt32
-                    If 10 >= iVer Then
+                    If 10 > iVer Then
                         If [Global].MyMsgBox(My.Resources.LA_Strings.LA_String9 & iVer & My.Resources.LA_Strings.LA_String10 & 10 & My.Resources.LA_Strings.LA_String11, MsgBoxStyle.YesNo, "") = Windows.Forms.DialogResult.Yes Then
                             bir.Close()
                             ios.Close()
@@ -323,7 +323,6 @@ Public Class frmArchive
 
     Private Sub btnApply_Click(sender As Object, e As EventArgs) Handles btnApply.Click
 
-        Dim found As Boolean
         Dim mpd As MP4Data = Nothing
         If loaded = False Then Exit Sub
         If theForm.lvQueue.SelectedItems.Count = 0 Then Exit Sub
@@ -332,17 +331,9 @@ Public Class frmArchive
         rowChanged = False
 
         decoding = True
-        ' The first entry matching the current row's title and date wins; with no match, nothing
-        ' is applied.
-        For Each mpd In archive
-            If mpd.Title = CStr(dgvArchive.CurrentRow.Cells(0).Value) _
-                        AndAlso mpd.MovieDate = CStr(dgvArchive.CurrentRow.Cells(2).Value) Then
-                found = True
-                Exit For
-            End If
-
-        Next
-        If found Then
+        ' With no match, nothing is applied.
+        mpd = RowRecord(dgvArchive.CurrentRow)
+        If mpd IsNot Nothing Then
             [Global].SaveMpdToTags(mpd)
             [Global].DecodeMPD(mpd, False)
         End If
@@ -350,6 +341,16 @@ Public Class frmArchive
         decoding = False
 
     End Sub
+
+    ''' <summary>
+    ''' The first entry matching row r's title and date, or Nothing.
+    ''' </summary>
+    Private Function RowRecord(r As DataGridViewRow) As MP4Data
+        For Each mpd As MP4Data In archive
+            If mpd.Title = CStr(r.Cells(0).Value) AndAlso mpd.MovieDate = CStr(r.Cells(2).Value) Then Return mpd
+        Next
+        Return Nothing
+    End Function
 
     Private Sub cmbType_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbType.SelectedIndexChanged
         dgvArchive.Rows.Clear()
