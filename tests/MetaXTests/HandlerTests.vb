@@ -7,7 +7,7 @@ Public Class HandlerTests
 
     ' Raises a control's event as Windows Forms does, through its protected On... method.
     Private Shared Sub Raise(c As Control, name As String, e As EventArgs)
-        GetType(Control).GetMethod("On" & name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {e})
+        c.GetType().GetMethod("On" & name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {e})
     End Sub
 
     ' Files dragged over the queue are accepted as a copy, other data not; dropped files join it.
@@ -77,5 +77,77 @@ Public Class HandlerTests
         Assert.Equal(0, lvi.ImageIndex)
         Assert.Equal("2015-06-12", OnUI(Function() f.tbDate.Text))
         Assert.True(OnUI(Function() f.cbDate.Checked))
+    End Sub
+
+    ' A name typed over the entry is the name the write gives the file, in its folder; the written
+    ' entry goes to the archive unless the preference keeps it out.
+    <Fact>
+    Public Sub TypedNameIsWrittenAndTheEntryArchived()
+        Dim f = MainWindow()
+        Dim lvi = OpenInQueue(MakeMedia("mp4", "before"))
+        Dim mpd = CType(lvi.Tag, MP4Data)
+        mpd.Title = "Typed Over" : mpd.TitleToggle = True : mpd.Kind = "Movie"
+        Dim dir = Path.GetDirectoryName(mpd.Filename)
+        Dim saved = disableArchive
+        Try
+            disableArchive = False
+            useCount = 0
+            OnUI(Sub() Raise(f.lvQueue, "AfterLabelEdit", New LabelEditEventArgs(lvi.Index, "after.mp4")))
+            Assert.True(OnUI(Function() f.WriteSelectedEntry(lvi)))
+        Finally
+            disableArchive = saved
+        End Try
+        Assert.Equal(Path.Combine(dir, "after.mp4"), mpd.Filename)
+        Assert.True(File.Exists(mpd.Filename))
+        Assert.Contains(archive.Cast(Of MP4Data)(), Function(a) a.Title = "Typed Over")
+    End Sub
+
+    ' A start typed in the chapter grid gives the chapter before it its new length.
+    <Fact>
+    Public Sub StartTypedInTheChapterGridSetsThePreviousLength()
+        Dim f = MainWindow()
+        Dim lvi = OpenInQueue(MakeMedia("mkv", "chapters"))
+        Dim mpd = CType(lvi.Tag, MP4Data)
+        mpd.Chapters = {New chapterData With {.number = 1, .title = "Start", .duration = TimeSpan.FromMilliseconds(400)},
+                        New chapterData With {.number = 2, .title = "End", .duration = TimeSpan.FromMilliseconds(600)}}
+        OnUI(Sub()
+                 f.cbChapters.Checked = False
+                 DecodeMPD(mpd, True)
+                 f.dgvChapters.Rows(1).Selected = True
+                 f.dgvChapters.Rows(1).Cells(3).Value = "00:00:00.7"
+             End Sub)
+        Assert.Equal(TimeSpan.FromMilliseconds(700), CType(lvi.Tag, MP4Data).Chapters(0).duration)
+        Assert.Equal(TimeSpan.FromMilliseconds(700), OnUI(Function() f.dgvChapters.Rows(0).Cells(2).Value))
+    End Sub
+
+    ' Save as File puts the entry's cover beside the video, under the video's name.
+    <Fact>
+    Public Sub CoverIsSavedBesideTheVideo()
+        Dim f = MainWindow()
+        Dim lvi = OpenInQueue(MakeMedia("mp4", "covered"))
+        Dim mpd = CType(lvi.Tag, MP4Data)
+        mpd.Cover = BitmapToByteArray(New Drawing.Bitmap(8, 8))
+        OnUI(Sub()
+                 f.pbCover.Image = New Drawing.Bitmap(8, 8)
+                 f.btnSaveCoverAsFile.PerformClick()
+             End Sub)
+        Assert.True(File.Exists(Path.ChangeExtension(mpd.Filename, ".jpg")))
+    End Sub
+
+    ' A TMDB series chosen for an episode gives all its genres and its network.
+    <Fact>
+    Public Sub ChosenSeriesGivesAllGenresAndTheNetwork()
+        Dim f = MainWindow()
+        Dim lvi = OpenInQueue(MakeMedia("mp4", "Copper Street"))
+        With CType(lvi.Tag, MP4Data)
+            .Kind = "TV Show" : .TVSeason = 1 : .TVEpisode = 2
+        End With
+        Search(4, 3, "Copper Street")
+        OnUI(Sub()
+                 f.lvResults.Items.Cast(Of ListViewItem).First(Function(i) i.ImageIndex = 4).Selected = True
+                 Raise(f.lvResults, "MouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
+             End Sub)
+        Dim mpd = CType(lvi.Tag, MP4Data)
+        Assert.Equal({"Cold Trail", "Crime, Drama", "North Channel", "North Channel"}, {mpd.TVEpisodeID, mpd.Genre, mpd.Studio, mpd.TVNetwork})
     End Sub
 End Class

@@ -59,20 +59,23 @@ Public Class WriteReadTests
     End Sub
 
     ' With renaming on, the entry is written under its format's name, and the NFO and WDTV XML
-    ' written beside it are read back by the queue's Import NFO and Import XML.
+    ' written beside it are read back by the queue's Import NFO and Import XML; the vsmeta of this
+    ' unrated movie is written whole and read back by Import vsMeta.
     <Fact>
     Public Sub SidecarsWrittenWithTheEntryAreReadBack()
         Dim f = MainWindow()
         Dim lvi = OpenInQueue(MakeMedia("mp4"))
         Dim mpd = Heat(DirectCast(lvi.Tag, MP4Data))
-        Dim saved = {fileTagMovie, writeNFOFile, writeWDTVXMLFile}, format = fileTagMovieFormat
+        Dim saved = {fileTagMovie, writeNFOFile, writeWDTVXMLFile, writeVsMetaFile}, format = fileTagMovieFormat
         Try
             fileTagMovie = True : fileTagMovieFormat = "%1 (%2)"
-            writeNFOFile = True : writeWDTVXMLFile = True
+            writeNFOFile = True : writeWDTVXMLFile = True : writeVsMetaFile = True
             useCount = 0
+            errorFlag = False
             Assert.True(OnUI(Function() f.WriteSelectedEntry(lvi)))
+            Assert.False(errorFlag)
         Finally
-            fileTagMovie = saved(0) : writeNFOFile = saved(1) : writeWDTVXMLFile = saved(2) : fileTagMovieFormat = format
+            fileTagMovie = saved(0) : writeNFOFile = saved(1) : writeWDTVXMLFile = saved(2) : writeVsMetaFile = saved(3) : fileTagMovieFormat = format
         End Try
         Assert.Equal("Heat (1995).mp4", Path.GetFileName(mpd.Filename))
         Assert.True(File.Exists(mpd.Filename))
@@ -82,6 +85,8 @@ Public Class WriteReadTests
                  ReadNFOFile(nfo)
                  ReadXMLFile(xml)
              End Sub)
+        Dim vs = OnUI(Function() VideoStation.ReadVideostationFile(mpd.Filename, "Movie", False))
+        Assert.Equal({"Heat", "R", "Michael Mann"}, {vs.Title, vs.Rating, vs.Director})
         For Each back In {nfo, xml}
             Assert.Equal({"Heat", "1995-12-15", "Crime, Drama", "R", "Michael Mann", "Al Pacino, Robert De Niro"},
                          {back.Title, back.MovieDate, back.Genre, back.Rating, back.Director, back.Actors})
@@ -106,6 +111,49 @@ Public Class WriteReadTests
             fileTagTVShow = saved(0) : saveTaggedInDirTV = saved(1) : twoDigits = saved(2)
             fileTagTVShowFormat = formats(0) : taggedDirTV = formats(1)
         End Try
+    End Sub
+
+    ' Copy Tags pairs the source folder's video with the destination's video of the same name and
+    ' writes the source's tags into it (the temp folders' names hold capitals).
+    <Fact>
+    Public Sub CopyTagsWritesTheSourceTagsIntoTheSameNamedFile()
+        Dim f = MainWindow()
+        Dim lvi = OpenInQueue(MakeMedia("mp4", "copied"))
+        Dim src = Heat(DirectCast(lvi.Tag, MP4Data))
+        useCount = 0
+        Assert.True(OnUI(Function() f.WriteSelectedEntry(lvi)))
+        Dim dest = MakeMedia("mp4", "copied")
+        OnUI(Sub()
+                 Using c As New Copy
+                     c.Show()
+                     c.tbSource.Text = Path.GetDirectoryName(src.Filename)
+                     c.tbDestination.Text = Path.GetDirectoryName(dest)
+                     c.btnScan.PerformClick()
+                     c.btnCopy.PerformClick()
+                 End Using
+             End Sub)
+        Dim ok As Boolean
+        Assert.Equal({"Heat", "Crime, Drama"}, {ReadMP4(dest, ok).Title, ReadMP4(dest, ok).Genre})
+    End Sub
+
+    ' What /FO exports of a folder, /FI takes back as it is: every column is a known field, and
+    ' the fields are written again.
+    <Fact>
+    Public Sub TagDumpIsTakenBackWithoutErrors()
+        Dim f = MainWindow()
+        Dim lvi = OpenInQueue(MakeMedia("mp4"))
+        Dim mpd = Heat(DirectCast(lvi.Tag, MP4Data))
+        useCount = 0
+        Assert.True(OnUI(Function() f.WriteSelectedEntry(lvi)))
+        Dim dir = Path.GetDirectoryName(mpd.Filename)
+        errorFlag = False
+        OnUI(Sub()
+                 WriteCSVsFromDirectory(dir)
+                 ReadCSVFile(Path.Combine(dir, "MetaXDump.tab"))
+             End Sub)
+        Assert.False(errorFlag)
+        Dim ok As Boolean
+        Assert.Equal("Heat", ReadMP4(mpd.Filename, ok).Title)
     End Sub
 
     ' A preset saved as the Presets dialog saves it reads back with its values and check marks.
@@ -140,6 +188,8 @@ Public Class WriteReadTests
         File.WriteAllLines(dir & "metax.txt", {"1. Start [00:00:00.4000000]", "2. End [00:00:00.6000000]"})
 
         Assert.True(mpd.duration > TimeSpan.FromSeconds(0.9))
+        ' A chapterless MP4 has its length too.
+        Assert.True(DirectCast(OpenInQueue(MakeMedia("mp4")).Tag, MP4Data).duration > TimeSpan.FromSeconds(0.9))
         For Each t In {Tuple.Create(OnUI(Function() GetOGGChapterInfo(mpd)), mpd.duration), Tuple.Create(GetXMLChapterInfo(mpd, dir & "mkv.xml"), TimeSpan.FromSeconds(2)),
                        Tuple.Create(GetXMLChapterGrabber(mpd, dir & "grabber.xml"), TimeSpan.FromSeconds(3)), Tuple.Create(GetMetaXChapterInfo(mpd, dir & "metax.txt"), TimeSpan.FromSeconds(1))}
             Assert.Equal({"1 Start", "2 End"}, t.Item1.Select(Function(c) c.number & " " & c.title))
