@@ -164,6 +164,7 @@ Partial Module [Global]
     ''' only tags that hold a value replace what is on mpd. Flags are stored as 255 (unset).
     ''' </summary>
     Friend Sub CopyMKVToMP4(ByVal mpd As MP4Data, ByVal mkv As MKVLibrary.MKVLib.MKVTags)
+        If mkv.name = "" Then mkv.name = mkv.title
         If mkv.name = "" Then
             If mpd.Title Is Nothing Then mpd.Title = titleFromFileName(mpd.Filename)
         Else

@@ -73,7 +73,7 @@ namespace CSharpTests
         {
             var file = Mkv();
             var tags = MKVLib.ReadMKVTags(file);
-            Assert.Equal("Old Artist", tags.artist);
+            Assert.Equal(new[] { "Old Artist", "Old Title Info" }, new[] { tags.artist, tags.title });
             Assert.Equal(1000, tags.duration);
             var chapters = new[] { new MKVLib.chapData { title = "One", endTime = 400 }, new MKVLib.chapData { title = "Two", startTime = 400, endTime = 1000 } };
             var cover = new MKVLib.coverData { filename = "cover.jpg", mimeType = "image/jpeg", data = B(0xFF, 0xD8, 1, 2, 3, 0xFF, 0xD9) };

@@ -2887,6 +2887,7 @@ namespace MKVLibrary
             tags.KodiNFO = GetKodiNFO(tags);
             tags.chapters = GetChapters();
             tags.duration = (long)(duration * timecodeScale / 1000000);
+            tags.title = title;
             dumpLevel--;
 
             return tags;
