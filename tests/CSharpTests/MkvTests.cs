@@ -1,4 +1,5 @@
 using System;
+using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using System.Text;
@@ -67,6 +68,14 @@ namespace CSharpTests
 
         static void Valid(string file) => Valid(File.ReadAllBytes(file), 0, new FileInfo(file).Length);
 
+        // A one-second MKV made by ffmpeg with the given options: no segment Title, no CRC elements (a rewritten Info drops them).
+        static string Ffmpeg(string options = "")
+        {
+            var file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".mkv");
+            Process.Start(new ProcessStartInfo("ffmpeg", "-v error -f lavfi -i color=c=black:s=64x64:d=1 -c:v mpeg4 -write_crc32 0 " + options + " " + file) { UseShellExecute = false }).WaitForExit();
+            return file;
+        }
+
         // Read; write title, chapters and cover; read back (the artist and IMDB read at first stay).
         [Fact]
         public void ReadWriteChaptersAndCover()
@@ -112,6 +121,23 @@ namespace CSharpTests
             Valid(file);
             Assert.Equal("Ölđ Títlé Ínfo", MKVLib.ReadMKVTags(file).name);
             File.Delete(file);
+        }
+
+        // A title of any length written into a file without one leaves every element inside its parent, and reads back.
+        [Fact]
+        public void TitleIntoFileWithoutOne()
+        {
+            var made = Ffmpeg();
+            for (int n = 1; n <= 40; n++)
+            {
+                var file = Path.GetTempFileName();
+                File.Copy(made, file, true);
+                MKVLib.WriteMKV(file, new MKVLib.MKVTags { name = new string('t', n), nameToggle = true });
+                Valid(file);
+                Assert.Equal(new string('t', n), MKVLib.ReadMKVTags(file).name);
+                File.Delete(file);
+            }
+            File.Delete(made);
         }
 
         [Fact]

@@ -983,7 +983,7 @@ namespace MKVLibrary
 
                     CreateVoid(segmentInfoOffset, len, true);
 
-                    if (title == null)
+                    if (titleOffset == -1)
                         len += (nameLen + 2 + GetDataSizeLength(nameLen));
                     else
                         len += nameLen - titleLen;
@@ -994,7 +994,8 @@ namespace MKVLibrary
                     {
                         voidSegment void1 = voids[i];
 
-                        if (void1.len >= len)
+                        //the new Info's size field may take 2 bytes more, and the Void left after it at least 2
+                        if (void1.len >= len + 4)
                         {
                             insertedSuccessfully = true;
                             insertedVoid = void1;
