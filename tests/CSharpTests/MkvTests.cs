@@ -140,6 +140,22 @@ namespace CSharpTests
             File.Delete(made);
         }
 
+        // A text file attached to a file read before does not go into another file given a cover.
+        [Fact]
+        public void AttachmentsStayInTheirFile()
+        {
+            var note = Path.GetTempFileName();
+            File.WriteAllText(note, "note of file A");
+            var a = Ffmpeg("-attach " + note + " -metadata:s:t mimetype=text/plain");
+            var b = Mkv();
+            Assert.Contains("note of file A", File.ReadAllText(a));
+            MKVLib.ReadMKVTags(a);
+            MKVLib.WriteMKV(b, new MKVLib.MKVTags { coverArt = new MKVLib.coverData { filename = "cover.jpg", mimeType = "image/jpeg", data = B(0xFF, 0xD8, 0xFF, 0xD9) }, coverArtToggle = true });
+            Assert.DoesNotContain("note of file A", File.ReadAllText(b));
+            foreach (var f in new[] { note, a, b })
+                File.Delete(f);
+        }
+
         [Fact]
         public void NotAnMkvIsRefused()
         {

@@ -1726,10 +1726,10 @@ namespace MKVLibrary
 
             cd = new coverData();
 
+            attachments = new ArrayList();
+
             if (attachmentsOffset == -1)
                 return;
-
-            attachments = new ArrayList();
 
             br.BaseStream.Seek(attachmentsOffset + 4, SeekOrigin.Begin);
             newlen = GetDataSize(out fieldLen);
