@@ -1,4 +1,5 @@
 using System;
+using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using System.Text;
@@ -67,13 +68,21 @@ namespace CSharpTests
 
         static void Valid(string file) => Valid(File.ReadAllBytes(file), 0, new FileInfo(file).Length);
 
+        // A one-second MKV made by ffmpeg with the given options: no segment Title, no CRC elements (a rewritten Info drops them).
+        static string Ffmpeg(string options = "")
+        {
+            var file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".mkv");
+            Process.Start(new ProcessStartInfo("ffmpeg", "-v error -f lavfi -i color=c=black:s=64x64:d=1 -c:v mpeg4 -write_crc32 0 " + options + " " + file) { UseShellExecute = false }).WaitForExit();
+            return file;
+        }
+
         // Read; write title, chapters and cover; read back (the artist and IMDB read at first stay).
         [Fact]
         public void ReadWriteChaptersAndCover()
         {
             var file = Mkv();
             var tags = MKVLib.ReadMKVTags(file);
-            Assert.Equal("Old Artist", tags.artist);
+            Assert.Equal(new[] { "Old Artist", "Old Title Info" }, new[] { tags.artist, tags.title });
             Assert.Equal(1000, tags.duration);
             var chapters = new[] { new MKVLib.chapData { title = "One", endTime = 400 }, new MKVLib.chapData { title = "Two", startTime = 400, endTime = 1000 } };
             var cover = new MKVLib.coverData { filename = "cover.jpg", mimeType = "image/jpeg", data = B(0xFF, 0xD8, 1, 2, 3, 0xFF, 0xD9) };
@@ -112,6 +121,39 @@ namespace CSharpTests
             Valid(file);
             Assert.Equal("Ölđ Títlé Ínfo", MKVLib.ReadMKVTags(file).name);
             File.Delete(file);
+        }
+
+        // A title of any length written into a file without one leaves every element inside its parent, and reads back.
+        [Fact]
+        public void TitleIntoFileWithoutOne()
+        {
+            var made = Ffmpeg();
+            for (int n = 1; n <= 40; n++)
+            {
+                var file = Path.GetTempFileName();
+                File.Copy(made, file, true);
+                MKVLib.WriteMKV(file, new MKVLib.MKVTags { name = new string('t', n), nameToggle = true });
+                Valid(file);
+                Assert.Equal(new string('t', n), MKVLib.ReadMKVTags(file).name);
+                File.Delete(file);
+            }
+            File.Delete(made);
+        }
+
+        // A text file attached to a file read before does not go into another file given a cover.
+        [Fact]
+        public void AttachmentsStayInTheirFile()
+        {
+            var note = Path.GetTempFileName();
+            File.WriteAllText(note, "note of file A");
+            var a = Ffmpeg("-attach " + note + " -metadata:s:t mimetype=text/plain");
+            var b = Mkv();
+            Assert.Contains("note of file A", File.ReadAllText(a));
+            MKVLib.ReadMKVTags(a);
+            MKVLib.WriteMKV(b, new MKVLib.MKVTags { coverArt = new MKVLib.coverData { filename = "cover.jpg", mimeType = "image/jpeg", data = B(0xFF, 0xD8, 0xFF, 0xD9) }, coverArtToggle = true });
+            Assert.DoesNotContain("note of file A", File.ReadAllText(b));
+            foreach (var f in new[] { note, a, b })
+                File.Delete(f);
         }
 
         [Fact]
