@@ -125,10 +125,11 @@ Partial Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' A name typed over an entry is where the next Write puts the file, in the same folder.
+    ''' A name typed over an entry is where the next Write puts the file, in the same folder. An
+    ''' edit that leaves the name as it was changes nothing.
     ''' </summary>
     Private Sub lvQueue_AfterLabelEdit(sender As Object, e As LabelEditEventArgs) Handles lvQueue.AfterLabelEdit
-        If e.Label Is Nothing Then Return
+        If e.Label Is Nothing OrElse String.Equals(e.Label, lvQueue.Items(e.Item).Text) Then Return
         Dim q As MP4Data = CType(lvQueue.Items(e.Item).Tag, MP4Data)
         q.NewFilename = IO.Path.Combine(IO.Path.GetDirectoryName(q.Filename), e.Label)
     End Sub
