@@ -1,7 +1,7 @@
 Option Compare Text
 ''' <summary>
-''' Browses the saved archive in a grid. The archive is indexed from 1, so grid row i is treated as
-''' archive item i + 1 throughout.
+''' Browses the saved archive in a grid. The archive is indexed from 1; RowLeave treats grid row i
+''' as archive item i + 1.
 ''' </summary>
 Public Class frmArchive
     Dim rowChanged As Boolean
