@@ -264,21 +264,19 @@ Public Class frmArchive
                     End If
                     mpd = New MP4Data
 
-                    ' A fresh MP4Data is needed after each add because the added object stays in
-                    ' the archive. If a duplicate is declined, the same object is reused for the
-                    ' next record.
+                    ' A fresh MP4Data is needed after each record: an added object stays in the
+                    ' archive, and a declined one would hand its fields on to the next record.
                     Do While mpd.Read(bir)
                         If archive.Contains(mpd) Then
                             If [Global].MyMsgBox(My.Resources.LA_Strings.LA_String13 & mpd.Title & My.Resources.LA_Strings.LA_String14, MsgBoxStyle.YesNo, "") = Windows.Forms.DialogResult.Yes Then
                                 archive.Add(mpd)
                                 dgvArchive.Rows.Add(mpd.dataRow)
-                                mpd = New MP4Data
                             End If
                         Else
                             archive.Add(mpd)
                             dgvArchive.Rows.Add(mpd.dataRow)
-                            mpd = New MP4Data
                         End If
+                        mpd = New MP4Data
                     Loop
                     bir.Close()
                     ios.Close()

@@ -137,6 +137,14 @@ namespace CSharpTests
                 Assert.Equal(new string('t', n), MKVLib.ReadMKVTags(file).name);
                 File.Delete(file);
             }
+            // Title writes in a row: the first is too long for the Void and puts the Info after the clusters; each reads back with the Duration.
+            foreach (var t in new[] { "A First Title Too Long For The Void", "A Second Title Longer Than The First", "Third" })
+            {
+                MKVLib.WriteMKV(made, new MKVLib.MKVTags { name = t, nameToggle = true });
+                Valid(made);
+                var tags = MKVLib.ReadMKVTags(made);
+                Assert.Equal(new object[] { t, t, 1000L }, new object[] { tags.name, tags.title, tags.duration });
+            }
             File.Delete(made);
         }
 

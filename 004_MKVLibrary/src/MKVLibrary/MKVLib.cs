@@ -54,6 +54,7 @@ namespace MKVLibrary
         static bool attachmentsWritten = false;
         static bool cuesWritten = false;
         static bool readComplete = false;
+        static bool infoRead = false;
 
         static LinkedList<stackElement> backTrace = new LinkedList<stackElement>();
 
@@ -401,6 +402,7 @@ namespace MKVLibrary
             }
 
             segmentInfoOffset = br.BaseStream.Position - IDPlusLen;
+            infoRead = true;
 
             ProcessSubElements(len);
         }
@@ -706,6 +708,7 @@ namespace MKVLibrary
 
             timecodeScale = 1000000;
             readComplete = false;
+            infoRead = false;
 
             backTrace = new LinkedList<stackElement>();
 
@@ -779,6 +782,15 @@ namespace MKVLibrary
                     ep(mkid.len);
                     backTrace.RemoveLast();
                 }
+            }
+
+            //an Info written after the clusters is found only through the SeekHead: read it there
+            if (!infoRead && segmentInfoOffset != -1)
+            {
+                br.BaseStream.Seek(segmentInfoOffset, SeekOrigin.Begin);
+                mkid = GetID();
+                readComplete = false;
+                Info(mkid.len);
             }
 
             if (segmentOffset == -1)
