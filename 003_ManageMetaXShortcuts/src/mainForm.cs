@@ -234,9 +234,9 @@ namespace ManageMetaXShortcuts
                 LogStatus("Couldn't find Appication data.");
                 return "";
             }
-            // The result is the path up to the folder before the one holding
-            // "ManageMetaXShortcuts", plus the SendTo folder. For a path like
-            // "...\Roaming\Vendor\ManageMetaXShortcuts\1.0" this yields
+            // The result is the path up to the first folder named "ManageMetaXShortcuts" (the
+            // company folder, which the build names so), plus the SendTo folder. For a path like
+            // "...\Roaming\ManageMetaXShortcuts\ManageMetaXShortcuts\1.0" this yields
             // "...\Roaming\Microsoft\Windows\SendTo".
             sDir = sDir.Substring(0, iPos) + "\\Microsoft\\Windows\\SendTo";
             return sDir;
