@@ -1,5 +1,5 @@
 ' Stand-in for the managed wrapper over the mp4v2 C library, which can't be had here. It offers only
-' the members 002_MetaX calls and hands the iTunes-style tag work to TagLibSharp; the Nero 'chpl'
+' the members MetaX calls and hands the iTunes-style tag work to TagLibSharp; the Nero 'chpl'
 ' chapter list, the track language and the video track queries are read and written by own code.
 ' Handles are keys into tables of open files and of pending tag edits.
 Imports System.IO
