@@ -955,7 +955,7 @@ namespace MKVLibrary
 
         static void WriteData(MKVTags tags)
         {
-            byte[] chapterData;
+            byte[] blockData;
             long len;
             long extraLength;
             int fieldLen;
@@ -1031,8 +1031,8 @@ namespace MKVLibrary
                 }
             }
 
-            chapterData = CreateTags(tags);
-            if (chapterData == null || chapterData.Length < 16)
+            blockData = CreateTags(tags);
+            if (blockData == null || blockData.Length < 16)
             {
                 if (tagsOffset != -1)
                 {
@@ -1044,7 +1044,7 @@ namespace MKVLibrary
             }
             else
             {
-                segmentLengthGrowth += ReplaceBlock(ref tagsOffset, chapterData);
+                segmentLengthGrowth += ReplaceBlock(ref tagsOffset, blockData);
 
                 if (debugging)
                     debugFile.WriteLine("tags increase segment by " + dah(segmentLengthGrowth));
@@ -1056,13 +1056,13 @@ namespace MKVLibrary
                 {
                     if (tags.coverArt.data != null || tags.KodiNFO.data != null)
                     {
-                        chapterData = CreateAttachments(tags);
+                        blockData = CreateAttachments(tags);
 
                         if (debugging)
                             debugFile.WriteLine("Writing attachments at " + dah(attachmentsOffset)
-                                + " with length " + dah(chapterData.Length));
+                                + " with length " + dah(blockData.Length));
 
-                        extraLength = ReplaceBlock(ref attachmentsOffset, chapterData);
+                        extraLength = ReplaceBlock(ref attachmentsOffset, blockData);
                         segmentLengthGrowth += extraLength;
 
                         if (debugging)
@@ -1086,8 +1086,8 @@ namespace MKVLibrary
                     if (debugging)
                         debugFile.WriteLine("Creating a new attachment at " + dah(attachmentsOffset));
 
-                    chapterData = CreateAttachments(tags);
-                    extraLength = ReplaceBlock(ref attachmentsOffset, chapterData);
+                    blockData = CreateAttachments(tags);
+                    extraLength = ReplaceBlock(ref attachmentsOffset, blockData);
                     segmentLengthGrowth += extraLength;
 
                     if (debugging)
@@ -1116,9 +1116,9 @@ namespace MKVLibrary
                         if (debugging)
                             debugFile.WriteLine("Replacing chapters at " + dah(chaptersOffset));
 
-                        chapterData = CreateChapters(tags.chapters);
+                        blockData = CreateChapters(tags.chapters);
 
-                        extraLength = ReplaceBlock(ref chaptersOffset, chapterData);
+                        extraLength = ReplaceBlock(ref chaptersOffset, blockData);
                         segmentLengthGrowth += extraLength;
 
                         if (debugging)
@@ -1130,8 +1130,8 @@ namespace MKVLibrary
                     if (debugging)
                         debugFile.WriteLine("Creating new chapters at " + dah(chaptersOffset));
 
-                    chapterData = CreateChapters(tags.chapters);
-                    extraLength = ReplaceBlock(ref chaptersOffset, chapterData);
+                    blockData = CreateChapters(tags.chapters);
+                    extraLength = ReplaceBlock(ref chaptersOffset, blockData);
                     segmentLengthGrowth += extraLength;
 
                     if (debugging)
