@@ -960,7 +960,7 @@ namespace MKVLibrary
             long extraLength;
             int fieldLen;
             MKID mki = new MKID();
-            bool insertedSuccessfully = false;
+            bool foundVoid = false;
             voidSegment insertedVoid = new voidSegment();
 
             clustersWritten = false;
@@ -1009,14 +1009,14 @@ namespace MKVLibrary
                         //the new Info's size field may take 2 bytes more, and the Void left after it at least 2
                         if (void1.len >= len + 4)
                         {
-                            insertedSuccessfully = true;
+                            foundVoid = true;
                             insertedVoid = void1;
 
                             break;
                         }
                     }
 
-                    if (!insertedSuccessfully)
+                    if (!foundVoid)
                     {
                         bw.BaseStream.Seek(0, SeekOrigin.End);
                         WriteInfo(tags.name, -1);
