@@ -872,15 +872,15 @@ namespace MKVLibrary
 
         static void WriteInfo(string newTitle, long offset)
         {
-            long orgSegOff, insideSeg, voidSize;
+            long leftoverLength, sizeFieldLength, infoDataSize;
             byte[] ba;
             MKID mki = new MKID();
             int origdslen = 0;
-            bool newSeg = false;
+            bool appendNewInfo = false;
 
             if (offset == -1)
             {
-                newSeg = true;
+                appendNewInfo = true;
                 offset = bw.BaseStream.Length;
             }
             else
@@ -895,12 +895,12 @@ namespace MKVLibrary
                 ba = new byte[] { 0x15, 0x49, 0xA9, 0x66, 32, 0, 0 };
                 bw.BaseStream.Position = offset;
                 bw.Write(ba);
-                insideSeg = 3;
+                sizeFieldLength = 3;
             }
             else
             {
-                insideSeg = origdslen;
-                bw.BaseStream.Position = offset + 4 + insideSeg;
+                sizeFieldLength = origdslen;
+                bw.BaseStream.Position = offset + 4 + sizeFieldLength;
             }
 
             ba = new byte[] { 0x2A, 0xD7, 0xB1 };
@@ -934,18 +934,18 @@ namespace MKVLibrary
 
             long newEnd = bw.BaseStream.Position;
 
-            if (!newSeg)
+            if (!appendNewInfo)
             {
-                voidSize = bw.BaseStream.Position - offset - 4 - insideSeg;
-                orgSegOff = (mki.len + mki.IDLen + mki.dsLen) - bw.BaseStream.Position + offset;
+                infoDataSize = bw.BaseStream.Position - offset - 4 - sizeFieldLength;
+                leftoverLength = (mki.len + mki.IDLen + mki.dsLen) - bw.BaseStream.Position + offset;
 
-                CreateVoid(newEnd, orgSegOff, true);
+                CreateVoid(newEnd, leftoverLength, true);
             }
             else
-                voidSize = bw.BaseStream.Position - offset - 7;
+                infoDataSize = bw.BaseStream.Position - offset - 7;
 
             bw.BaseStream.Position = offset + 4;
-            PutDataSize(voidSize, false);
+            PutDataSize(infoDataSize, false);
 
             bw.BaseStream.Position = newEnd;
 
