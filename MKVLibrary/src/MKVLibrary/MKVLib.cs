@@ -3231,23 +3231,23 @@ namespace MKVLibrary
             if (debugging)
                 debugFile.WriteLine("Increasing segment by " + dah(len));
 
-            long origdslen;
+            long segmentDataSize;
             int fieldLen;
 
             if (len == 0)
                 return;
 
             br.BaseStream.Seek(segmentOffset + 4, SeekOrigin.Begin);
-            origdslen = GetDataSize(out fieldLen);
+            segmentDataSize = GetDataSize(out fieldLen);
             bw.BaseStream.Seek(segmentOffset + 4, SeekOrigin.Begin);
 
-            origdslen = origdslen + len;
+            segmentDataSize = segmentDataSize + len;
 
-            if (PutDataSize(origdslen, false) == false)
+            if (PutDataSize(segmentDataSize, false) == false)
                 RaiseCustomException("Can't increase size of Segment Element");
 
             if (debugging)
-                debugFile.WriteLine("Segment size increased to " + dah(origdslen));
+                debugFile.WriteLine("Segment size increased to " + dah(segmentDataSize));
 
             bw.Flush();
         }
