@@ -2843,7 +2843,7 @@ namespace MKVLibrary
         static MKVTags FillTags(bool readOnly)
         {
             long len;
-            long endOfTag;
+            long tagsDataStart;
             int fieldLen;
             MKID mki;
 
@@ -2866,9 +2866,9 @@ namespace MKVLibrary
                 }
 
                 dumpLevel++;
-                endOfTag = br.BaseStream.Position;
+                tagsDataStart = br.BaseStream.Position;
 
-                while (br.BaseStream.Position < endOfTag + len)
+                while (br.BaseStream.Position < tagsDataStart + len)
                 {
                     mki = GetID();
 
