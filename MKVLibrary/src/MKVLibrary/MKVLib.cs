@@ -3132,7 +3132,7 @@ namespace MKVLibrary
 
         static void ReadTag(long len, ref MKVTags tags)
         {
-            string localTargetType;
+            string fullTagName;
             MKID mki;
             long endOfTag;
             long start;
@@ -3144,7 +3144,7 @@ namespace MKVLibrary
             start = br.BaseStream.Position - IDPlusLen;
             origlen = len + IDPlusLen;
 
-            localTargetType = "";
+            fullTagName = "";
 
             dumpLevel += 2;
             string thisTargetType = "";
@@ -3203,23 +3203,23 @@ namespace MKVLibrary
             {
                 if (oldData.tagName == "")
                 {
-                    localTargetType = "";
+                    fullTagName = "";
                     continue;
                 }
 
                 if (thisTargetType != null
                     && thisTargetType != "")
-                    localTargetType = thisTargetType + "." + oldData.tagName;
+                    fullTagName = thisTargetType + "." + oldData.tagName;
                 else
-                    localTargetType = oldData.tagName;
+                    fullTagName = oldData.tagName;
 
-                if (DecodeTag(ref tags, localTargetType, oldData.tagString) == false)
+                if (DecodeTag(ref tags, fullTagName, oldData.tagString) == false)
                 {
-                    extData = new tagData(localTargetType, oldData.tagString);
+                    extData = new tagData(fullTagName, oldData.tagString);
                     listOfUnknownTags.Add(extData);
                 }
 
-                localTargetType = "";
+                fullTagName = "";
             }
 
             dumpLevel -= 2;
