@@ -2008,7 +2008,7 @@ namespace MKVLibrary
             int pos;
             byte[] nameBytes;
             byte[] fieldLenChapBytes, fieldLenTitleBytes;
-            byte[] chapterLengthBytes, titleLengthBytes, displayLengthBytes;
+            byte[] startTimeSizeField, titleLengthBytes, endTimeSizeField;
             byte[] chapData;
             long startTime, endTime;
             byte[] longBytes;
@@ -2025,12 +2025,12 @@ namespace MKVLibrary
                 nameBytes = encoding.GetBytes(chapters[i].title);
                 titleLengthBytes = CreateDataSizeField(nameBytes.Length);
                 fieldLenTitleBytes = CreateDataSizeField(nameBytes.Length + titleLengthBytes.Length + 1);
-                chapterLengthBytes = CreateDataSizeField(GetDataSizeLength(startTime));
-                displayLengthBytes = CreateDataSizeField(GetDataSizeLength(endTime));
+                startTimeSizeField = CreateDataSizeField(GetDataSizeLength(startTime));
+                endTimeSizeField = CreateDataSizeField(GetDataSizeLength(endTime));
 
                 len = (4 + titleLengthBytes.Length + fieldLenTitleBytes.Length
-                    + chapterLengthBytes.Length + GetDataSizeLength(startTime)
-                    + displayLengthBytes.Length + GetDataSizeLength(endTime)
+                    + startTimeSizeField.Length + GetDataSizeLength(startTime)
+                    + endTimeSizeField.Length + GetDataSizeLength(endTime)
                     + nameBytes.Length);
 
                 fieldLenChapBytes = CreateDataSizeField(len);
@@ -2088,12 +2088,12 @@ namespace MKVLibrary
                 nameBytes = encoding.GetBytes(chapters[j].title);
                 titleLengthBytes = CreateDataSizeField(nameBytes.Length);
                 fieldLenTitleBytes = CreateDataSizeField(nameBytes.Length + titleLengthBytes.Length + 1 + 6);
-                chapterLengthBytes = CreateDataSizeField(GetDataSizeLength(startTime));
-                displayLengthBytes = CreateDataSizeField(GetDataSizeLength(endTime));
+                startTimeSizeField = CreateDataSizeField(GetDataSizeLength(startTime));
+                endTimeSizeField = CreateDataSizeField(GetDataSizeLength(endTime));
 
                 len = (4 + titleLengthBytes.Length + fieldLenTitleBytes.Length
-                    + chapterLengthBytes.Length + GetDataSizeLength(startTime)
-                    + displayLengthBytes.Length + GetDataSizeLength(endTime)
+                    + startTimeSizeField.Length + GetDataSizeLength(startTime)
+                    + endTimeSizeField.Length + GetDataSizeLength(endTime)
                     + nameBytes.Length + 11 + 7 + 6);
                 fieldLenChapBytes = CreateDataSizeField(len);
 
@@ -2113,8 +2113,8 @@ namespace MKVLibrary
                     chapData[pos++] = longBytes[i];
 
                 chapData[pos++] = 0x91;
-                for (i = chapterLengthBytes.Length - 1; i >= 0; i--)
-                    chapData[pos++] = chapterLengthBytes[i];
+                for (i = startTimeSizeField.Length - 1; i >= 0; i--)
+                    chapData[pos++] = startTimeSizeField[i];
                 longBytes = BitConverter.GetBytes(startTime);
                 numberLength = GetDataSizeLength(startTime);
                 for (i = numberLength - 1; i >= 0; i--)
@@ -2130,8 +2130,8 @@ namespace MKVLibrary
                 chapData[pos++] = 0x01;
 
                 chapData[pos++] = 0x92;
-                for (i = displayLengthBytes.Length - 1; i >= 0; i--)
-                    chapData[pos++] = displayLengthBytes[i];
+                for (i = endTimeSizeField.Length - 1; i >= 0; i--)
+                    chapData[pos++] = endTimeSizeField[i];
 
                 longBytes = BitConverter.GetBytes(endTime);
                 numberLength = GetDataSizeLength(endTime);
