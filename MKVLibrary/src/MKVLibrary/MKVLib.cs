@@ -2365,9 +2365,9 @@ namespace MKVLibrary
         {
             int len, pos, i;
             byte[] nameBytes;
-            byte[] tag80Len, tag63CABytes;
+            byte[] targetsSizeField, tag63CABytes;
             byte[] tagFinalLen;
-            List<byte> tag80Bytes = new List<byte>();
+            List<byte> targetsBytes = new List<byte>();
             List<byte> subTagBytes = new List<byte>();
             bool allNull = true;
 
@@ -2385,28 +2385,28 @@ namespace MKVLibrary
             tag63CABytes = CreateDataSizeField(nameBytes.Length);
             len = len + 6 + tag63CABytes.Length;
 
-            tag80Len = CreateDataSizeField(len);
+            targetsSizeField = CreateDataSizeField(len);
 
-            tag80Bytes.Add(0x63);
-            tag80Bytes.Add(0xC0);
+            targetsBytes.Add(0x63);
+            targetsBytes.Add(0xC0);
 
-            for (i = tag80Len.Length - 1; i >= 0; i--)
-                tag80Bytes.Add(tag80Len[i]);
+            for (i = targetsSizeField.Length - 1; i >= 0; i--)
+                targetsBytes.Add(targetsSizeField[i]);
 
-            tag80Bytes.Add(0x68);
-            tag80Bytes.Add(0xCA);
-            tag80Bytes.Add(0x81);
-            tag80Bytes.Add(groupNumber);
+            targetsBytes.Add(0x68);
+            targetsBytes.Add(0xCA);
+            targetsBytes.Add(0x81);
+            targetsBytes.Add(groupNumber);
 
-            tag80Bytes.Add(0x63);
-            tag80Bytes.Add(0xCA);
+            targetsBytes.Add(0x63);
+            targetsBytes.Add(0xCA);
 
             for (i = tag63CABytes.Length - 1; i >= 0; i--)
-                tag80Bytes.Add(tag63CABytes[i]);
+                targetsBytes.Add(tag63CABytes[i]);
 
             foreach (byte b in nameBytes)
             {
-                tag80Bytes.Add(b);
+                targetsBytes.Add(b);
             }
 
             foreach (complexTag cTag in cTags)
@@ -2415,7 +2415,7 @@ namespace MKVLibrary
                     CreateNameValue(ref subTagBytes, cTag.tagName, cTag.tagValue);
             }
 
-            len = subTagBytes.Count + tag80Bytes.Count;
+            len = subTagBytes.Count + targetsBytes.Count;
 
             tagFinalLen = CreateDataSizeField(len);
 
@@ -2433,7 +2433,7 @@ namespace MKVLibrary
                 nameBytes[pos++] = tagFinalLen[i];
             }
 
-            foreach (byte b in tag80Bytes)
+            foreach (byte b in targetsBytes)
             {
                 nameBytes[pos++] = b;
             }
