@@ -2623,15 +2623,15 @@ namespace MKVLibrary
         static byte[] CreateTags(MKVTags tags)
         {
             byte[] data = CreateSimpleTags(tags);
-            byte[] data2 = CreateComplexTags(tags);
+            byte[] complexTags = CreateComplexTags(tags);
 
             if (data.Length == 0 &&
                 listOfTags.Count == 0
-                && data2.Length == 0)
+                && complexTags.Length == 0)
                 return null;
 
             int count, len;
-            byte[] out1, out2;
+            byte[] keptTrackTags, sizeField;
             int pos;
 
             int oldLen = 0;
@@ -2639,20 +2639,20 @@ namespace MKVLibrary
             foreach (byte[] ba in listOfTags)
                 oldLen += ba.Length;
 
-            out1 = new byte[oldLen];
+            keptTrackTags = new byte[oldLen];
 
             count = 0;
 
             foreach (byte[] ba in listOfTags)
             {
-                ba.CopyTo(out1, count);
+                ba.CopyTo(keptTrackTags, count);
                 count += ba.Length;
             }
 
-            len = data.Length + data2.Length + out1.Length;
-            out2 = CreateDataSizeField(len);
+            len = data.Length + complexTags.Length + keptTrackTags.Length;
+            sizeField = CreateDataSizeField(len);
 
-            len += out2.Length + 4;
+            len += sizeField.Length + 4;
 
             byte[] returnArray = new byte[len];
             pos = 0;
@@ -2662,10 +2662,10 @@ namespace MKVLibrary
             returnArray[pos++] = 0xC3;
             returnArray[pos++] = 0x67;
 
-            for (count = out2.Length - 1; count >= 0; count--) returnArray[pos++] = out2[count];
+            for (count = sizeField.Length - 1; count >= 0; count--) returnArray[pos++] = sizeField[count];
             foreach (byte b in data) returnArray[pos++] = b;
-            foreach (byte b in data2) returnArray[pos++] = b;
-            foreach (byte b in out1) returnArray[pos++] = b;
+            foreach (byte b in complexTags) returnArray[pos++] = b;
+            foreach (byte b in keptTrackTags) returnArray[pos++] = b;
 
             if (debugging)
                 debugFile.WriteLine("Created tags of length " + dah(returnArray.Length));
