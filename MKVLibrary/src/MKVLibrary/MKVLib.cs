@@ -3324,7 +3324,7 @@ namespace MKVLibrary
             long prevLen = br.BaseStream.Position - offset;
             //jump over remaining length of block
             br.BaseStream.Seek(mki.len, SeekOrigin.Current);
-            byte[] assBlock;
+            byte[] sizeField;
             int fieldLen;
 
             if (br.BaseStream.Position >= br.BaseStream.Length)
@@ -3341,11 +3341,11 @@ namespace MKVLibrary
                 }
 
                 bw.Write((byte)0xEC);
-                assBlock = CreateDataSizeField(newLen - mki.dsLen - 1, mki.dsLen);
+                sizeField = CreateDataSizeField(newLen - mki.dsLen - 1, mki.dsLen);
 
-                for (int i = assBlock.Length - 1; i >= 0; i--)
+                for (int i = sizeField.Length - 1; i >= 0; i--)
                 {
-                    bw.Write(assBlock[i]);
+                    bw.Write(sizeField[i]);
                 }
                 bw.Flush();
 
@@ -3365,11 +3365,11 @@ namespace MKVLibrary
                 mki.len = mki.len + (newLen + fieldLen + prevLen - 8);
                 bw.BaseStream.Position = offset;
                 bw.Write((byte)0xEC);
-                assBlock = CreateDataSizeField(mki.len, 8);
+                sizeField = CreateDataSizeField(mki.len, 8);
 
-                for (int i = assBlock.Length - 1; i >= 0; i--)
+                for (int i = sizeField.Length - 1; i >= 0; i--)
                 {
-                    bw.Write(assBlock[i]);
+                    bw.Write(sizeField[i]);
                 }
                 bw.Flush();
 
@@ -3383,13 +3383,13 @@ namespace MKVLibrary
                         debugFile.WriteLine("Turning the block into a void");
 
                     mki.len = mki.len + ((long)System.Math.Ceiling((double)mki.ID.Length / 2) - 9 + mki.dsLen);
-                    assBlock = CreateDataSizeField(mki.len, 8);
+                    sizeField = CreateDataSizeField(mki.len, 8);
                     bw.BaseStream.Position = offset;
                     bw.Write((byte)0xEC);
 
-                    for (int i = assBlock.Length - 1; i >= 0; i--)
+                    for (int i = sizeField.Length - 1; i >= 0; i--)
                     {
-                        bw.Write(assBlock[i]);
+                        bw.Write(sizeField[i]);
                     }
                     bw.Flush();
                 }
@@ -3603,7 +3603,7 @@ namespace MKVLibrary
         {
             int origlen;
             int fieldLen;
-            byte[] assBlock;
+            byte[] sizeField;
             int i;
 
             if (forceDataLen == -1)
@@ -3625,10 +3625,10 @@ namespace MKVLibrary
             if (fieldLen > origlen)
                 return false;
 
-            assBlock = CreateDataSizeField(len, origlen);
+            sizeField = CreateDataSizeField(len, origlen);
 
-            for (i = assBlock.Length - 1; i >= 0; i--)
-                bw.Write(assBlock[i]);
+            for (i = sizeField.Length - 1; i >= 0; i--)
+                bw.Write(sizeField[i]);
 
             return true;
         }
