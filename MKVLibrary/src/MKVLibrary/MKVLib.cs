@@ -3642,33 +3642,33 @@ namespace MKVLibrary
                 forceLen = GetDataSizeLength(blockLength);
             }
 
-            long fk;
+            long markedSize;
 
             switch (forceLen)
             {
                 case 1:
-                    fk = 0x80 + blockLength;
+                    markedSize = 0x80 + blockLength;
                     break;
                 case 2:
-                    fk = 0x4000 + blockLength;
+                    markedSize = 0x4000 + blockLength;
                     break;
                 case 3:
-                    fk = 0x200000 + blockLength;
+                    markedSize = 0x200000 + blockLength;
                     break;
                 case 4:
-                    fk = 0x10000000 + blockLength;
+                    markedSize = 0x10000000 + blockLength;
                     break;
                 case 5:
-                    fk = 0x800000000 + blockLength;
+                    markedSize = 0x800000000 + blockLength;
                     break;
                 case 6:
-                    fk = 0x40000000000 + blockLength;
+                    markedSize = 0x40000000000 + blockLength;
                     break;
                 case 7:
-                    fk = 0x2000000000000 + blockLength;
+                    markedSize = 0x2000000000000 + blockLength;
                     break;
                 case 8:
-                    fk = 0x100000000000000 + blockLength;
+                    markedSize = 0x100000000000000 + blockLength;
                     break;
                 default:
                     return null;
@@ -3679,7 +3679,7 @@ namespace MKVLibrary
 
             for (i = 0; i < forceLen; i++)
             {
-                oArr[i] = (byte)((fk >> (8 * i)) & 0xFF);
+                oArr[i] = (byte)((markedSize >> (8 * i)) & 0xFF);
             }
 
             return oArr;
