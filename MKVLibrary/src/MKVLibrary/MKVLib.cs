@@ -1732,7 +1732,7 @@ namespace MKVLibrary
         static void GetAttachments()
         {
             MKID mki;
-            long newlen, len;
+            long newlen, endOfAttachments;
             int fieldLen;
             coverData cd;
 
@@ -1753,10 +1753,10 @@ namespace MKVLibrary
                     + dah(newlen + 4 + fieldLen));
             }
 
-            len = br.BaseStream.Position + newlen;
+            endOfAttachments = br.BaseStream.Position + newlen;
             dumpLevel++;
 
-            while (br.BaseStream.Position < len)
+            while (br.BaseStream.Position < endOfAttachments)
             {
                 mki = GetID();
 
