@@ -2184,25 +2184,25 @@ namespace MKVLibrary
 
             int fieldLen;
             long newlen = GetDataSize(out fieldLen);
-            long len;
+            long endOfChapters;
             if (debugging)
             {
                 debugFile.WriteLine(dumpLevel.ToString()
                     + "\tChapters\t" + dah(chaptersOffset) + "\t" + dah(newlen));
             }
 
-            len = br.BaseStream.Position + newlen;
+            endOfChapters = br.BaseStream.Position + newlen;
 
             dumpLevel = dumpLevel + 2;
 
-            while (br.BaseStream.Position < len)
+            while (br.BaseStream.Position < endOfChapters)
             {
                 mki = GetID();
 
                 switch (mki.ID)
                 {
                     case "45B9":
-                        len = br.BaseStream.Position + mki.len;
+                        endOfChapters = br.BaseStream.Position + mki.len;
                         break;
                     case "45BC":
                         ChapterEditionUID = (ulong)ReadNumber(mki.len);
