@@ -304,8 +304,8 @@ namespace MKVLibrary
             if (debugging)
             {
                 debugFile.WriteLine(dumpLevel.ToString() + "\tVoid\t"
-                    + dah(br.BaseStream.Position - IDPlusLen) + "\t"
-                    + dah(len + IDPlusLen));
+                    + DecAndHex(br.BaseStream.Position - IDPlusLen) + "\t"
+                    + DecAndHex(len + IDPlusLen));
             }
 
             void1.offset = br.BaseStream.Position - IDPlusLen;
@@ -341,8 +341,8 @@ namespace MKVLibrary
                     if (debugging)
                     {
                         debugFile.WriteLine(dumpLevel.ToString()
-                            + "\t" + IDToString(mkid.ID) + "\t" + dah(mkid.offset) + "\t"
-                            + dah(mkid.len + IDPlusLen));
+                            + "\t" + IDToString(mkid.ID) + "\t" + DecAndHex(mkid.offset) + "\t"
+                            + DecAndHex(mkid.len + IDPlusLen));
                     }
 
                     ep = ProcessorFunctions[(int)EPIndex.SkipElement];
@@ -372,7 +372,7 @@ namespace MKVLibrary
                     if (debugging)
                     {
                         debugFile.WriteLine(dumpLevel.ToString() + "\tSegment\t"
-                            + dah(segmentOffset) + "\t" + dah(mkst.len + IDPlusLen)
+                            + DecAndHex(segmentOffset) + "\t" + DecAndHex(mkst.len + IDPlusLen)
                             + "Error: the segment length is greater than the file length");
                     }
                     len = br.BaseStream.Length - br.BaseStream.Position;
@@ -383,8 +383,8 @@ namespace MKVLibrary
                 if (debugging)
                 {
                     debugFile.WriteLine(dumpLevel.ToString() + "\tSegment\t"
-                        + dah(segmentOffset) + "\t"
-                        + dah(mkst.len + IDPlusLen));
+                        + DecAndHex(segmentOffset) + "\t"
+                        + DecAndHex(mkst.len + IDPlusLen));
                 }
             }
 
@@ -397,8 +397,8 @@ namespace MKVLibrary
             if (debugging)
             {
                 debugFile.WriteLine(dumpLevel.ToString()
-                    + "\tInfo\t" + dah(br.BaseStream.Position - IDPlusLen) + "\t"
-                    + dah(len + IDPlusLen));
+                    + "\tInfo\t" + DecAndHex(br.BaseStream.Position - IDPlusLen) + "\t"
+                    + DecAndHex(len + IDPlusLen));
             }
 
             segmentInfoOffset = br.BaseStream.Position - IDPlusLen;
@@ -496,8 +496,8 @@ namespace MKVLibrary
                 if (debugging)
                 {
                     debugFile.WriteLine(dumpLevel.ToString()
-                        + "\tSeekHead\t" + dah(mkst.offset) + "\t"
-                        + dah(mkst.len + IDPlusLen));
+                        + "\tSeekHead\t" + DecAndHex(mkst.offset) + "\t"
+                        + DecAndHex(mkst.len + IDPlusLen));
                 }
             }
 
@@ -511,8 +511,8 @@ namespace MKVLibrary
             if (debugging)
             {
                 debugFile.WriteLine(dumpLevel.ToString()
-                    + "\tSeek\t" + dah(br.BaseStream.Position - 3) + "\t"
-                    + dah(len + IDPlusLen));
+                    + "\tSeek\t" + DecAndHex(br.BaseStream.Position - 3) + "\t"
+                    + DecAndHex(len + IDPlusLen));
             }
 
             ProcessSubElements(len);
@@ -527,8 +527,8 @@ namespace MKVLibrary
             if (debugging)
             {
                 debugFile.WriteLine(dumpLevel.ToString()
-                    + "\tSeekID\t" + dah(pos - 3) + "\t"
-                    + dah(len + IDPlusLen) + "\tID: " + SeekIDToString(lastSeekID));
+                    + "\tSeekID\t" + DecAndHex(pos - 3) + "\t"
+                    + DecAndHex(len + IDPlusLen) + "\tID: " + SeekIDToString(lastSeekID));
             }
         }
 
@@ -611,8 +611,8 @@ namespace MKVLibrary
 
             if (debugging)
             {
-                debugFile.WriteLine(dumpLevel.ToString() + "\tSeek Position\t" + dah(pos) + "\t"
-                    + dah(len + IDPlusLen) + "\t" + dah(value));
+                debugFile.WriteLine(dumpLevel.ToString() + "\tSeek Position\t" + DecAndHex(pos) + "\t"
+                    + DecAndHex(len + IDPlusLen) + "\t" + DecAndHex(value));
             }
 
             switch (lastSeekID)
@@ -657,13 +657,13 @@ namespace MKVLibrary
         }
 
 
-        static string dah(int num)
+        static string DecAndHex(int num)
         {
             return num.ToString() + "(0X" + num.ToString("X4") + ")";
         }
 
 
-        static string dah(long num)
+        static string DecAndHex(long num)
         {
             return num.ToString() + "(0X" + num.ToString("X4") + ")";
         }
@@ -743,7 +743,7 @@ namespace MKVLibrary
                     if (debugging)
                     {
                         debugFile.WriteLine(dumpLevel.ToString() + "\t"
-                            + mkelem.FriendlyName + "\t" + dah(mkid.offset) + "\t" + dah(mkid.len));
+                            + mkelem.FriendlyName + "\t" + DecAndHex(mkid.offset) + "\t" + DecAndHex(mkid.len));
                     }
 
                     ep = ProcessorFunctions[(int)EPIndex.SkipElement];
@@ -773,7 +773,7 @@ namespace MKVLibrary
                         if (debugging)
                         {
                             debugFile.WriteLine(dumpLevel.ToString() + "\t"
-                                + mkelem.FriendlyName + "\t" + dah(mkid.offset) + "\t" + dah(mkid.len));
+                                + mkelem.FriendlyName + "\t" + DecAndHex(mkid.offset) + "\t" + DecAndHex(mkid.len));
                         }
 
                         ep = ProcessorFunctions[(int)EPIndex.SkipElement];
@@ -1047,7 +1047,7 @@ namespace MKVLibrary
                 segmentLengthGrowth += ReplaceBlock(ref tagsOffset, blockData);
 
                 if (debugging)
-                    debugFile.WriteLine("tags increase segment by " + dah(segmentLengthGrowth));
+                    debugFile.WriteLine("tags increase segment by " + DecAndHex(segmentLengthGrowth));
             }
 
             if (tags.coverArtToggle || tags.KodiNFOToggle)
@@ -1059,19 +1059,19 @@ namespace MKVLibrary
                         blockData = CreateAttachments(tags);
 
                         if (debugging)
-                            debugFile.WriteLine("Writing attachments at " + dah(attachmentsOffset)
-                                + " with length " + dah(blockData.Length));
+                            debugFile.WriteLine("Writing attachments at " + DecAndHex(attachmentsOffset)
+                                + " with length " + DecAndHex(blockData.Length));
 
                         extraLength = ReplaceBlock(ref attachmentsOffset, blockData);
                         segmentLengthGrowth += extraLength;
 
                         if (debugging)
-                            debugFile.WriteLine("attachments increase segment by " + dah(extraLength));
+                            debugFile.WriteLine("attachments increase segment by " + DecAndHex(extraLength));
                     }
                     else
                     {
                         if (debugging)
-                            debugFile.WriteLine("Deleting attachments at " + dah(attachmentsOffset));
+                            debugFile.WriteLine("Deleting attachments at " + DecAndHex(attachmentsOffset));
 
                         br.BaseStream.Seek(attachmentsOffset + 4, SeekOrigin.Begin);
                         len = GetDataSize(out fieldLen);
@@ -1084,14 +1084,14 @@ namespace MKVLibrary
                 else if (tags.coverArt.data != null || tags.KodiNFO.data != null)
                 {
                     if (debugging)
-                        debugFile.WriteLine("Creating a new attachment at " + dah(attachmentsOffset));
+                        debugFile.WriteLine("Creating a new attachment at " + DecAndHex(attachmentsOffset));
 
                     blockData = CreateAttachments(tags);
                     extraLength = ReplaceBlock(ref attachmentsOffset, blockData);
                     segmentLengthGrowth += extraLength;
 
                     if (debugging)
-                        debugFile.WriteLine("attachments increase segment by " + dah(extraLength));
+                        debugFile.WriteLine("attachments increase segment by " + DecAndHex(extraLength));
                 }
             }
 
@@ -1102,7 +1102,7 @@ namespace MKVLibrary
                     if (tags.chapters == null || tags.chapters.Length == 0)
                     {
                         if (debugging)
-                            debugFile.WriteLine("Deleting chapters at " + dah(chaptersOffset));
+                            debugFile.WriteLine("Deleting chapters at " + DecAndHex(chaptersOffset));
 
                         br.BaseStream.Seek(chaptersOffset + 4, SeekOrigin.Begin);
                         len = GetDataSize(out fieldLen);
@@ -1114,7 +1114,7 @@ namespace MKVLibrary
                     else
                     {
                         if (debugging)
-                            debugFile.WriteLine("Replacing chapters at " + dah(chaptersOffset));
+                            debugFile.WriteLine("Replacing chapters at " + DecAndHex(chaptersOffset));
 
                         blockData = CreateChapters(tags.chapters);
 
@@ -1122,20 +1122,20 @@ namespace MKVLibrary
                         segmentLengthGrowth += extraLength;
 
                         if (debugging)
-                            debugFile.WriteLine("chapters increase segment by " + dah(extraLength));
+                            debugFile.WriteLine("chapters increase segment by " + DecAndHex(extraLength));
                     }
                 }
                 else if (tags.chapters != null && tags.chapters.Length != 0)
                 {
                     if (debugging)
-                        debugFile.WriteLine("Creating new chapters at " + dah(chaptersOffset));
+                        debugFile.WriteLine("Creating new chapters at " + DecAndHex(chaptersOffset));
 
                     blockData = CreateChapters(tags.chapters);
                     extraLength = ReplaceBlock(ref chaptersOffset, blockData);
                     segmentLengthGrowth += extraLength;
 
                     if (debugging)
-                        debugFile.WriteLine("chapters increase segment by " + dah(extraLength));
+                        debugFile.WriteLine("chapters increase segment by " + DecAndHex(extraLength));
                 }
             }
 
@@ -1162,7 +1162,7 @@ namespace MKVLibrary
 
                 if (debugging)
                 {
-                    debugFile.WriteLine("Primary seekhead size: " + dah(origsize));
+                    debugFile.WriteLine("Primary seekhead size: " + DecAndHex(origsize));
                 }
 
                 byte[] primarySeekHead = CreatePrimarySeekHead(secondarySeekHeadOffset, origsize, true);
@@ -1176,7 +1176,7 @@ namespace MKVLibrary
                 else
                 {
                     if (debugging)
-                        debugFile.WriteLine("Writing out primary seekhead at " + dah(seekHeadOffset));
+                        debugFile.WriteLine("Writing out primary seekhead at " + DecAndHex(seekHeadOffset));
 
                     bw.BaseStream.Seek(seekHeadOffset, SeekOrigin.Begin);
 
@@ -1190,8 +1190,8 @@ namespace MKVLibrary
                     if (origsize > 0)
                     {
                         if (debugging)
-                            debugFile.WriteLine("Creating a void at " + dah(bw.BaseStream.Position)
-                                + " for len " + dah(origsize));
+                            debugFile.WriteLine("Creating a void at " + DecAndHex(bw.BaseStream.Position)
+                                + " for len " + DecAndHex(origsize));
 
                         CreateVoid(bw.BaseStream.Position, origsize, true);
                     }
@@ -1209,7 +1209,7 @@ namespace MKVLibrary
                         //If the secondary exists and has changed in size, write it out as a void and write
                         //it again at a new location
                         if (debugging)
-                            debugFile.WriteLine("Creating a secondary seekhead at " + dah(secondarySeekHeadOffset));
+                            debugFile.WriteLine("Creating a secondary seekhead at " + DecAndHex(secondarySeekHeadOffset));
 
                         //The logic here is the same as the logic for tags, attachments, etc.               
                         diff = ReplaceBlock(ref secondarySeekHeadOffset, primarySeekHead);
@@ -1217,7 +1217,7 @@ namespace MKVLibrary
                         if (segmentOffset != -1)
                         {
                             if (debugging)
-                                debugFile.WriteLine("Increase the size of the parent by " + dah(diff));
+                                debugFile.WriteLine("Increase the size of the parent by " + DecAndHex(diff));
                             IncreaseSegmentSize(diff);
                         }
                     }
@@ -1239,7 +1239,7 @@ namespace MKVLibrary
             {
                 written = true;
                 if (debugging)
-                    debugFile.WriteLine("data is exactly the correct length: " + dah(data.Count));
+                    debugFile.WriteLine("data is exactly the correct length: " + DecAndHex(data.Count));
 
                 return true;
             }
@@ -1247,7 +1247,7 @@ namespace MKVLibrary
             {
                 data.RemoveRange(len, data.Count - len);
                 if (debugging)
-                    debugFile.WriteLine("data was too large: " + dah(data.Count));
+                    debugFile.WriteLine("data was too large: " + DecAndHex(data.Count));
 
                 written = false;
 
@@ -1299,7 +1299,7 @@ namespace MKVLibrary
                         if (writing)
                         {
                             if (debugging)
-                                debugFile.WriteLine("There was already a secondary seek at " + dah(secondarySeekHeadOffset)
+                                debugFile.WriteLine("There was already a secondary seek at " + DecAndHex(secondarySeekHeadOffset)
                                     + " so I'm going to get rid of it");
 
                             CreateVoid(secondarySeekHeadOffset, GetCollapsedBlockSize(secondaryOffset), false);
@@ -1644,7 +1644,7 @@ namespace MKVLibrary
             Array.Copy(attachmentData, 0, returnData, pos, attachmentData.Length);
 
             if (debugging)
-                debugFile.WriteLine("Created attachments with len " + dah(attachmentData.Length));
+                debugFile.WriteLine("Created attachments with len " + DecAndHex(attachmentData.Length));
 
             return returnData;
         }
@@ -1749,8 +1749,8 @@ namespace MKVLibrary
             if (debugging)
             {
                 debugFile.WriteLine(dumpLevel.ToString()
-                    + "\tAttachments\t" + dah(attachmentsOffset) + "\t"
-                    + dah(newlen + 4 + fieldLen));
+                    + "\tAttachments\t" + DecAndHex(attachmentsOffset) + "\t"
+                    + DecAndHex(newlen + 4 + fieldLen));
             }
 
             endOfAttachments = br.BaseStream.Position + newlen;
@@ -1767,8 +1767,8 @@ namespace MKVLibrary
                         if (debugging)
                         {
                             debugFile.WriteLine(dumpLevel.ToString()
-                                + "\tAttached File\t" + dah(mki.offset) + "\t"
-                                + dah(mki.len + mki.IDLen + mki.dsLen));
+                                + "\tAttached File\t" + DecAndHex(mki.offset) + "\t"
+                                + DecAndHex(mki.len + mki.IDLen + mki.dsLen));
                         }
 
                         while (br.BaseStream.Position < attLen)
@@ -1782,8 +1782,8 @@ namespace MKVLibrary
                                     if (debugging)
                                     {
                                         debugFile.WriteLine(dumpLevel.ToString()
-                                            + "\tFilename\t" + dah(mki.offset) + "\t"
-                                            + dah(mki.len + mki.IDLen + mki.dsLen) + "\t"
+                                            + "\tFilename\t" + DecAndHex(mki.offset) + "\t"
+                                            + DecAndHex(mki.len + mki.IDLen + mki.dsLen) + "\t"
                                             + cd.filename);
                                     }
 
@@ -1793,8 +1793,8 @@ namespace MKVLibrary
                                     if (debugging)
                                     {
                                         debugFile.WriteLine(dumpLevel.ToString()
-                                            + "\tMime Type\t" + dah(mki.offset) + "\t"
-                                            + dah(mki.len + mki.IDLen + mki.dsLen) + "\t"
+                                            + "\tMime Type\t" + DecAndHex(mki.offset) + "\t"
+                                            + DecAndHex(mki.len + mki.IDLen + mki.dsLen) + "\t"
                                             + cd.mimeType);
                                     }
 
@@ -1804,8 +1804,8 @@ namespace MKVLibrary
                                     if (debugging)
                                     {
                                         debugFile.WriteLine(dumpLevel.ToString()
-                                            + "\tData\t" + dah(mki.offset) + "\t"
-                                            + dah(mki.len + mki.IDLen + mki.dsLen));
+                                            + "\tData\t" + DecAndHex(mki.offset) + "\t"
+                                            + DecAndHex(mki.len + mki.IDLen + mki.dsLen));
                                     }
 
                                     break;
@@ -1815,8 +1815,8 @@ namespace MKVLibrary
                                     if (debugging)
                                         debugFile.WriteLine(dumpLevel
                                             + "\tSkipping " + mki.ID + "\t"
-                                            + dah(mki.offset) + "\t"
-                                            + dah(mki.len + mki.IDLen + mki.dsLen));
+                                            + DecAndHex(mki.offset) + "\t"
+                                            + DecAndHex(mki.len + mki.IDLen + mki.dsLen));
 
                                     break;
                             }
@@ -1828,8 +1828,8 @@ namespace MKVLibrary
 
                         if (debugging)
                             debugFile.WriteLine(dumpLevel + "\tSkipping " + mki.ID + "\t"
-                                    + dah(mki.offset) + "\t"
-                                    + dah(mki.len + mki.IDLen + mki.dsLen));
+                                    + DecAndHex(mki.offset) + "\t"
+                                    + DecAndHex(mki.len + mki.IDLen + mki.dsLen));
 
                         break;
                 }
@@ -2158,7 +2158,7 @@ namespace MKVLibrary
             }
 
             if (debugging)
-                debugFile.WriteLine("Created chapters of length " + dah(chapData.Length));
+                debugFile.WriteLine("Created chapters of length " + DecAndHex(chapData.Length));
 
             return chapData;
         }
@@ -2188,7 +2188,7 @@ namespace MKVLibrary
             if (debugging)
             {
                 debugFile.WriteLine(dumpLevel.ToString()
-                    + "\tChapters\t" + dah(chaptersOffset) + "\t" + dah(newlen));
+                    + "\tChapters\t" + DecAndHex(chaptersOffset) + "\t" + DecAndHex(newlen));
             }
 
             endOfChapters = br.BaseStream.Position + newlen;
@@ -2222,7 +2222,7 @@ namespace MKVLibrary
                         if (debugging)
                         {
                             debugFile.WriteLine((dumpLevel - 1).ToString() + "\tAtom\t"
-                                + dah(mki.offset) + "\t" + dah(mki.len + mki.IDLen + mki.dsLen));
+                                + DecAndHex(mki.offset) + "\t" + DecAndHex(mki.len + mki.IDLen + mki.dsLen));
                         }
 
                         break;
@@ -2232,8 +2232,8 @@ namespace MKVLibrary
                         if (debugging)
                         {
                             debugFile.WriteLine(dumpLevel.ToString() + "\tStart Time\t"
-                                + dah(mki.offset) + "\t"
-                                + dah(mki.len + mki.IDLen + mki.dsLen));
+                                + DecAndHex(mki.offset) + "\t"
+                                + DecAndHex(mki.len + mki.IDLen + mki.dsLen));
                         }
 
                         break;
@@ -2243,8 +2243,8 @@ namespace MKVLibrary
                         if (debugging)
                         {
                             debugFile.WriteLine(dumpLevel.ToString() + "\tEnd Time\t"
-                                + dah(mki.offset) + "\t"
-                                + dah(mki.len + mki.IDLen + mki.dsLen));
+                                + DecAndHex(mki.offset) + "\t"
+                                + DecAndHex(mki.len + mki.IDLen + mki.dsLen));
                         }
 
                         break;
@@ -2254,8 +2254,8 @@ namespace MKVLibrary
                         if (debugging)
                         {
                             debugFile.WriteLine(dumpLevel.ToString() + "\tTitle\t"
-                                + dah(mki.offset) + "\t"
-                                + dah(mki.len + mki.IDLen + mki.dsLen) + "\t"
+                                + DecAndHex(mki.offset) + "\t"
+                                + DecAndHex(mki.len + mki.IDLen + mki.dsLen) + "\t"
                                 + entry.title);
                         }
 
@@ -2267,8 +2267,8 @@ namespace MKVLibrary
                         if (debugging)
                         {
                             debugFile.WriteLine(dumpLevel.ToString()
-                                + "\t" + mki.ID + "\t" + dah(mki.offset) + "\t"
-                                + dah(mki.len + mki.IDLen + mki.dsLen));
+                                + "\t" + mki.ID + "\t" + DecAndHex(mki.offset) + "\t"
+                                + DecAndHex(mki.len + mki.IDLen + mki.dsLen));
                         }
 
                         br.BaseStream.Seek(mki.len, SeekOrigin.Current);
@@ -2540,7 +2540,7 @@ namespace MKVLibrary
             }
 
             if (debugging)
-                debugFile.WriteLine("Created simple tags of length " + dah(returnOut.Length));
+                debugFile.WriteLine("Created simple tags of length " + DecAndHex(returnOut.Length));
 
             return returnOut;
         }
@@ -2668,7 +2668,7 @@ namespace MKVLibrary
             foreach (byte b in keptTrackTags) returnArray[pos++] = b;
 
             if (debugging)
-                debugFile.WriteLine("Created tags of length " + dah(returnArray.Length));
+                debugFile.WriteLine("Created tags of length " + DecAndHex(returnArray.Length));
 
             return returnArray;
         }
@@ -2862,7 +2862,7 @@ namespace MKVLibrary
                 if (debugging)
                 {
                     debugFile.WriteLine(dumpLevel.ToString()
-                        + "\tTags\t" + dah(tagsOffset) + "\t" + dah(len + fieldLen + 4));
+                        + "\tTags\t" + DecAndHex(tagsOffset) + "\t" + DecAndHex(len + fieldLen + 4));
                 }
 
                 dumpLevel++;
@@ -2878,8 +2878,8 @@ namespace MKVLibrary
                             if (debugging)
                             {
                                 debugFile.WriteLine(dumpLevel.ToString()
-                                    + "\tTag\t" + dah(mki.offset) + "\t"
-                                    + dah(mki.len + mki.IDLen
+                                    + "\tTag\t" + DecAndHex(mki.offset) + "\t"
+                                    + DecAndHex(mki.len + mki.IDLen
                                     + mki.dsLen));
                             }
                             dumpLevel++;
@@ -3102,8 +3102,8 @@ namespace MKVLibrary
                         if (debugging)
                         {
                             debugFile.WriteLine(dumpLevel.ToString() + "\tTag Name\t"
-                                + dah(mki.offset) + "\t"
-                                + dah(mki.len + mki.IDLen + mki.dsLen) + "\t" + tagName);
+                                + DecAndHex(mki.offset) + "\t"
+                                + DecAndHex(mki.len + mki.IDLen + mki.dsLen) + "\t" + tagName);
                         }
                         break;
                     case "4487":
@@ -3111,16 +3111,16 @@ namespace MKVLibrary
                         if (debugging)
                         {
                             debugFile.WriteLine(dumpLevel.ToString() + "\tTag Value\t"
-                                + dah(mki.offset) + "\t"
-                                + dah(mki.len + mki.IDLen + mki.dsLen) + "\t" + tagStr);
+                                + DecAndHex(mki.offset) + "\t"
+                                + DecAndHex(mki.len + mki.IDLen + mki.dsLen) + "\t" + tagStr);
                         }
                         break;
                     default:
                         if (debugging)
                         {
                             debugFile.WriteLine(dumpLevel.ToString()
-                                + "\t" + mki.ID + "\t" + dah(mki.offset) + "\t"
-                                + dah(mki.len + mki.IDLen + mki.dsLen));
+                                + "\t" + mki.ID + "\t" + DecAndHex(mki.offset) + "\t"
+                                + DecAndHex(mki.len + mki.IDLen + mki.dsLen));
                         }
                         br.BaseStream.Seek(mki.len, SeekOrigin.Current);
                         break;
@@ -3157,8 +3157,8 @@ namespace MKVLibrary
                     case "63C0":
                         if (debugging)
                         {
-                            debugFile.WriteLine(dumpLevel.ToString() + "\tTarget\t" + dah(mki.offset)
-                                + "\t" + dah(mki.len + mki.IDLen + mki.dsLen));
+                            debugFile.WriteLine(dumpLevel.ToString() + "\tTarget\t" + DecAndHex(mki.offset)
+                                + "\t" + DecAndHex(mki.len + mki.IDLen + mki.dsLen));
                         }
 
                         td = new targetData();
@@ -3181,8 +3181,8 @@ namespace MKVLibrary
                         if (debugging)
                         {
                             debugFile.WriteLine((dumpLevel - 1).ToString() + "\tSimple Tag\t"
-                                + dah(mki.offset) + "\t"
-                                + dah(mki.len + mki.IDLen + mki.dsLen));
+                                + DecAndHex(mki.offset) + "\t"
+                                + DecAndHex(mki.len + mki.IDLen + mki.dsLen));
                         }
 
                         break;
@@ -3190,7 +3190,7 @@ namespace MKVLibrary
                         if (debugging)
                         {
                             debugFile.WriteLine(dumpLevel.ToString() + "\t" + mki.ID
-                                + "\t" + dah(mki.offset) + "\t" + dah(mki.len + mki.IDLen + mki.dsLen));
+                                + "\t" + DecAndHex(mki.offset) + "\t" + DecAndHex(mki.len + mki.IDLen + mki.dsLen));
                         }
                         br.BaseStream.Seek(mki.len, SeekOrigin.Current);
                         break;
@@ -3229,7 +3229,7 @@ namespace MKVLibrary
         static void IncreaseSegmentSize(long len)
         {
             if (debugging)
-                debugFile.WriteLine("Increasing segment by " + dah(len));
+                debugFile.WriteLine("Increasing segment by " + DecAndHex(len));
 
             long segmentDataSize;
             int fieldLen;
@@ -3247,7 +3247,7 @@ namespace MKVLibrary
                 RaiseCustomException("Can't increase size of Segment Element");
 
             if (debugging)
-                debugFile.WriteLine("Segment size increased to " + dah(segmentDataSize));
+                debugFile.WriteLine("Segment size increased to " + DecAndHex(segmentDataSize));
 
             bw.Flush();
         }
@@ -3263,7 +3263,7 @@ namespace MKVLibrary
         static long CreateVoid(long offset, long blockLength, bool skipSeek = false)
         {
             if (debugging)
-                debugFile.WriteLine("Creating void at " + dah(offset) + " for " + dah(blockLength));
+                debugFile.WriteLine("Creating void at " + DecAndHex(offset) + " for " + DecAndHex(blockLength));
 
             if (!skipSeek)
                 bw.BaseStream.Seek(offset, SeekOrigin.Begin);
@@ -3314,7 +3314,7 @@ namespace MKVLibrary
         static bool ExpandBlock(long offset)
         {
             if (debugging)
-                debugFile.WriteLine("Expanding block at " + dah(offset));
+                debugFile.WriteLine("Expanding block at " + DecAndHex(offset));
 
             br.BaseStream.Seek(offset, SeekOrigin.Begin);
             MKID mki = GetID();
@@ -3359,8 +3359,8 @@ namespace MKVLibrary
                 newLen = GetDataSize(out fieldLen);
 
                 if (debugging)
-                    debugFile.WriteLine("Adding void at " + dah(br.BaseStream.Position - 1)
-                        + " for length " + dah(newLen));
+                    debugFile.WriteLine("Adding void at " + DecAndHex(br.BaseStream.Position - 1)
+                        + " for length " + DecAndHex(newLen));
 
                 mki.len = mki.len + (newLen + fieldLen + prevLen - 8);
                 bw.BaseStream.Position = offset;
@@ -3405,8 +3405,8 @@ namespace MKVLibrary
             long newLen = 0;
 
             if (debugging)
-                debugFile.WriteLine("ReplaceBlock at " + dah(offset) + " with data of length "
-                    + dah(data.Length));
+                debugFile.WriteLine("ReplaceBlock at " + DecAndHex(offset) + " with data of length "
+                    + DecAndHex(data.Length));
 
             if (offset != -1)
             {
@@ -3417,7 +3417,7 @@ namespace MKVLibrary
                 newLen = GetDataSize(out fieldLen);
 
                 if (debugging)
-                    debugFile.WriteLine("Length of expanded block = " + dah(newLen));
+                    debugFile.WriteLine("Length of expanded block = " + DecAndHex(newLen));
 
                 newLen = newLen + fieldLen;
                 newLen++;
@@ -3446,7 +3446,7 @@ namespace MKVLibrary
 
                 if (debugging)
                     debugFile.WriteLine("It didn't fit, change it into a void and add it at the end "
-                        + dah(offset));
+                        + DecAndHex(offset));
 
                 bw.Write(data);
                 bw.Flush();
