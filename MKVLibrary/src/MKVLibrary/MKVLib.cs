@@ -696,8 +696,6 @@ namespace MKVLibrary
             stackElement mkst;
             ElementProcessor ep;
 
-            MKVTags tags = new MKVTags();
-
             NoSecondarySeekNeeded = false;
             cuesWritten = false;
             attachmentsWritten = false;
@@ -804,9 +802,7 @@ namespace MKVLibrary
             if (seekHead == null)
                 RaiseCustomException("SeekHead not large enough for Seek to secondary SeekHead");
 
-            tags = FillTags(readOnly);
-
-            return tags;
+            return FillTags(readOnly);
         }
 
 
@@ -832,13 +828,11 @@ namespace MKVLibrary
 
         static void WriteDuration()
         {
-            float tmpf;
             byte[] ba;
 
             if (durationLength == 4)
             {
-                tmpf = (float)duration;
-                ba = BitConverter.GetBytes(tmpf);
+                ba = BitConverter.GetBytes((float)duration);
             }
             else if (durationLength == 8)
             {
@@ -3197,8 +3191,6 @@ namespace MKVLibrary
                 }
             }
 
-            tagData extData;
-
             foreach (tagData oldData in listOfSimpleTags)
             {
                 if (oldData.tagName == "")
@@ -3215,8 +3207,7 @@ namespace MKVLibrary
 
                 if (DecodeTag(ref tags, fullTagName, oldData.tagString) == false)
                 {
-                    extData = new tagData(fullTagName, oldData.tagString);
-                    listOfUnknownTags.Add(extData);
+                    listOfUnknownTags.Add(new tagData(fullTagName, oldData.tagString));
                 }
 
                 fullTagName = "";
@@ -3737,15 +3728,12 @@ namespace MKVLibrary
         static string ReadString(long len)
         {
             byte[] result;
-            string thisResult;
 
             result = ReadElementData(len);
 
             UTF8Encoding ue = new UTF8Encoding();
 
-            thisResult = ue.GetString(result);
-
-            return thisResult;
+            return ue.GetString(result);
         }
 
 
