@@ -85,10 +85,10 @@ Partial Module [Global]
                     Dim noThumbs As String
                     noThumbs = RemoveThumb(threadMPD.Actors)
 
-                    ' Lists longer than 254 characters are cut to the first maxFilesToTag (250)
+                    ' Lists longer than 254 characters are cut to the first 250
                     ' characters plus "...". For example, 300 characters become 253.
                     If noThumbs.Length > 254 AndAlso dontEllipActors = False Then
-                        noThumbs = noThumbs.Substring(0, maxFilesToTag) + "..."
+                        noThumbs = noThumbs.Substring(0, 250) + "..."
                     End If
 
                     ' This runs before CreateITUNAtom at 232, so the forced cast ends up in the

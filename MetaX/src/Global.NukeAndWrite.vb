@@ -363,7 +363,7 @@ Partial Module [Global]
                     Dim strippedArtist = RemoveThumb(threadMPD.Actors)
                     'truncate stripped artist if > 254 chars
                     If strippedArtist.Length > 254 AndAlso Not dontEllipActors Then
-                        strippedArtist = strippedArtist.Substring(0, maxFilesToTag) & "..."
+                        strippedArtist = strippedArtist.Substring(0, 250) & "..."
                     End If
                     ' Cast is overwritten here before the cast block below reads it. Moving this
                     ' after that block would write the old cast.
@@ -379,7 +379,7 @@ Partial Module [Global]
                 Else
                     'truncate cast if > 254 chars
                     If threadMPD.Cast.Length > 254 AndAlso Not dontEllipActors Then
-                        threadMPD.Cast = threadMPD.Cast.Substring(0, maxFilesToTag) & "..."
+                        threadMPD.Cast = threadMPD.Cast.Substring(0, 250) & "..."
                     End If
                     aviTags.cast = NormalizeString(threadMPD.Cast, False)
                 End If
@@ -538,7 +538,7 @@ Partial Module [Global]
                     Dim strippedArtist = RemoveThumb(threadMPD.Actors)
                     'truncate stripped artist if > 254 chars
                     If strippedArtist.Length > 254 AndAlso Not dontEllipActors Then
-                        strippedArtist = strippedArtist.Substring(0, maxFilesToTag) & "..."
+                        strippedArtist = strippedArtist.Substring(0, 250) & "..."
                     End If
                     ' This runs before any cast use, so Cast keeps the stripped actors text.
                     If forceArtistsActors Then threadMPD.Cast = strippedArtist

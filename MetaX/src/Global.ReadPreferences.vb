@@ -227,12 +227,12 @@ Partial Module [Global]
 
         Try
             ' A non-numeric value is left alone. An overflow in CInt or CByte is caught and
-            ' logged, leaving MLFlag unchanged. Values at or above TOKEN_ADJUST_SESSIONID are
+            ' logged, leaving MLFlag unchanged. Values of 256 or more are
             ' ignored without a log entry.
             If Not tempStr Is Nothing Then
                 If IsNumeric(tempStr) Then
                     i = CInt(tempStr)
-                    If i < TOKEN_ADJUST_SESSIONID Then
+                    If i < 256 Then
                         MLFlag = CByte(tempStr)
                     End If
                 End If

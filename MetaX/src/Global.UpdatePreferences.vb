@@ -189,13 +189,13 @@ Partial Module [Global]
             peopleSepChar = GetSetting(sectionName, "PeopleSepChar")
             If peopleSepChar = "" Then peopleSepChar = ","
 
-            ' Only values below TOKEN_ADJUST_SESSIONID (&H100, 256) reach CByte, so a stored 300
+            ' Only values below 256 reach CByte, so a stored 300
             ' is ignored instead of overflowing the Byte. MLFlag keeps its earlier value whenever
             ' the entry is absent, non-numeric or too large. IsNumeric also accepts fractions,
             ' which CInt and CByte round, so "12.6" stores 13.
             s = GetSetting(sectionName, "FlagByte")
             If Not s Is Nothing AndAlso IsNumeric(s) Then
-                If CInt(s) < TOKEN_ADJUST_SESSIONID Then MLFlag = CByte(s)
+                If CInt(s) < 256 Then MLFlag = CByte(s)
             End If
 
             s = GetSetting(sectionName, "Amazon")

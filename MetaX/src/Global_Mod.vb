@@ -184,9 +184,9 @@ Partial Module [Global]
         ' Waits for regChecked for at most 13 passes of 250 ms, about 3.25 s, then goes on anyway.
         i = 0
         While regChecked = False
-            Thread.Sleep(maxFilesToTag)
+            Thread.Sleep(250)
             i += 1
-            If i > CSVColActors Then
+            If i > 12 Then
                 Exit While
             End If
         End While
@@ -356,9 +356,9 @@ Partial Module [Global]
         ' Same bounded wait as in CopyAVIToMP4: at most 13 × 250 ms.
         i = 0
         While regChecked = False
-            Thread.Sleep(maxFilesToTag)
+            Thread.Sleep(250)
             i += 1
-            If i > CSVColActors Then
+            If i > 12 Then
                 Exit While
             End If
         End While
@@ -511,11 +511,11 @@ Partial Module [Global]
 
     Friend Function GetMP4Version() As String
         Dim result() As Char
-        Dim version(0 To MinRowsForSB - 1) As Byte
+        Dim version(0 To 20) As Byte
         Dim i As Integer
         Dim tmp As String
 
-        ReDim result(0 To MinRowsForSB - 1)
+        ReDim result(0 To 20)
 
         ' The library fills the byte buffer. The first two bytes are skipped, and characters are
         ' copied until a zero byte.
