@@ -123,14 +123,14 @@ Partial Module [Global]
                     mpd.ShortDescription = FixSpecialCharacters(mpd.ShortDescription)
                     mpd.ShortDescription = NormalizeString(mpd.ShortDescription, False)
                     theForm.tbShortDescription.Text = mpd.ShortDescription
-                    ' 255 is the short description limit. A 300-character text shows 300 against
-                    ' 255 in the label and turns the text blue.
-                    If mpd.ShortDescription.Length > 255 Then
+                    ' maxShortDescLength (255) is the short description limit. A 300-character text
+                    ' shows 300 against 255 in the label and turns the text blue.
+                    If mpd.ShortDescription.Length > maxShortDescLength Then
 
                         If Ellipsize Then
-                            theForm.lShortDescription.Text = My.Resources.LA_Strings.LA_String99 & CStr(mpd.ShortDescription.Length) & My.Resources.LA_Strings.LA_String100 & CStr(255) & My.Resources.LA_Strings.LA_String101
+                            theForm.lShortDescription.Text = My.Resources.LA_Strings.LA_String99 & CStr(mpd.ShortDescription.Length) & My.Resources.LA_Strings.LA_String100 & CStr(maxShortDescLength) & My.Resources.LA_Strings.LA_String101
                         Else
-                            theForm.lShortDescription.Text = My.Resources.LA_Strings.LA_String99 & CStr(mpd.ShortDescription.Length) & My.Resources.LA_Strings.LA_String100 & CStr(255)
+                            theForm.lShortDescription.Text = My.Resources.LA_Strings.LA_String99 & CStr(mpd.ShortDescription.Length) & My.Resources.LA_Strings.LA_String100 & CStr(maxShortDescLength)
                         End If
                         theForm.tbShortDescription.ForeColor = Color.Blue
                     Else

@@ -136,8 +136,8 @@ skipit:
                 Exit Sub
             End If
             If Directory.Exists(tf) = False Then
-                ' Paths longer than 255 characters are reported and skipped without being opened.
-                If tf.Length > 255 Then
+                ' Paths longer than maxPathLength are reported and skipped without being opened.
+                If tf.Length > maxPathLength Then
                     MsgBox(tf & My.Resources.LA_Strings.LA_String120)
                 Else
                     Try

@@ -335,7 +335,7 @@ Partial Module [Global]
         ' With a file name, a new writer is created and closed at the end. Otherwise the already
         ' open log is used, and with no log nothing is written.
         If fn <> "" Then LogWriter = New StreamWriter(fn) Else If logfile Is Nothing Then Exit Sub Else LogWriter = logfile
-        LogWriter.WriteLine("Running version " & 2 & "." & MinVersion)
+        LogWriter.WriteLine("Running version " & MajVersion & "." & MinVersion)
         LogWriter.WriteLine("checkForUpdates," & checkForUpdates.ToString)
         LogWriter.WriteLine("mooWhenDone," & mooWhenDone.ToString)
         LogWriter.WriteLine("disableArchive," & disableArchive.ToString)

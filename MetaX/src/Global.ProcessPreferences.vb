@@ -38,9 +38,9 @@ Partial Module [Global]
         Else
             ShortDesc = mpd.ShortDescription
         End If
-        ' The short description is always capped at 255 characters after normalizing. The long one
-        ' uses maxLongDescLength instead.
-        Return EllipsizeString(NormalizeString(ShortDesc, False), 255)
+        ' The short description is always capped at maxShortDescLength (255) after normalizing.
+        ' The long one uses maxLongDescLength instead.
+        Return EllipsizeString(NormalizeString(ShortDesc, False), maxShortDescLength)
     End Function
 
     ''' <summary>

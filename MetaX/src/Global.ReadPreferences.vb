@@ -377,10 +377,10 @@ Partial Module [Global]
             Next
 
             ' This counts raw fields, not accepted ones, so "3,3" still counts as two. When there
-            ' are fewer fields than slots, the last slot is forced to 6 and overwrites whatever
+            ' are fewer fields than slots, the last slot is forced to TVMaze and overwrites whatever
             ' the loop put there.
             If arrayStr3.Length < searchOrder.Length Then
-                searchOrder(searchOrder.Length - 1) = 6
+                searchOrder(searchOrder.Length - 1) = SearchTypes.TVMaze
             End If
         End If
 

@@ -417,7 +417,7 @@ Partial Module [Global]
             Try
                 fs = New System.IO.FileStream(DBPath & ArchiveName, FileMode.Create)
                 writer = New System.IO.BinaryWriter(fs)
-                writer.Write(10)
+                writer.Write(DBVersion)
                 writer.Write(archive.Count)
                 For Each arch In archive
                     arch.Filename = ""
@@ -444,9 +444,9 @@ Partial Module [Global]
                 reader = New System.IO.BinaryReader(fs)
                 version = reader.ReadInt32
                 ct = reader.ReadInt32
-                If 10 > version Then
+                If DBVersion > version Then
                     If MyMsgBox(My.Resources.LA_Strings.LA_String9 & version & My.Resources.LA_Strings.LA_String10 _
-                                & 10 & My.Resources.LA_Strings.LA_String11, MsgBoxStyle.YesNo, "") _
+                                & DBVersion & My.Resources.LA_Strings.LA_String11, MsgBoxStyle.YesNo, "") _
                                 = DialogResult.Yes Then
                         reader.Close()
                         fs.Close()
