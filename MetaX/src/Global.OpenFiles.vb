@@ -88,10 +88,10 @@ skipit:
         Dim fatts As IO.FileAttributes
         Dim basefname As String
         Dim mp4 As MP4Data = Nothing
-        Dim not_error As Boolean    'error flag set by the readers
+        Dim canceled As Boolean    'set by the readers when the user cancels
 
         ' The Cancel button's enabled state is saved here and put back when the load ends.
-        Dim oldGapless As Boolean = theForm.btnCancel.Enabled
+        Dim oldCancelEnabled As Boolean = theForm.btnCancel.Enabled
         Dim warnCount As Integer = 1500
 
         ' Above 1500 files the user must confirm. Virtual memory checking is then forced on for
@@ -124,7 +124,7 @@ skipit:
         For Each tf As String In s
             If enableVMCheck = True Then
                 If CheckAvailVirtualMemory() = False Then
-                    theForm.btnCancel.Enabled = oldGapless
+                    theForm.btnCancel.Enabled = oldCancelEnabled
                     Exit Sub
                 End If
             End If
@@ -132,7 +132,7 @@ skipit:
             If killSwitch Then
                 ' The flag is cleared here, so the next load does not start out cancelled.
                 killSwitch = False
-                theForm.btnCancel.Enabled = oldGapless
+                theForm.btnCancel.Enabled = oldCancelEnabled
                 Exit Sub
             End If
             If Directory.Exists(tf) = False Then
@@ -147,13 +147,13 @@ skipit:
 
                             ' Under Option Compare Text these extension tests ignore case.
                             If IoExt = ".mkv" Then
-                                mp4 = ReadMKV(tf, not_error)
+                                mp4 = ReadMKV(tf, canceled)
                             ElseIf IoExt = ".avi" Then
-                                mp4 = ReadAVI(tf, not_error)
+                                mp4 = ReadAVI(tf, canceled)
                             ElseIf IoExt = ".wmv" OrElse IoExt = ".asf" Then
-                                mp4 = ReadWMV(tf, not_error)
+                                mp4 = ReadWMV(tf, canceled)
                             ElseIf IoExt = ".mp4" OrElse IoExt = ".m4v" OrElse IoExt = ".mov" OrElse IoExt = ".m4a" OrElse IoExt = ".m4b" Then
-                                mp4 = ReadMP4(tf, not_error)
+                                mp4 = ReadMP4(tf, canceled)
                             Else
                                 LogStatus(My.Resources.LA_Strings.LA_String121 & Path.GetExtension(tf))
                                 ' An unsupported extension is logged and skipped without
@@ -193,10 +193,10 @@ skipit:
                                 End If
                                 Application.DoEvents()
                             Else
-                                ' A read that returns Nothing with not_error False lets the user
-                                ' continue or stop. With not_error True the load stops without
+                                ' A read that returns Nothing with canceled False lets the user
+                                ' continue or stop. With canceled True the load stops without
                                 ' asking.
-                                If not_error = False Then
+                                If canceled = False Then
                                     If MyMsgBox("An error occured reading " & tf & ".  Continue loading files?", MsgBoxStyle.YesNo, "") = DialogResult.No Then
                                         LogStatus("Loading stopped.")
                                         Exit Sub
@@ -245,7 +245,7 @@ skipit:
             mp4 = GetMpdFromTags()
         End If
 
-        theForm.btnCancel.Enabled = oldGapless
+        theForm.btnCancel.Enabled = oldCancelEnabled
         decoding = False
     End Sub
 
