@@ -24,10 +24,10 @@ Partial Module [Global]
         t = New MP4V2Wrapper.VBMP4Tags
         Dim h As IntPtr
         Dim tagPtr As IntPtr
-        Dim stars As String = ""
+        Dim tagValue As String = ""
         Dim chp() As MP4V2Wrapper.VBChapterData
 
-        Dim numChap As Integer
+        Dim frameWidth As Integer
         Dim c As Integer
 
 
@@ -223,8 +223,8 @@ Partial Module [Global]
         newMpd.StarRating = StarRatingToStar(newMpd.StarRating)
 
 
-        If GetTagOrXtra(h, t.genre, "WM/Genre", stars) Then
-            newMpd.Genre = UnicodeToUTF8(stars)
+        If GetTagOrXtra(h, t.genre, "WM/Genre", tagValue) Then
+            newMpd.Genre = UnicodeToUTF8(tagValue)
         End If
 
         If t.description IsNot Nothing Then
@@ -234,14 +234,14 @@ Partial Module [Global]
         Dim q As knownRatingsData
 
 
-        If GetTagOrXtra(h, t.contentRating, "WM/ParentalRating", stars) Then
+        If GetTagOrXtra(h, t.contentRating, "WM/ParentalRating", tagValue) Then
             ' A rating containing "|" is in atom form and is mapped to its display string.
             ' Anything else is kept as read.
-            If stars.Contains("|") Then
-                q = atomRatingToKnownRating(UnicodeToUTF8(stars))
+            If tagValue.Contains("|") Then
+                q = atomRatingToKnownRating(UnicodeToUTF8(tagValue))
                 newMpd.Rating = q.displayString
             Else
-                newMpd.Rating = stars
+                newMpd.Rating = tagValue
             End If
         End If
 
@@ -262,13 +262,13 @@ Partial Module [Global]
             newMpd.HD = t.HD
         Else
             Dim trackid2 As UInt32 = MP4V2Wrapper.MP4FindTrackId(h, 0, "vide", 0)
-            numChap = MP4V2Wrapper.MP4GetTrackVideoWidth(h, trackid2)
-            If numChap = 0 Then
+            frameWidth = MP4V2Wrapper.MP4GetTrackVideoWidth(h, trackid2)
+            If frameWidth = 0 Then
                 LogStatus("Could not get frame width to auto-set HD")
             End If
-            If numChap < frameWidth720p Then ' SD
+            If frameWidth < frameWidth720p Then ' SD
                 newMpd.HD = 0
-            ElseIf numChap < frameWidth1280p Then
+            ElseIf frameWidth < frameWidth1280p Then
                 newMpd.HD = 1
             Else
                 newMpd.HD = 2
@@ -333,28 +333,28 @@ Partial Module [Global]
             newMpd.Category = UnicodeToUTF8(t.category)
         End If
 
-        If GetTagOrXtra(h, t.keywords, "WM/Category", stars) Then
-            newMpd.Keyword = UnicodeToUTF8(stars)
+        If GetTagOrXtra(h, t.keywords, "WM/Category", tagValue) Then
+            newMpd.Keyword = UnicodeToUTF8(tagValue)
         End If
 
-        If GetTagOrXtra(h, t.copyright, "Copyright", stars) Then
-            newMpd.Copyright = UnicodeToUTF8(stars)
+        If GetTagOrXtra(h, t.copyright, "Copyright", tagValue) Then
+            newMpd.Copyright = UnicodeToUTF8(tagValue)
         End If
 
         If t.grouping IsNot Nothing Then
             newMpd.Grouping = UnicodeToUTF8(t.grouping)
         End If
 
-        If GetTagOrXtra(h, t.encodedBy, "WM/EncodingBy", stars) Then
-            newMpd.EncodedBy = UnicodeToUTF8(stars)
+        If GetTagOrXtra(h, t.encodedBy, "WM/EncodingBy", tagValue) Then
+            newMpd.EncodedBy = UnicodeToUTF8(tagValue)
         End If
 
         If t.encodingTool IsNot Nothing Then
             newMpd.EncodingTool = t.encodingTool
         End If
 
-        If GetTagOrXtra(h, t.comment, "Description", stars) Then
-            newMpd.Comment = UnicodeToUTF8(stars)
+        If GetTagOrXtra(h, t.comment, "Description", tagValue) Then
+            newMpd.Comment = UnicodeToUTF8(tagValue)
         End If
 
 
@@ -382,16 +382,16 @@ Partial Module [Global]
 
         ' This runs after ReadITUNAtom, so the atom values are passed as the current values and
         ' replaced only when GetTagOrXtra returns True.
-        If GetTagOrXtra(h, newMpd.Director, "WM/Director", stars) Then
-            newMpd.Director = stars
+        If GetTagOrXtra(h, newMpd.Director, "WM/Director", tagValue) Then
+            newMpd.Director = tagValue
         End If
 
-        If GetTagOrXtra(h, newMpd.Producer, "WM/Producer", stars) Then
-            newMpd.Producer = stars
+        If GetTagOrXtra(h, newMpd.Producer, "WM/Producer", tagValue) Then
+            newMpd.Producer = tagValue
         End If
 
-        If GetTagOrXtra(h, newMpd.Screenwriter, "WM/Writer", stars) Then
-            newMpd.Screenwriter = stars
+        If GetTagOrXtra(h, newMpd.Screenwriter, "WM/Writer", tagValue) Then
+            newMpd.Screenwriter = tagValue
         End If
 
 
@@ -555,10 +555,10 @@ Partial Module [Global]
 
         Dim i As Int32 = s.IndexOf(" ")
         If i <> -1 Then
-            Dim dud As String = s.Substring(0, i)
+            Dim firstWord As String = s.Substring(0, i)
             ' Option Compare Text makes these comparisons case-insensitive. Only the first
             ' space-delimited word is checked, so a single word is never stripped.
-            If dud = "a" OrElse dud = My.Resources.LA_Strings.LA_String216 OrElse dud = My.Resources.LA_Strings.LA_String217 Then
+            If firstWord = "a" OrElse firstWord = My.Resources.LA_Strings.LA_String216 OrElse firstWord = My.Resources.LA_Strings.LA_String217 Then
                 Return s.Substring(i + 1)
             End If
         End If
@@ -672,7 +672,7 @@ Partial Module [Global]
 
     Friend Function SaveCopyOfFile(ByVal mpd As MP4Data) As Boolean
 
-        Dim dirname As String = Nothing
+        Dim tempCopyPath As String = Nothing
 
         If originalsInTrash Then
 
@@ -681,13 +681,13 @@ Partial Module [Global]
             ' to the Recycle Bin, then moves the copy back to the original name. The rewrite then
             ' works on the copy while the original sits in the bin.
             Try
-                dirname = Path.GetDirectoryName(mpd.Filename) & "\" & Path.GetRandomFileName
+                tempCopyPath = Path.GetDirectoryName(mpd.Filename) & "\" & Path.GetRandomFileName
                 LogStatus(My.Resources.LA_Strings.LA_String220)
-                If Not FileCopy(mpd.Filename, dirname) Then
+                If Not FileCopy(mpd.Filename, tempCopyPath) Then
                     Return False
                 End If
             Catch ex As Exception
-                LogError(My.Resources.LA_Strings.LA_String221 & Path.GetFileName(mpd.Filename) & My.Resources.LA_Strings.LA_String222 & dirname & My.Resources.LA_Strings.LA_String223 & ex.Message)
+                LogError(My.Resources.LA_Strings.LA_String221 & Path.GetFileName(mpd.Filename) & My.Resources.LA_Strings.LA_String222 & tempCopyPath & My.Resources.LA_Strings.LA_String223 & ex.Message)
                 Return False
             End Try
 
@@ -699,17 +699,17 @@ Partial Module [Global]
             End Try
 
             Try
-                FileIO.FileSystem.MoveFile(dirname, mpd.Filename, FileIO.UIOption.AllDialogs, FileIO.UICancelOption.ThrowException)
+                FileIO.FileSystem.MoveFile(tempCopyPath, mpd.Filename, FileIO.UIOption.AllDialogs, FileIO.UICancelOption.ThrowException)
             Catch ex As OperationCanceledException
                 LogError(Path.GetFileName(mpd.Filename) & My.Resources.LA_Strings.LA_String226)
-                If File.Exists(dirname) Then
-                    File.Delete(dirname)
+                If File.Exists(tempCopyPath) Then
+                    File.Delete(tempCopyPath)
                 End If
                 Return False
             Catch ex As Exception
                 LogError(Path.GetFileName(mpd.Filename) & My.Resources.LA_Strings.LA_String227 & ex.Message)
-                If File.Exists(dirname) Then
-                    File.Delete(dirname)
+                If File.Exists(tempCopyPath) Then
+                    File.Delete(tempCopyPath)
                 End If
                 Return False
             End Try
