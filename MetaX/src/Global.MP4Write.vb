@@ -28,7 +28,7 @@ Partial Module [Global]
         Dim vbtags As MP4V2Wrapper.VBMP4Tags = Nothing
         Dim mp4handle As IntPtr
         Dim ispDisk As MP4V2Wrapper.trackDisk
-        Dim rightHalf As String
+        Dim episodeNumberText As String
         Dim pos As Integer
         Dim checkAtom As String
         Dim startTime As Date = Now
@@ -343,8 +343,8 @@ Partial Module [Global]
                         pos = threadMPD.NameFromFormat("Episode").IndexOf(" - ")
                     End If
                     If pos <> -1 Then
-                        rightHalf = threadMPD.NameFromFormat("Episode").Substring(0, pos)
-                        If IsNumeric(rightHalf) AndAlso CType(rightHalf, Integer) = threadMPD.TVEpisode Then
+                        episodeNumberText = threadMPD.NameFromFormat("Episode").Substring(0, pos)
+                        If IsNumeric(episodeNumberText) AndAlso CType(episodeNumberText, Integer) = threadMPD.TVEpisode Then
                             Call MP4V2Wrapper.MP4TagsSetTVEpisodeID(taghandle, SafeUTF8GetBytes(NormalizeString(threadMPD.NameFromFormat("Episode"), False)))
                         Else
                             Call MP4V2Wrapper.MP4TagsSetTVEpisodeID(taghandle, SafeUTF8GetBytes(threadMPD.TVEpisode.ToString("#00") + " - " + NormalizeString(threadMPD.NameFromFormat("Episode"), False)))
