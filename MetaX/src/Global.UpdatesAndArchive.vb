@@ -263,15 +263,15 @@ Partial Module [Global]
         If IO.File.Exists(fn & ".old") Then IO.File.Delete(fn & ".old")
         IO.File.Move(fn, fn & ".old")
     End Sub
-    Friend Function GetUpdateFile(ByVal logdir As String, ByVal fn As String) As Boolean
+    Friend Function GetUpdateFile(ByVal targetDir As String, ByVal fn As String) As Boolean
         Dim ByteBuff(4095) As Byte
         Dim ix As Integer
         Dim wr As IO.BinaryWriter
         Try
-            If Not IO.Directory.Exists(logdir) Then
-                IO.Directory.CreateDirectory(logdir)
+            If Not IO.Directory.Exists(targetDir) Then
+                IO.Directory.CreateDirectory(targetDir)
             End If
-            wr = New IO.BinaryWriter(New FileStream(logdir & fn, IO.FileMode.Create))
+            wr = New IO.BinaryWriter(New FileStream(targetDir & fn, IO.FileMode.Create))
         Catch ex As Exception
             MsgBox(My.Resources.LA_Strings.LA_String173 & fn & ": " & ex.Message)
             Return False
