@@ -11,7 +11,7 @@ Partial Module [Global]
     ''' </summary>
     Friend Function ReadMKV(ByVal s As String, ByRef canceled As Boolean) As MP4Data
         Dim mpd As New MP4Data
-        Dim entered As Boolean
+        Dim titleFoundInFile As Boolean
         Dim mkvTags As New MKVLibrary.MKVLib.MKVTags
         Dim tracks As MP4V2Wrapper.trackDisk
 
@@ -44,8 +44,8 @@ Partial Module [Global]
 
         mpd.Filename = s
 
-        ' This must come before entered is computed, so that entered is only True for a name from
-        ' the file that is kept.
+        ' This must come before titleFoundInFile is computed, so that titleFoundInFile is only True
+        ' for a name from the file that is kept.
         If ignoreTitleInFile Then
             mkvTags.title = ""
             mkvTags.name = ""
@@ -53,7 +53,7 @@ Partial Module [Global]
         End If
 
         If mkvTags.name <> "" Then
-            entered = True
+            titleFoundInFile = True
         End If
 
         If mkvTags.kind = "Movie" Then
@@ -79,7 +79,7 @@ Partial Module [Global]
                 mpd.Kind = "TV Show"
             Else
                 ' A movie match needs nothing more here.
-                If ParseMovie(mpd, entered, False) Then
+                If ParseMovie(mpd, titleFoundInFile, False) Then
                 Else
                     If inAutoTag Then
                         mpd.Kind = "Movie"
@@ -100,7 +100,7 @@ Partial Module [Global]
             If mpd.Kind = "TV Show" Then
                 ParseTVEpisode(mpd, True)
             ElseIf mpd.Kind = "Movie" Then
-                ParseMovie(mpd, entered, False)
+                ParseMovie(mpd, titleFoundInFile, False)
             End If
         End If
 
@@ -198,7 +198,7 @@ Partial Module [Global]
     End Sub
 
     Friend Function ReadAVI(ByVal s As String, ByRef canceled As Boolean) As MP4Data
-        Dim entered As Boolean
+        Dim titleFoundInFile As Boolean
         Dim aviTags As AVILibrary.AVILib.AVITags
         Dim mpd As New MP4Data
 
@@ -224,7 +224,7 @@ Partial Module [Global]
             aviTags.name = ""
         End If
         If aviTags.name <> "" Then
-            entered = True
+            titleFoundInFile = True
         End If
 
         CopyAVIToMP4(mpd, aviTags)
@@ -239,7 +239,7 @@ Partial Module [Global]
             If ParseTVEpisode(mpd, True) Then
                 mpd.Kind = "TV Show"
             Else
-                If ParseMovie(mpd, entered, False) Then
+                If ParseMovie(mpd, titleFoundInFile, False) Then
                 Else
                     If inAutoTag Then
                         mpd.Kind = "Movie"
@@ -255,7 +255,7 @@ Partial Module [Global]
             If mpd.Kind = "TV Show" Then
                 ParseTVEpisode(mpd, True)
             ElseIf mpd.Kind = "Movie" Then
-                ParseMovie(mpd, entered, False)
+                ParseMovie(mpd, titleFoundInFile, False)
             End If
         End If
 
@@ -370,7 +370,7 @@ Partial Module [Global]
     End Sub
 
     Friend Function ReadWMV(ByVal s As String, ByRef canceled As Boolean) As MP4Data
-        Dim entered As Boolean
+        Dim titleFoundInFile As Boolean
         Dim wmv As WMVLibrary.mainClass.WMVTags
         Dim mpd As New MP4Data
         If Not dontReadData Then
@@ -398,7 +398,7 @@ Partial Module [Global]
             wmv.kind = ""
         End If
         If wmv.title <> "" Then
-            entered = True
+            titleFoundInFile = True
         End If
 
         If wmv.kind = "Movie" Then
@@ -413,7 +413,7 @@ Partial Module [Global]
             If ParseTVEpisode(mpd, True) Then
                 mpd.Kind = "TV Show"
             Else
-                If ParseMovie(mpd, entered, False) Then
+                If ParseMovie(mpd, titleFoundInFile, False) Then
                 Else
                     If inAutoTag Then
                         mpd.Kind = "Movie"
@@ -429,7 +429,7 @@ Partial Module [Global]
             If mpd.Kind = "TV Show" Then
                 ParseTVEpisode(mpd, True)
             ElseIf mpd.Kind = "Movie" Then
-                ParseMovie(mpd, entered, False)
+                ParseMovie(mpd, titleFoundInFile, False)
             End If
         End If
 
