@@ -165,27 +165,27 @@ Partial Module [Global]
         Dim retValue As String = Nothing
         Dim versionArray As New StringBuilder
         Dim myStr As StringReader
-        Dim test As JsonTextReader
+        Dim jsonReader As JsonTextReader
         Dim verNumber As Integer
         Try
             myStr = New StringReader(DownloadTextFromUrl(DLSource & "MetaXVersionV3"))
-            test = New JsonTextReader(myStr)
+            jsonReader = New JsonTextReader(myStr)
         Catch ex As Exception
             LogError("Could not open version file, " & ex.Message)
             Return 0
         End Try
         Try
-            While test.Read
-                If test.TokenType = JsonToken.PropertyName Then
-                    If CStr(test.Value) = "Version" Then
-                        test.Read()
-                        verNumber = CInt(test.Value)
-                    ElseIf CStr(test.Value) = "Billboard" Then
-                        test.Read()
-                        bb = CStr(test.Value)
-                    ElseIf CStr(test.Value) = "Changes" Then
-                        test.Read()
-                        latestChanges = CStr(test.Value).Split(ControlChars.Tab)
+            While jsonReader.Read
+                If jsonReader.TokenType = JsonToken.PropertyName Then
+                    If CStr(jsonReader.Value) = "Version" Then
+                        jsonReader.Read()
+                        verNumber = CInt(jsonReader.Value)
+                    ElseIf CStr(jsonReader.Value) = "Billboard" Then
+                        jsonReader.Read()
+                        bb = CStr(jsonReader.Value)
+                    ElseIf CStr(jsonReader.Value) = "Changes" Then
+                        jsonReader.Read()
+                        latestChanges = CStr(jsonReader.Value).Split(ControlChars.Tab)
                     End If
                 End If
             End While
@@ -193,7 +193,7 @@ Partial Module [Global]
             LogError("Error reading version file, " & ex.Message)
             Return 0
         Finally
-            test.Close()
+            jsonReader.Close()
             myStr.Close()
         End Try
         Return verNumber
