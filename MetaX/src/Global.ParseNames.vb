@@ -174,17 +174,17 @@ Partial Module [Global]
             Return False
         ElseIf theMatch IsNot Nothing AndAlso theMatch.Captures.Count <> 0 Then
             start = theMatch.Captures(0).Index  'where the match starts
-            Dim nextSpace As Integer = -1
+            Dim lastSpaceBeforeMatch As Integer = -1
             myArray = fn.ToCharArray
-            If start > 0 AndAlso myArray(start - 1) = " " AndAlso fn.ToCharArray()(start) <> " "c Then nextSpace = fn.Substring(0, start).LastIndexOf(" ") 'if preceding character is a space but the match isn't, then we match has ended in spaces, e.g. Show Name 1999 101
-            If nextSpace <> -1 Then mpd.TVShow = fn.Substring(0, nextSpace).Trim Else mpd.TVShow = fn.Substring(0, start).Trim  'Get the Show name
-            Dim element1 As String = theMatch.Groups(1).ToString()  'ie 04
+            If start > 0 AndAlso myArray(start - 1) = " " AndAlso fn.ToCharArray()(start) <> " "c Then lastSpaceBeforeMatch = fn.Substring(0, start).LastIndexOf(" ") 'if preceding character is a space but the match isn't, then we match has ended in spaces, e.g. Show Name 1999 101
+            If lastSpaceBeforeMatch <> -1 Then mpd.TVShow = fn.Substring(0, lastSpaceBeforeMatch).Trim Else mpd.TVShow = fn.Substring(0, start).Trim  'Get the Show name
+            Dim seasonText As String = theMatch.Groups(1).ToString()  'ie 04
             ' Group 1 is the season and group 2 the episode. If either is not numeric, season and
             ' episode stay unchanged but the method still returns True. With "S(\d+)E(\d+)" on
             ' "Show S02E05 Pilot", and no removal string touching the name, the show is "Show",
             ' season 2, episode 5, and "Pilot" becomes the episode ID.
-            If IsNumeric(element1) AndAlso IsNumeric(theMatch.Groups(2).ToString) Then    'get season and episode
-                Dim s As Integer = element1
+            If IsNumeric(seasonText) AndAlso IsNumeric(theMatch.Groups(2).ToString) Then    'get season and episode
+                Dim s As Integer = seasonText
                 Dim e As Integer = CInt(theMatch.Groups(2).ToString)  'ie 07.  This is the episode assuming a regular expression of "show name 1999 101"
                 If (theMatch.Groups.Count > 2) AndAlso IsNumeric(theMatch.Groups(3).ToString) Then mpd.MovieDate = theMatch.Groups(3).ToString()    'if there was a date (1999) got in the strings, set it in the result
                 ' Values already present win; only unset (-1) fields take the parsed numbers.
