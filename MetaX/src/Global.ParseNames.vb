@@ -285,7 +285,7 @@ Partial Module [Global]
             ' and disposing the first bitmap releases the file. Nothing is returned if loading
             ' fails.
             bmp1 = New Bitmap(path)
-            bmp2 = New Bitmap(CType(bmp1, Image))
+            bmp2 = New Bitmap(bmp1)
             bmp1.Dispose()
         Catch e As Exception
             LogError("Could not create bitmap from " & path & ".  " & e.Message)

@@ -231,15 +231,12 @@ Partial Module [Global]
             newMpd.ShortDescription = UnicodeToUTF8(t.description)
         End If
 
-        Dim q As knownRatingsData
-
 
         If GetTagOrXtra(h, t.contentRating, "WM/ParentalRating", tagValue) Then
             ' A rating containing "|" is in atom form and is mapped to its display string.
             ' Anything else is kept as read.
             If tagValue.Contains("|") Then
-                q = atomRatingToKnownRating(UnicodeToUTF8(tagValue))
-                newMpd.Rating = q.displayString
+                newMpd.Rating = atomRatingToKnownRating(UnicodeToUTF8(tagValue)).displayString
             Else
                 newMpd.Rating = tagValue
             End If
@@ -847,8 +844,7 @@ Partial Module [Global]
         ' The temp name sits in the source folder, so File.Move stays on one volume. A GUID name
         ' avoids clashes, and no file is created here. An empty return means the source is
         ' missing.
-        Dim tmpName2 As String = Path.GetDirectoryName(src) & "\" & Guid.NewGuid.ToString() & Path.GetExtension(src)
-        Return tmpName2
+        Return Path.GetDirectoryName(src) & "\" & Guid.NewGuid.ToString() & Path.GetExtension(src)
 
     End Function
 

@@ -9,13 +9,11 @@ Imports System.Web
 Partial Module [Global]
     Private Function ConvertTextToRTF(ByVal text As String) As String
         Try
-            Dim retValue As String = String.Empty
             Dim t As New RichTextBox
             t.Font = New System.Drawing.Font("Arial", 12)
             t.ForeColor = Color.Black
             t.Text = text
-            retValue = t.Rtf
-            Return retValue
+            Return t.Rtf
         Catch ex As Exception
             LogError("Could not convert text to rtf.  Text = " + text)
             Return Nothing
@@ -202,8 +200,7 @@ Partial Module [Global]
         Dim client As New System.Net.WebClient
         Try
             System.Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls12
-            Dim result = client.DownloadString(urlAddress)
-            Return result
+            Return client.DownloadString(urlAddress)
         Catch ex As System.Net.WebException
             MessageBox.Show("Error retrieving file: " & ex.Message)
             Return Nothing

@@ -513,7 +513,6 @@ Partial Module [Global]
         Dim result() As Char
         Dim version(0 To 20) As Byte
         Dim i As Integer
-        Dim tmp As String
 
         ReDim result(0 To 20)
 
@@ -530,9 +529,7 @@ Partial Module [Global]
             result(i) = Chr(version(i + 2))
             i += 1
         End While
-        tmp = New String(result, 0, i)
-
-        Return tmp
+        Return New String(result, 0, i)
     End Function
 
     Friend Sub LogVM(ByVal s As String)
