@@ -91,8 +91,8 @@ Partial Module [Global]
                         noThumbs = noThumbs.Substring(0, 250) + "..."
                     End If
 
-                    ' This runs before CreateITUNAtom at 232, so the forced cast ends up in the
-                    ' movie atom written there.
+                    ' This runs before the CreateITUNAtom call below, so the forced cast ends up in
+                    ' the movie atom written there.
                     If forceArtistsActors = True Then
                         threadMPD.Cast = noThumbs
                     End If
@@ -126,8 +126,9 @@ Partial Module [Global]
             End If
 
             ' These two sort fields are written here with no toggle check and without
-            ' NormalizeString. When their toggles are set, 395 and 403 write them again,
-            ' normalized, and those later values win.
+            ' NormalizeString. When their toggles are set, the SortAlbumToggle and
+            ' SortAlbumArtistToggle blocks further down write them again, normalized, and those
+            ' later values win.
             If threadMPD.SortAlbum = "" Then
                 Call MP4V2Wrapper.MP4TagsSetSortAlbum(taghandle, Nothing)
             Else
@@ -162,7 +163,8 @@ Partial Module [Global]
             End If
 
 
-            ' gauntlet gates the descriptions, the star rating and every extended tag below 268.
+            ' gauntlet gates the descriptions, the star rating and every extended tag after the
+            ' unregistered-use Exit Sub below.
             If gauntlet = True Then
                 If autoCheckAll = True OrElse threadMPD.ShortDescriptionToggle = True Then
                     'Description
@@ -174,8 +176,9 @@ Partial Module [Global]
                     Else
                         Call MP4V2Wrapper.MP4TagsSetDescription(taghandle, SafeUTF8GetBytes(threadMPD.ShortDescription))
                     End If
-                    ' WM/SubTitle can be written here, at 211 from the long description and at 345
-                    ' from the episode name, in that order, depending on which options are on.
+                    ' WM/SubTitle can be written here, then in the forceLongToSubtitle block from the
+                    ' long description and in the forceEpNameToSubtitle block from the episode name,
+                    ' in that order, depending on which options are on.
                     If forceShortToSubtitle = True Then
                         Call MP4V2Wrapper.VBMP4XtraSetString("WM/SubTitle", threadMPD.ShortDescription, mp4handle)
                     End If
@@ -241,7 +244,7 @@ Partial Module [Global]
 
                 If threadMPD.Director = "" Then
                     Call MP4V2Wrapper.MP4XtraTagsRemove(mp4handle, "WM/Director")
-                    ' This runs after the actor write at 125 on the same handle. With
+                    ' This runs after the MP4TagsSetArtist actor write above on the same handle. With
                     ' setDirectorForiTunes on, the director replaces the artist, and an empty
                     ' director clears the artist that was set earlier.
                     If setDirectorForiTunes = True Then Call MP4V2Wrapper.MP4TagsSetArtist(taghandle, Nothing)
@@ -687,8 +690,8 @@ Partial Module [Global]
             End If
             threadStatus = False
         Finally
-            ' Closes the file on every path that did not reach 627: an exception, or the early
-            ' exit at 268.
+            ' Closes the file on every path that did not reach moveOn = True: an exception, or the
+            ' unregistered-use Exit Sub before the extended tags.
             If moveOn = False Then
                 Call MP4V2Wrapper.MP4Close(mp4handle)
             End If
