@@ -77,9 +77,9 @@ Partial Friend Module [Global]
                         Continue Do
                     End If
                 End If
-                If jsonreader.TokenType = CSVColKind Then
+                If jsonreader.TokenType = JsonToken.EndArray Then
                     Exit Do
-                ElseIf jsonreader.TokenType = CSVColCover Then
+                ElseIf jsonreader.TokenType = JsonToken.EndObject Then
                     ' Every object close stores the current entry. This works only because the
                     ' result objects contain no nested objects once those arrays are skipped.
                     tmdbIDs.Add(tmdbID)
@@ -137,12 +137,12 @@ Partial Friend Module [Global]
                                                         jsonreader.Read()
                                                         peopleList.Append(CType(jsonreader.Value, String) & peopleSepChar & " ")
                                                 End Select
-                                            ElseIf jsonreader.TokenType = CSVColKind Then
+                                            ElseIf jsonreader.TokenType = JsonToken.EndArray Then
                                                 Exit While
                                             End If
                                         End While
                                     End If
-                                    If jsonreader.TokenType = CSVColKind Then
+                                    If jsonreader.TokenType = JsonToken.EndArray Then
                                         ' Length 2 or less means no name was appended, so
                                         ' Screenwriter is left unset.
                                         If peopleList.Length <= 2 Then
@@ -169,12 +169,12 @@ Partial Friend Module [Global]
                                                         jsonreader.Read()
                                                         genreList.Append(CType(jsonreader.Value, String) & peopleSepChar & " ")
                                                 End Select
-                                            ElseIf jsonreader.TokenType = CSVColKind Then
+                                            ElseIf jsonreader.TokenType = JsonToken.EndArray Then
                                                 Exit While
                                             End If
                                         End While
                                     End If
-                                    If jsonreader.TokenType = CSVColKind Then
+                                    If jsonreader.TokenType = JsonToken.EndArray Then
                                         ' Same rule as for creators: no genre names means Genre
                                         ' stays unset.
                                         If genreList.Length <= 2 Then
@@ -198,12 +198,12 @@ Partial Friend Module [Global]
                                                         jsonreader.Read()
                                                         studioList.Append(CType(jsonreader.Value, String) & peopleSepChar & " ")
                                                 End Select
-                                            ElseIf jsonreader.TokenType = CSVColKind Then
+                                            ElseIf jsonreader.TokenType = JsonToken.EndArray Then
                                                 Exit While
                                             End If
                                         End While
                                     End If
-                                    If jsonreader.TokenType = CSVColKind Then
+                                    If jsonreader.TokenType = JsonToken.EndArray Then
                                         ' Same rule as for creators: no network names means Studio
                                         ' stays unset.
                                         If studioList.Length <= 2 Then
@@ -341,9 +341,9 @@ Partial Friend Module [Global]
         While jsonreader.Read
             ' An object close ends the scan only when the group just read is type 3. This leaves
             ' groupid holding that group's id; otherwise a later group's id overwrites it.
-            If jsonreader.TokenType = CSVColCover Then
+            If jsonreader.TokenType = JsonToken.EndObject Then
                 If groupType = 3 Then Exit While
-            ElseIf jsonreader.TokenType = CSVColKind Then
+            ElseIf jsonreader.TokenType = JsonToken.EndArray Then
                 Exit While
             ElseIf jsonreader.TokenType = JsonToken.PropertyName Then
                 If CType(jsonreader.Value, String) = "id" Then
@@ -373,12 +373,12 @@ Partial Friend Module [Global]
                 If jsonreader.TokenType = JsonToken.PropertyName Then
                     If CType(jsonreader.Value, String) = "episodes" Then
                         While jsonreader.Read
-                            If jsonreader.TokenType = CSVColKind Then
+                            If jsonreader.TokenType = JsonToken.EndArray Then
                                 ' At the end of each group's episodes, the offset becomes the last
                                 ' raw order plus 2, which applies to any following group.
                                 DVDOffset = res + 2
                                 Exit While
-                            ElseIf jsonreader.TokenType = CSVColCover Then
+                            ElseIf jsonreader.TokenType = JsonToken.EndObject Then
                                 episodeOrder.Add(tvmdvdo)
                                 tvmdvdo = New TVMazeDVDOrder
                             ElseIf jsonreader.TokenType = JsonToken.PropertyName Then
