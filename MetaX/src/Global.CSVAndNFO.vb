@@ -37,10 +37,10 @@ Partial Module [Global]
 			For fCnt = 0 To fieldCols.Length - 1
 				fieldCols(fCnt) = 0
 			Next
-			fieldCols(1) = 1
-			fieldCols(5) = 1
+			fieldCols(CSVColTitle) = 1
+			fieldCols(CSVColGenre) = 1
 			fieldCols(CSVColActors) = 1
-			fieldCols(10) = 1
+			fieldCols(CSVColAlbum) = 1
 			fieldCols(CSVColAlbumArtist) = 1
 		End If
 
@@ -112,16 +112,16 @@ Partial Module [Global]
 				Exit Sub
 		End Select
 
-		WriteCSVField(sw, 1, MPD.Title)
-		WriteCSVField(sw, 2, MPD.Cast)
-		WriteCSVField(sw, 3, MPD.MovieDate)
-		WriteCSVField(sw, 4, MPD.Rating)
-		WriteCSVField(sw, 5, MPD.Genre)
-		WriteCSVField(sw, 6, MPD.LongDescription)
-		WriteCSVField(sw, 7, MPD.ShortDescription)
-		WriteCSVField(sw, 8, MPD.Director)
-		WriteCSVField(sw, 9, MPD.Studio)
-		WriteCSVField(sw, 10, MPD.album)
+		WriteCSVField(sw, CSVColTitle, MPD.Title)
+		WriteCSVField(sw, CSVColArtist, MPD.Cast)
+		WriteCSVField(sw, CSVColDate, MPD.MovieDate)
+		WriteCSVField(sw, CSVColRating, MPD.Rating)
+		WriteCSVField(sw, CSVColGenre, MPD.Genre)
+		WriteCSVField(sw, CSVColLongDesc, MPD.LongDescription)
+		WriteCSVField(sw, CSVColShortDesc, MPD.ShortDescription)
+		WriteCSVField(sw, CSVColDirector, MPD.Director)
+		WriteCSVField(sw, CSVColStudio, MPD.Studio)
+		WriteCSVField(sw, CSVColAlbum, MPD.album)
 		WriteCSVField(sw, CSVColAlbumArtist, MPD.albumArtist)
 		WriteCSVField(sw, CSVColActors, MPD.Actors)
 		WriteCSVField(sw, CSVColKind, MPD.Kind)
@@ -250,16 +250,16 @@ Partial Module [Global]
 				' Only fields named in the header are set and flagged; the others keep the values
 				' read from the file. An empty column clears its field rather than leaving it
 				' alone.
-				SetCSVField(1, dataFields, threadMPD.Title, threadMPD.TitleToggle)
-				SetCSVField(2, dataFields, threadMPD.Cast, threadMPD.CastToggle)
-				SetCSVField(3, dataFields, threadMPD.MovieDate, threadMPD.MovieDateToggle)
-				SetCSVField(4, dataFields, threadMPD.Rating, threadMPD.RatingToggle)
-				SetCSVField(5, dataFields, threadMPD.Genre, threadMPD.GenreToggle)
-				SetCSVField(6, dataFields, threadMPD.LongDescription, threadMPD.LongDescriptionToggle)
-				SetCSVField(7, dataFields, threadMPD.ShortDescription, threadMPD.ShortDescriptionToggle)
-				SetCSVField(8, dataFields, threadMPD.Director, threadMPD.DirectorToggle)
-				SetCSVField(9, dataFields, threadMPD.Studio, threadMPD.StudioToggle)
-				SetCSVField(10, dataFields, threadMPD.album, threadMPD.AlbumToggle)
+				SetCSVField(CSVColTitle, dataFields, threadMPD.Title, threadMPD.TitleToggle)
+				SetCSVField(CSVColArtist, dataFields, threadMPD.Cast, threadMPD.CastToggle)
+				SetCSVField(CSVColDate, dataFields, threadMPD.MovieDate, threadMPD.MovieDateToggle)
+				SetCSVField(CSVColRating, dataFields, threadMPD.Rating, threadMPD.RatingToggle)
+				SetCSVField(CSVColGenre, dataFields, threadMPD.Genre, threadMPD.GenreToggle)
+				SetCSVField(CSVColLongDesc, dataFields, threadMPD.LongDescription, threadMPD.LongDescriptionToggle)
+				SetCSVField(CSVColShortDesc, dataFields, threadMPD.ShortDescription, threadMPD.ShortDescriptionToggle)
+				SetCSVField(CSVColDirector, dataFields, threadMPD.Director, threadMPD.DirectorToggle)
+				SetCSVField(CSVColStudio, dataFields, threadMPD.Studio, threadMPD.StudioToggle)
+				SetCSVField(CSVColAlbum, dataFields, threadMPD.album, threadMPD.AlbumToggle)
 				SetCSVField(CSVColAlbumArtist, dataFields, threadMPD.albumArtist, threadMPD.AlbumArtistToggle)
 				SetCSVField(CSVColActors, dataFields, threadMPD.Actors, threadMPD.ActorsToggle)
 				SetCSVField(CSVColKind, dataFields, threadMPD.Kind, threadMPD.KindToggle)
