@@ -289,7 +289,7 @@ Partial Module [Global]
                                     ' one.
                                     Case JsonToken.EndObject
                                         C.Kind = "Movie"
-                                        theForm.SetLviItem(C.Title, C, 4, m)
+                                        theForm.SetLviItem(C.Title, C, SearchTypes.TMDB, m)
                                         C = New MP4Data()
                                     Case JsonToken.EndArray
                                         Exit While

@@ -240,7 +240,7 @@ Partial Friend Module [Global]
                 Loop
                 ' Series that come back without a name are not added to the list.
                 If metaXData.Title <> "" Then
-                    theForm.SetLviItem(metaXData.Title, metaXData, 4, tvShow)
+                    theForm.SetLviItem(metaXData.Title, metaXData, SearchTypes.TMDB, tvShow)
                 End If
                 'Reset DataGridValue to avoid cross contamination of data.
                 metaXData = New MP4Data

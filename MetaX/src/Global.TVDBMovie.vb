@@ -205,7 +205,7 @@ Partial Module [Global]
                                         ' or not.
                                         If Not tvdbExactMatch OrElse mpd.Title = s Then
                                             mpd.Kind = "Movie"
-                                            theForm.SetLviItem(mpd.Title, mpd, 3, Nothing)
+                                            theForm.SetLviItem(mpd.Title, mpd, SearchTypes.TVDB, Nothing)
                                         End If
                                         mpd = New MP4Data
                                         Exit Do
