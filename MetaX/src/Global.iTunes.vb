@@ -483,7 +483,7 @@ Partial Module [Global]
             If Not XPSupport Then
                 'For Windows7 machines switch to TLS1.2
                 ServicePointManager.Expect100Continue = True
-                ServicePointManager.SecurityProtocol = CType(3072, Net.SecurityProtocolType)       '    Tls12
+                ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls12
             End If
             Dim request As System.Net.HttpWebRequest = CType(HttpWebRequest.Create(url), HttpWebRequest)
             request.Method = "GET"
