@@ -26,7 +26,7 @@ Partial Module [Global]
                 Else
                     Dim strippedArtist = RemoveThumb(threadMPD.Actors)
                     If strippedArtist.Length > 254 AndAlso Not dontEllipActors Then
-                        strippedArtist = strippedArtist.Substring(0, maxFilesToTag) & "..."
+                        strippedArtist = strippedArtist.Substring(0, 250) & "..."
                     End If
                     If forceArtistsActors Then threadMPD.Cast = strippedArtist
                     If Not dontWriteArtists Then mkvTags.artist = NormalizeString(strippedArtist, False)

@@ -170,12 +170,12 @@ writeok:
             End If
             writeThread.SetApartmentState(Threading.ApartmentState.STA)
             writeThread.Start()
-            ' Each poll sleeps 200 ms, so 100 polls is 20 s, and 250 polls (maxFilesToTag reused)
+            ' Each poll sleeps 200 ms, so 100 polls is 20 s, and 250 polls
             ' is 50 s. The dialog shows maxLoop * 0.2 * j, so after one "keep waiting" at 100
             ' polls it reads 40 s.
             Dim maxLoop As Integer
             If enableNetworkStreaming Then
-                maxLoop = maxFilesToTag
+                maxLoop = 250
             Else
                 maxLoop = 100
             End If
