@@ -245,11 +245,11 @@ Partial Module [Global]
         Dim reader As JsonTextReader
         Dim posterEntry As TVDBCachedPoster
         Dim movieTitle As String = ""
-        Dim movieOriginalTitle As String = ""
         Dim movieDescription As String = ""
+        Dim movieDescriptionEng As String = ""
         Dim poster As TVDBSeasonAltCovers
-        Dim twoCharName As String = ""
-        Dim threeCharName As String = ""
+        Dim personType As String = ""
+        Dim personName As String = ""
 
         ' A separator goes after existing names so new ones follow. Actors "A" plus "B" ends as
         ' "A, B" after the final trim.
@@ -295,13 +295,13 @@ Partial Module [Global]
                     Case "first_release", "companies"
                         JSONReadToEndOfObject(reader)
                     Case "translations"
-                        TVDBParseTranslations(reader, movieTitle, movieOriginalTitle, movieDescription)
+                        TVDBParseTranslations(reader, movieTitle, movieDescription, movieDescriptionEng)
                         mpd.Title = movieTitle
-                        If movieOriginalTitle = "" Then
+                        If movieDescription = "" Then
                             LogStatus("No description available for " & TVDBDefaultLanguage.name & ", using English")
-                            SetDescriptions(mpd, movieDescription)
+                            SetDescriptions(mpd, movieDescriptionEng)
                         Else
-                            SetDescriptions(mpd, movieOriginalTitle)
+                            SetDescriptions(mpd, movieDescription)
                         End If
                     Case "artworks"
                         ' A Null value means no artwork. Otherwise the StartArray token falls
@@ -362,29 +362,29 @@ Partial Module [Global]
                         ' and only if mpd had no rating. For example, with search country "deu",
                         ' {"12","deu"} and {"PG-13","usa"} give "12"; with "fra" they give
                         ' "PG-13".
-                        Dim threeCharAdjRating As String = ""
-                        Dim usaAdjRating As String = ""
+                        Dim ratingName As String = ""
+                        Dim usaRating As String = ""
                         reader.Read()
                         If reader.TokenType <> JsonToken.Null Then
 
                             Do While reader.Read()
                                 If reader.TokenType = JsonToken.EndArray Then
                                     If mpd.Rating = "" Then
-                                        mpd.Rating = usaAdjRating
+                                        mpd.Rating = usaRating
                                     End If
                                     Exit Do
                                 ElseIf reader.TokenType = JsonToken.PropertyName Then
                                     If CStr(reader.Value) = "name" Then
                                         reader.Read()
-                                        threeCharAdjRating = CStr(reader.Value)
+                                        ratingName = CStr(reader.Value)
                                     ElseIf CStr(reader.Value) = "country" Then
                                         reader.Read()
                                         ' Both sides are lowered, and Option Compare Text also
                                         ' makes this comparison ignore case.
                                         If CStr(reader.Value).ToLower = searchCountry.threeCharAbbr.ToLower Then
-                                            mpd.Rating = threeCharAdjRating
+                                            mpd.Rating = ratingName
                                         ElseIf CStr(reader.Value).ToLower = "usa" Then
-                                            usaAdjRating = threeCharAdjRating
+                                            usaRating = ratingName
                                         End If
                                     End If
                                 End If
@@ -393,10 +393,8 @@ Partial Module [Global]
 
                         End If
                     Case "characters"
-                        ' twoCharName holds the peopleType and threeCharName the personName of the
-                        ' current entry.
-                        twoCharName = ""
-                        threeCharName = ""
+                        personType = ""
+                        personName = ""
 
                         reader.Read()
                         If reader.TokenType <> JsonToken.Null Then
@@ -406,33 +404,33 @@ Partial Module [Global]
                                     ' Only entries with both fields are used. The duplicate test
                                     ' is a substring match against the names mpd held when this
                                     ' call began.
-                                    If threeCharName <> "" AndAlso twoCharName <> "" Then
-                                        Select Case twoCharName
+                                    If personName <> "" AndAlso personType <> "" Then
+                                        Select Case personType
                                             Case "Actor"
-                                                If mpd.Actors = "" OrElse Not mpd.Actors.Contains(threeCharName) Then
-                                                    actors.Append(threeCharName & peopleSepChar & " ")
+                                                If mpd.Actors = "" OrElse Not mpd.Actors.Contains(personName) Then
+                                                    actors.Append(personName & peopleSepChar & " ")
                                                 End If
                                             Case "Writer"
 
-                                                If mpd.Screenwriter = "" OrElse Not mpd.Screenwriter.Contains(threeCharName) Then
-                                                    screenwriter.Append(threeCharName & peopleSepChar & " ")
+                                                If mpd.Screenwriter = "" OrElse Not mpd.Screenwriter.Contains(personName) Then
+                                                    screenwriter.Append(personName & peopleSepChar & " ")
                                                 End If
 
                                             Case "Director"
 
-                                                If mpd.Director = "" OrElse Not mpd.Director.Contains(threeCharName) Then
-                                                    director.Append(threeCharName & peopleSepChar & " ")
+                                                If mpd.Director = "" OrElse Not mpd.Director.Contains(personName) Then
+                                                    director.Append(personName & peopleSepChar & " ")
                                                 End If
                                             Case "Producer", "Executive Producer"
 
-                                                If mpd.Producer = "" OrElse Not mpd.Producer.Contains(threeCharName) Then
-                                                    producer.Append(threeCharName & peopleSepChar & " ")
+                                                If mpd.Producer = "" OrElse Not mpd.Producer.Contains(personName) Then
+                                                    producer.Append(personName & peopleSepChar & " ")
                                                 End If
                                             ' Crew members are dropped without logging.
                                             Case "Crew"
 
                                             Case Else
-                                                LogStatus("TVDB V4: Unknown person type: " & twoCharName)
+                                                LogStatus("TVDB V4: Unknown person type: " & personType)
                                         End Select
                                     End If
 
@@ -459,10 +457,10 @@ Partial Module [Global]
                                 ElseIf reader.TokenType = JsonToken.PropertyName Then
                                     If CStr(reader.Value) = "peopleType" Then
                                         reader.Read()
-                                        twoCharName = CStr(reader.Value)
+                                        personType = CStr(reader.Value)
                                     ElseIf CStr(reader.Value) = "personName" Then
                                         reader.Read()
-                                        threeCharName = CStr(reader.Value)
+                                        personName = CStr(reader.Value)
                                     End If
                                 End If
 
