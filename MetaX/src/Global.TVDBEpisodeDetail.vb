@@ -25,12 +25,12 @@ Partial Module [Global]
     ''' </summary>
     Friend Function TVDBGetEpisodeDetail(title As String, SeriesID As Integer, Season As Integer, EpisodeNum As Integer, EpisodeName As String) As MP4Data
 
-        Dim moreEpisodes As Boolean
+        Dim episodesEnded As Boolean
         Dim TVDBId As Long
         Dim jsonString As String
         Dim prevTVDBEpisodeData As TVDBCachedEpisodeData
         Dim mpd As New MP4Data
-        Dim added As Boolean
+        Dim isRequestedEpisode As Boolean
         Dim nextURL As String
         Dim found As MP4Data = Nothing
         Dim cachedTVDBSeries As TVDBCachedSeriesData
@@ -110,7 +110,7 @@ Partial Module [Global]
 
 restart:
 
-        moreEpisodes = False
+        episodesEnded = False
 
         While nextURL <> ""
 
@@ -142,9 +142,9 @@ restart:
                                         ' slash, so the next page is requested with a relative
                                         ' path starting "series/", the same form as those built
                                         ' above.
-                                        Dim nextPosYear As Integer = CStr(jsonResponse.Value).IndexOf("/series/")
-                                        If nextPosYear <> -1 Then
-                                            nextURL = CStr(jsonResponse.Value).Substring(nextPosYear + 1)
+                                        Dim seriesPos As Integer = CStr(jsonResponse.Value).IndexOf("/series/")
+                                        If seriesPos <> -1 Then
+                                            nextURL = CStr(jsonResponse.Value).Substring(seriesPos + 1)
                                         Else
                                             LogStatus("Invalid next url in TVDB V4: " & CStr(jsonResponse.Value))
                                             nextURL = ""
@@ -166,7 +166,7 @@ restart:
                         While jsonResponse.Read()
 
                             ' Once the episode array has ended, nothing more of "data" is read.
-                            If moreEpisodes Then Exit While
+                            If episodesEnded Then Exit While
 
                             'should be "series", then "episodes", then array of episode data.
                             If jsonResponse.TokenType = JsonToken.PropertyName AndAlso CStr(jsonResponse.Value) = "series" Then
@@ -192,7 +192,7 @@ restart:
                                 End If
                                 Do 'start reading episodes (under "episodes" (JSON Value)).
                                     If jsonResponse.TokenType = JsonToken.EndArray Then 'End of episodes.
-                                        moreEpisodes = True
+                                        episodesEnded = True
                                         ' episodes accumulates across pages, so an empty array
                                         ' fails the call only when no earlier page supplied any
                                         ' episode.
@@ -249,7 +249,7 @@ restart:
 
                                         prevTVDBEpisodeData.TVDBId = TVDBId
                                         'determine if we're doing the target episode right now
-                                        added = False
+                                        isRequestedEpisode = False
                                         ' Season must always match; the name is compared only when
                                         ' useEpisodeNameOverNumber is set and a name was given,
                                         ' otherwise the episode number decides.
@@ -260,21 +260,21 @@ restart:
                                                     ' case-insensitive; the same holds for every
                                                     ' property name test in this file.
                                                     If mpd.TVEpisodeID = EpisodeName Then
-                                                        added = True
+                                                        isRequestedEpisode = True
                                                     End If
                                                 Else
                                                     If mpd.TVEpisode = EpisodeNum Then
-                                                        added = True
+                                                        isRequestedEpisode = True
                                                     End If
                                                 End If
                                             Else
                                                 If mpd.TVEpisode = EpisodeNum Then
-                                                    added = True
+                                                    isRequestedEpisode = True
                                                 End If
                                             End If
                                         End If
 
-                                        If added Then
+                                        If isRequestedEpisode Then
                                             ' Extended data is fetched only for the matched
                                             ' episode.
                                             TVDBGetExtendedEpisodeData(TVDBId, mpd)
