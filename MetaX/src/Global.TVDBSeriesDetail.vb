@@ -288,9 +288,9 @@ Partial Module [Global]
                                 Case "genres"
                                     JSONGetStringFromArrayOfObjects(reader, mpd.Genre)
                                 Case "characters"
-                                    Dim topActorsAndProducers As StringBuilder
+                                    Dim topActors As StringBuilder
                                     Dim depth As Integer
-                                    topActorsAndProducers = New StringBuilder
+                                    topActors = New StringBuilder
                                     topProducer = New StringBuilder
                                     depth = reader.Depth
                                     reader.Read()
@@ -309,9 +309,9 @@ Partial Module [Global]
                                                 ' character. For example, "Ann, Bob, " becomes "Ann,
                                                 ' Bob". With no entries the existing tag is left as
                                                 ' it was.
-                                                If topActorsAndProducers.Length > 2 Then
-                                                    topActorsAndProducers.Remove(topActorsAndProducers.Length - 2, 2)
-                                                    mpd.Actors = topActorsAndProducers.ToString
+                                                If topActors.Length > 2 Then
+                                                    topActors.Remove(topActors.Length - 2, 2)
+                                                    mpd.Actors = topActors.ToString
                                                 End If
                                                 If topProducer.Length > 2 Then
                                                     topProducer.Remove(topProducer.Length - 2, 2)
@@ -330,9 +330,9 @@ Partial Module [Global]
                                                                 If includeCharacterNameInActors Then
                                                                     ' With a separator of ",", an entry reads like "Ann
                                                                     ' (Kim), ".
-                                                                    topActorsAndProducers.Append(person.personName & " (" & person.characterName & ")" & peopleSepChar & " ")
+                                                                    topActors.Append(person.personName & " (" & person.characterName & ")" & peopleSepChar & " ")
                                                                 Else
-                                                                    topActorsAndProducers.Append(person.personName & peopleSepChar & " ")
+                                                                    topActors.Append(person.personName & peopleSepChar & " ")
                                                                 End If
                                                             Case "Executive Producer", "Producer"
                                                                 topProducer.Append(person.personName & peopleSepChar & " ")
