@@ -13,8 +13,8 @@ Partial Module [Global]
         Dim sr As StringReader
 
         Dim jsonString, episodeName, overview, airedOverview, strRating As String
-        Dim idType As Integer
-        Dim personName, personType, strCountry, strCharacter, strSeasonDVD As String
+        Dim dotPos As Integer
+        Dim personName, personType, strCountry, strCharacter, dvdNumberText As String
         ' The builders start with the values already in mpd, so people found here are added after
         ' them.
         Dim theActors As New Text.StringBuilder(mpd.Actors)
@@ -98,7 +98,7 @@ Partial Module [Global]
                                 jr.Read()
                                 If Not jr.Value Is Nothing Then
                                     ' if dvdSeason missing, nothing listed
-                                    strSeasonDVD = jr.Value.ToString
+                                    dvdNumberText = jr.Value.ToString
                                     ' DVD numbering wins whenever airedOverDVD is off, whatever
                                     ' order the properties arrive in; when it is on, the DVD
                                     ' season only fills a season that is still unset (-1).
@@ -118,21 +118,21 @@ Partial Module [Global]
                                 jr.Read()
                                 If Not jr.Value Is Nothing Then
                                     ' if dvdEpisodeNumber missing, nothing listed
-                                    strSeasonDVD = jr.Value.ToString
+                                    dvdNumberText = jr.Value.ToString
                                     If airedOverDVD = False OrElse mpd.TVEpisode = -1 Then
                                         'no episode specified yet
-                                        If strSeasonDVD <> "" Then
+                                        If dvdNumberText <> "" Then
                                             'the dvd number should be a whole number, but the number itself may have a decimal and more digits
                                             'so if decimal, truncate
-                                            If IsNumeric(strSeasonDVD) Then
+                                            If IsNumeric(dvdNumberText) Then
                                                 ' Only the whole part is kept, e.g. "3.0" gives "3"
                                                 ' and "12.5" gives "12".
-                                                idType = strSeasonDVD.IndexOf(".")
-                                                If idType <> -1 Then
-                                                    strSeasonDVD = strSeasonDVD.Substring(0, idType)
+                                                dotPos = dvdNumberText.IndexOf(".")
+                                                If dotPos <> -1 Then
+                                                    dvdNumberText = dvdNumberText.Substring(0, dotPos)
                                                 End If
                                                 mpd.AiredData = False
-                                                mpd.TVEpisode = CInt(strSeasonDVD)
+                                                mpd.TVEpisode = CInt(dvdNumberText)
                                             Else
                                                 LogStatus("Invalid value for episode number = " & jr.Value.ToString)
                                             End If
