@@ -183,12 +183,12 @@ Partial Module [Global]
     Friend Function TMDBGetMovieRating(id As String) As String
 
 
-        Dim JSON, language, url As String
+        Dim JSON, country, url As String
         Dim jr As JsonTextReader = Nothing
 
         url = TMDBRootURL & "movie/" & id & "/release_dates" & TMDBApiKey_question
 
-        language = ""
+        country = ""
 
         JSON = GetJSONText(url)
 
@@ -206,9 +206,8 @@ Partial Module [Global]
                     ElseIf jr.TokenType = JsonToken.PropertyName AndAlso CStr(jr.Value) = "iso_3166_1" Then
                         jr.Read()
 
-                        ' This variable holds a country code and not a language. Each
-                        ' certification read below is tied to the most recent country seen.
-                        language = jr.Value
+                        ' Each certification read below is tied to the most recent country seen.
+                        country = jr.Value
 
                     ElseIf jr.TokenType = JsonToken.PropertyName AndAlso CStr(jr.Value) = "release_dates" Then
                         While jr.Read
@@ -221,7 +220,7 @@ Partial Module [Global]
                                     ' Continue Do leaves both While loops and goes back to the
                                     ' results scan. There the next iso_3166_1 property updates the
                                     ' country before any further certification is taken.
-                                    If Not searchCountry.Matches(language) Then Continue Do
+                                    If Not searchCountry.Matches(country) Then Continue Do
 
                                     ' Empty certifications are passed over so that a later release
                                     ' date may supply one.
