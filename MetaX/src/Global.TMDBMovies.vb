@@ -364,12 +364,12 @@ Partial Module [Global]
         Return True
     End Function
 
-    Friend Function TMDBGetTVSeriesIMDBID(searchTerm As String) As String
+    Friend Function TMDBGetTVSeriesIMDBID(seriesID As String) As String
         Dim JSON, url As String
         Dim jr As JsonTextReader = Nothing
 
-        ' searchTerm is placed in the URL path as the series id, not sent as a query.
-        url = TMDBRootURL & "tv/" & searchTerm & "/external_ids" & TMDBApiKey_question & "&language=" & TVDBDefaultLanguage.code
+        ' seriesID is placed in the URL path, not sent as a query.
+        url = TMDBRootURL & "tv/" & seriesID & "/external_ids" & TMDBApiKey_question & "&language=" & TVDBDefaultLanguage.code
 
         JSON = GetJSONText(url)
 
@@ -392,7 +392,7 @@ Partial Module [Global]
         Dim tmpList As New List(Of String)
         Dim TMDBCoversForSeriesList As List(Of String)
         Dim jr As JsonTextReader = Nothing
-        Dim leader As String
+        Dim coverURL As String
 
         If TMDBImageURL = "" Then If Not TMDBGetConfig() Then LogStatus("Could not get configuration information from TMDB, cover art not retreived.")
 
@@ -424,8 +424,8 @@ Partial Module [Global]
                             If jr.TokenType = JsonToken.EndArray Then ' saves the covers
                                 If TMDBSeriesCovers.ContainsKey(id.ToString) Then
                                     TMDBCoversForSeriesList = TMDBSeriesCovers.Item(id.ToString)
-                                    For Each leader In tmpList
-                                        If Not TMDBCoversForSeriesList.Contains(leader) Then TMDBCoversForSeriesList.Add(leader)
+                                    For Each coverURL In tmpList
+                                        If Not TMDBCoversForSeriesList.Contains(coverURL) Then TMDBCoversForSeriesList.Add(coverURL)
                                     Next
                                     TMDBSeriesCovers.Remove(id.ToString)
                                     TMDBSeriesCovers.Add(id.ToString, TMDBCoversForSeriesList)
