@@ -131,9 +131,9 @@ Partial Module [Global]
         Dim cachedshow As TVDBCachedSeriesData = New TVDBCachedSeriesData(True)
         Dim currentepisode As TVDBCachedEpisodeData = Nothing
         Dim descriptionseason As Boolean
-        Dim plural As String
-        Dim translate As Integer
-        Dim TVDBepisodeDescription, Copyright As String
+        Dim seasonWord As String
+        Dim pos As Integer
+        Dim seasonDescription, Copyright As String
 
         Try
             If Not force Then
@@ -164,10 +164,10 @@ Partial Module [Global]
             'Not cached already so we must load it from the webstore
 
             'Expand the generic season string to the localised one e.g. French "Saison"
-            plural = iTunesGetSeasonString(lang)
+            seasonWord = iTunesGetSeasonString(lang)
             'First get the description and copyright which is for the season (straight off and translated to the language)
             descriptionseason = False
-            TVDBepisodeDescription = ""
+            seasonDescription = ""
             Copyright = ""
             ' limit=200 asks for up to 200 season entries in one reply.
             url = iTunesURL + "tvShow" + "&entity=tvSeason" + "&term=" + showNameEsc + "&country=" + country + "&lang=" + lang + "&limit=200"
@@ -179,7 +179,7 @@ Partial Module [Global]
                     If descriptionseason = True Then
                         'Was a season with a collection name containing Season N.  If so, it had the most
                         'up to date description about season forever.
-                        mpd.TVSeriesDescription = TVDBepisodeDescription
+                        mpd.TVSeriesDescription = seasonDescription
                         mpd.Copyright = Copyright
                         descriptionseason = False
                     End If
@@ -188,32 +188,32 @@ Partial Module [Global]
                 ElseIf json.TokenType = JsonToken.PropertyName AndAlso CType(json.Value, String) = "longDescription" Then
                     'For Each season entity of grouping type season or possibly TV Service collection
                     json.Read()
-                    TVDBepisodeDescription = CType(json.Value, String)
+                    seasonDescription = CType(json.Value, String)
                 ElseIf json.TokenType = JsonToken.PropertyName AndAlso CType(json.Value, String) = "copyright" Then
                     json.Read()
                     Copyright = CType(json.Value, String)
                 ElseIf json.TokenType = JsonToken.PropertyName AndAlso CType(json.Value, String) = "collectionName" Then
                     json.Read()
                     buffer = CType(json.Value, String)
-                    If buffer.Contains(plural + " " + CType(season, String)) Then
+                    If buffer.Contains(seasonWord + " " + CType(season, String)) Then
                         descriptionseason = True
                     End If
                 End If
             End While
             'Next get all the episodes
-            url = iTunesURL + "tvShow" + "&entity=tvEpisode" + "&term=" + showNameEsc + ", " + plural + " " + CType(season, String) + "&country=" + country + "&lang=" + lang + "&limit=200"
+            url = iTunesURL + "tvShow" + "&entity=tvEpisode" + "&term=" + showNameEsc + ", " + seasonWord + " " + CType(season, String) + "&country=" + country + "&lang=" + lang + "&limit=200"
             jsontext = GetJSONText(url)
             ' An empty reply from GetJSONText also gives -1 here, so a failed request falls
             ' through to the next, broader search.
-            If jsontext.IndexOf(showName + ", " + plural + " " + CType(season, String), StringComparison.CurrentCultureIgnoreCase) = -1 Then
+            If jsontext.IndexOf(showName + ", " + seasonWord + " " + CType(season, String), StringComparison.CurrentCultureIgnoreCase) = -1 Then
                 'If it can't find Season N then search for any episodes called Series N if it's
                 ' not been translated to the language locale.  I have seen this for French TV shows.
-                plural = "Series"
-                url = iTunesURL + "tvShow" + "&entity=tvEpisode" + "&term=" + showNameEsc + ", " + plural + " " + CType(season, String) + "&country=" + country + "&lang=" + lang + "&limit=200"
+                seasonWord = "Series"
+                url = iTunesURL + "tvShow" + "&entity=tvEpisode" + "&term=" + showNameEsc + ", " + seasonWord + " " + CType(season, String) + "&country=" + country + "&lang=" + lang + "&limit=200"
                 jsontext = GetJSONText(url)
-                If jsontext.IndexOf(showName + ", " + plural + " " + CType(season, String), StringComparison.CurrentCultureIgnoreCase) = -1 Then
+                If jsontext.IndexOf(showName + ", " + seasonWord + " " + CType(season, String), StringComparison.CurrentCultureIgnoreCase) = -1 Then
                     'Look for any unusual season names e.g. in Japanese.  Look for any episodes that contain the season
-                    plural = ""
+                    seasonWord = ""
                     url = iTunesURL + "tvShow" + "&entity=tvEpisode" + "&term=" + showNameEsc + "&country=" + country + "&lang=" + lang + "&limit=200"
                     jsontext = GetJSONText(url)
                 End If
@@ -260,18 +260,18 @@ Partial Module [Global]
                                 Case "collectionName"
                                     json.Read()
                                     buffer = CType(json.Value, String)
-                                    ' An empty plural means the search had no season term, so the
+                                    ' An empty seasonWord means the search had no season term, so the
                                     ' season can only come from a "Vol. N" suffix in
                                     ' collectionName.
-                                    If plural = "" Then
+                                    If seasonWord = "" Then
                                         'Add the season number
-                                        translate = buffer.IndexOf("Vol.")
-                                        If translate <> -1 Then
+                                        pos = buffer.IndexOf("Vol.")
+                                        If pos <> -1 Then
                                             ' Skips "Vol." and the following space, e.g. "Show,
                                             ' Vol. 3" gives "3". Non-numeric text sets season -1
                                             ' and is logged. Blank text leaves the season
                                             ' unchanged.
-                                            buffer = buffer.Substring(translate + 5).Trim
+                                            buffer = buffer.Substring(pos + 5).Trim
                                             If Not IsNumeric(buffer) Then
                                                 If buffer <> "" Then
                                                     LogStatus(My.Resources.LA_Strings.LA_String375 + buffer)
@@ -287,22 +287,22 @@ Partial Module [Global]
                                         End If
                                     Else
                                         'Add the season number
-                                        translate = buffer.IndexOf(", " + plural)
-                                        ' Needs text after ", <plural>". Example: "Lost, Season 2
+                                        pos = buffer.IndexOf(", " + seasonWord)
+                                        ' Needs text after ", <seasonWord>". Example: "Lost, Season 2
                                         ' (Uncut)" gives showname "Lost", then " 2 (Uncut)"
                                         ' trimmed to "2 (Uncut)", and cut at the first space to
                                         ' "2".
-                                        If translate <> -1 AndAlso translate + plural.Length + 2 < buffer.Length Then
+                                        If pos <> -1 AndAlso pos + seasonWord.Length + 2 < buffer.Length Then
                                             'Fill in the true showname. Done here since rent a coder can mangle some showanmes
-                                            cachedshow.showname = buffer.Substring(0, translate)
-                                            buffer = buffer.Substring(translate + plural.Length + 2).Trim
-                                            translate = buffer.IndexOf(",")
-                                            If translate <> -1 Then
-                                                buffer = buffer.Substring(0, translate)
+                                            cachedshow.showname = buffer.Substring(0, pos)
+                                            buffer = buffer.Substring(pos + seasonWord.Length + 2).Trim
+                                            pos = buffer.IndexOf(",")
+                                            If pos <> -1 Then
+                                                buffer = buffer.Substring(0, pos)
                                             Else
-                                                translate = buffer.IndexOf(" ")
-                                                If translate <> -1 Then
-                                                    buffer = buffer.Substring(0, translate)
+                                                pos = buffer.IndexOf(" ")
+                                                If pos <> -1 Then
+                                                    buffer = buffer.Substring(0, pos)
                                                 End If
                                             End If
                                             If IsNumericOrBlank(buffer) Then
