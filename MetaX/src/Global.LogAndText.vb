@@ -21,13 +21,6 @@ Partial Module [Global]
         TVMaze = 6
     End Enum
 
-    ''' <summary>
-    ''' Results image of the iTunes search.
-    ''' </summary>
-    Friend Enum CMProp
-        Search = SearchTypes.iTunes
-    End Enum
-
 #Region "Log and messages"
     Private ReadOnly logLock As New Object
 

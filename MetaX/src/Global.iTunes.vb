@@ -41,7 +41,7 @@ Partial Module [Global]
                                 mpd.Genre = genres.ToString
                                 ' theShow is never assigned in this method, so movies are listed
                                 ' with Nothing for the series.
-                                theForm.SetLviItem(mpd.Title, mpd, CMProp.Search, theShow)
+                                theForm.SetLviItem(mpd.Title, mpd, SearchTypes.iTunes, theShow)
                             End If
                             ' Fresh objects per result, so fields and genres never carry over to
                             ' the next movie.
@@ -152,7 +152,7 @@ Partial Module [Global]
                             theShow.seriesDescription = cachedshow.seriesDescription
                             ' Only the series fields are passed. The episode details stay in the
                             ' cache for later use.
-                            theForm.SetLviItem(cachedshow.showname, Nothing, CMProp.Search, theShow)
+                            theForm.SetLviItem(cachedshow.showname, Nothing, SearchTypes.iTunes, theShow)
                             Exit Sub
                         End If
                     Next
@@ -471,7 +471,7 @@ Partial Module [Global]
             mpd.TVShow = theMatchedShow.name
             mpd.TVSeriesDebut = theMatchedShow.debutDate
             mpd.TVSeriesDescription = theMatchedShow.seriesDescription
-            theForm.SetLviItem(theMatchedShow.name, Nothing, CMProp.Search, theMatchedShow)
+            theForm.SetLviItem(theMatchedShow.name, Nothing, SearchTypes.iTunes, theMatchedShow)
         Next
     End Sub
 
