@@ -12,7 +12,7 @@ Partial Module [Global]
 
     Friend Function WriteMPD(ByRef mpd As MP4Data) As Boolean
 
-        Dim tgtFolder As String = ""
+        Dim destFilename As String = ""
 
         ' Reports success without touching the file.
         If archiveOnly Then Return True
@@ -218,7 +218,7 @@ writeok:
             ' Uses the longer message, which cites maxFilesToTag, when the queue holds more than
             ' maxFilesToTag items.
             If MainForm.lvQueue.Items.Count > maxFilesToTag Then
-                Dim stols() As String = {My.Resources.LA_Strings.LA_String142, _
+                Dim msgParts() As String = {My.Resources.LA_Strings.LA_String142, _
                              mpd.NameFromFormat(My.Resources.LA_Strings.LA_String246), _
                              My.Resources.LA_Strings.LA_String8, _
                              ex.Message, _
@@ -231,9 +231,9 @@ writeok:
                              My.Resources.LA_Strings.LA_String145, _
                              maxFilesToTag, _
                              My.Resources.LA_Strings.LA_String146}
-                MsgBox(String.Concat(stols), MsgBoxStyle.OkOnly)
+                MsgBox(String.Concat(msgParts), MsgBoxStyle.OkOnly)
             Else
-                Dim stols() As String = {My.Resources.LA_Strings.LA_String142, _
+                Dim msgParts() As String = {My.Resources.LA_Strings.LA_String142, _
                              mpd.NameFromFormat("File"), _
                              My.Resources.LA_Strings.LA_String8, _
                              ex.Message, _
@@ -244,7 +244,7 @@ writeok:
                              mpd.NameFromFormat("File"), _
                              My.Resources.LA_Strings.LA_String144, _
                              My.Resources.LA_Strings.LA_String147}
-                MsgBox(String.Concat(stols), MsgBoxStyle.OkOnly)
+                MsgBox(String.Concat(msgParts), MsgBoxStyle.OkOnly)
             End If
             killSwitch = True
             Return False
@@ -255,23 +255,23 @@ writeok:
         End Try
 
         Dim objWriter As BinaryWriter
-        ' tgtFolder holds a full destination file path. It stays empty when dontRename is set, and
-        ' the cover is then placed using GetDestFN.
+        ' destFilename stays empty when dontRename is set, and the cover is then placed using
+        ' GetDestFN.
         If dontRename = False Then
             If mpd.NewFilename <> "" Then
-                tgtFolder = mpd.NewFilename
+                destFilename = mpd.NewFilename
             Else
-                tgtFolder = GetDestFN(mpd)
+                destFilename = GetDestFN(mpd)
             End If
         End If
         Dim coverFilenames As New ArrayList
         ' A cover equal to defaultCoverBytes is not saved.
         If saveCoverImage AndAlso threadMPD.Cover IsNot Nothing AndAlso (Not CompareCovers(threadMPD.Cover, defaultCoverBytes)) Then
             Dim tgtFN As String
-            If tgtFolder = "" Then
+            If destFilename = "" Then
                 tgtFN = GetDestFN(mpd)
             Else
-                tgtFN = tgtFolder
+                tgtFN = destFilename
             End If
             If useGenericNames Then
                 coverFilenames.Add(Path.GetDirectoryName(tgtFN) & "\folder.jpg")
@@ -309,10 +309,10 @@ writeok:
 
         ' Declining to overwrite an existing destination returns False after the tags are already
         ' written, and the file keeps its old name.
-        If tgtFolder <> "" AndAlso tgtFolder <> mpd.Filename Then
-            If File.Exists(tgtFolder) Then
-                If MyMsgBox(My.Resources.LA_Strings.LA_String249 & tgtFolder & My.Resources.LA_Strings.LA_String250, MsgBoxStyle.YesNo, "") = Windows.Forms.DialogResult.Yes Then
-                    File.Delete(tgtFolder)
+        If destFilename <> "" AndAlso destFilename <> mpd.Filename Then
+            If File.Exists(destFilename) Then
+                If MyMsgBox(My.Resources.LA_Strings.LA_String249 & destFilename & My.Resources.LA_Strings.LA_String250, MsgBoxStyle.YesNo, "") = Windows.Forms.DialogResult.Yes Then
+                    File.Delete(destFilename)
                 Else
                     'ABORT TAG!
                     Return False
@@ -332,24 +332,24 @@ writeok:
             ' written.
             If saveTagged Then
                 If tagAndDelete Then
-                    If Not FileMove(mpd.Filename, tgtFolder) Then
+                    If Not FileMove(mpd.Filename, destFilename) Then
                         Return False
                     End If
                 Else
-                    If Not FileCopy(mpd.Filename, tgtFolder) Then
+                    If Not FileCopy(mpd.Filename, destFilename) Then
                         Return False
                     End If
                 End If
             Else
-                If Not FileMove(mpd.Filename, tgtFolder) Then
+                If Not FileMove(mpd.Filename, destFilename) Then
                     Return False
                 End If
             End If
 
             ' RenameSrtFiles reads mpd.Filename as the source name, so it must run before
             ' mpd.Filename is set to the destination.
-            If renameSRT Then RenameSrtFiles(mpd, tgtFolder)
-            mpd.Filename = tgtFolder
+            If renameSRT Then RenameSrtFiles(mpd, destFilename)
+            mpd.Filename = destFilename
         Else
             ' An optimize failure is only logged; the write still counts as a success.
             If enableNetworkStreaming AndAlso (Path.GetExtension(mpd.Filename) = ".mp4" OrElse Path.GetExtension(mpd.Filename) = ".m4v") Then
@@ -362,8 +362,8 @@ writeok:
                 ' destination that differs only in letter case ends up here. This case-sensitive
                 ' compare catches it and renames in place. Under network streaming for .mp4/.m4v,
                 ' that rename is not done.
-                If tgtFolder <> "" AndAlso String.Compare(tgtFolder, mpd.Filename, False) <> 0 Then
-                    Rename(mpd.Filename, tgtFolder)
+                If destFilename <> "" AndAlso String.Compare(destFilename, mpd.Filename, False) <> 0 Then
+                    Rename(mpd.Filename, destFilename)
                 End If
             End If
         End If
@@ -372,7 +372,7 @@ writeok:
         ' tFileInfo keeps the values from its first read at the start of this method, so
         ' LastWriteTime here is still the time before tagging. That is the time
         ' dontUpdateTimestamp puts back.
-        HandleTimestamp(If(tgtFolder = "", mpd.Filename, tgtFolder), mpd.MovieDate, tFileInfo.LastWriteTime)
+        HandleTimestamp(If(destFilename = "", mpd.Filename, destFilename), mpd.MovieDate, tFileInfo.LastWriteTime)
 
         ' Cleared so a later call computes the destination again instead of reusing this one.
         mpd.NewFilename = Nothing
