@@ -474,7 +474,7 @@ writeok:
     ''' </summary>
     Friend Sub UpdateMovieLibrary(ByVal mpd As MP4Data)
         Dim movieCount As Integer
-        Dim types As Integer
+        Dim libraryType As Integer
         Dim taggedFolder As String
 
         Try
@@ -504,10 +504,10 @@ writeok:
 
                 MLbr.BaseStream.Seek(0, SeekOrigin.Begin)
 
-                types = MLbr.ReadInt32()
+                libraryType = MLbr.ReadInt32()
                 ' Both 9 and 10 are accepted, though the message cites only 10.
-                If types <> 10 AndAlso types <> 9 Then
-                    LogError(My.Resources.LA_Strings.LA_String255 & types & My.Resources.LA_Strings.LA_String256 & 10 & My.Resources.LA_Strings.LA_String257)
+                If libraryType <> 10 AndAlso libraryType <> 9 Then
+                    LogError(My.Resources.LA_Strings.LA_String255 & libraryType & My.Resources.LA_Strings.LA_String256 & 10 & My.Resources.LA_Strings.LA_String257)
                     Exit Sub
                 End If
 
