@@ -174,7 +174,7 @@ Partial Module [Global]
 
 		Dim fCnt As Integer
 		Dim dataFields() As String
-		Dim fCnt3 As Integer
+		Dim recordCount As Integer
 		Dim inFile As String
 		Dim fCnt2 As Integer
 		Dim isProtected As Boolean
@@ -203,11 +203,11 @@ Partial Module [Global]
 			End While
 
 			sr.BaseStream.Seek(0, SeekOrigin.Begin)
-			fCnt3 = fCnt
+			recordCount = fCnt
 			fCnt = 0
 
 			pForm.pbFiles.Minimum = 1
-			pForm.pbFiles.Maximum = fCnt3
+			pForm.pbFiles.Maximum = recordCount
 
 			pForm.Show()
 
@@ -216,7 +216,7 @@ Partial Module [Global]
 			While Not sr.EndOfStream
 				inFile = ReadTSVWithLF(sr, sr.ReadLine())
 				fCnt += 1
-				pForm.Text = "Processing " & fCnt & " of " & fCnt3
+				pForm.Text = "Processing " & fCnt & " of " & recordCount
 				pForm.pbFiles.Value = fCnt
 
 				Application.DoEvents()
