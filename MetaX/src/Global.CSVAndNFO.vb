@@ -365,7 +365,7 @@ Partial Module [Global]
 		Dim nfoString As StringBuilder
 		Dim NFOStringWriter As StringWriterWithEncoding
 		Dim NFOXMLWriter As XmlWriter
-		Dim l, b() As String
+		Dim genre, genres() As String
 		Dim gb As StringBuilder
 		Dim d As Date
 		Dim ts As TimeSpan
@@ -438,9 +438,9 @@ Partial Module [Global]
 			' leaves only " / ", length 3, so no element is written.
 			gb = New StringBuilder
 			If mpd.Genre IsNot Nothing Then
-				b = mpd.Genre.Split(","c)
-				For Each l In b
-					gb.Append(l & " / ")
+				genres = mpd.Genre.Split(","c)
+				For Each genre In genres
+					gb.Append(genre & " / ")
 				Next
 				If gb.Length > 3 Then
 					gb.Remove(gb.Length - 3, 3)
