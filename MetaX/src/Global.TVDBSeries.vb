@@ -186,7 +186,7 @@ Partial Module [Global]
         Dim series As List(Of TVDBSeries)
         Dim reader As JsonTextReader
         Dim r As StringReader
-        Dim x As String
+        Dim json As String
         Dim tmpSeries As TVDBSeries
         Dim translation As String
         'search?type=series&query=house+m.d.+&year=2007
@@ -200,14 +200,14 @@ Partial Module [Global]
         ' The year is sent only when filterSearchOnYear is set. UrlEncode turns spaces into "+",
         ' for example "house m.d." becomes "house+m.d.".
         If filterSearchOnYear AndAlso Not yr = "" Then
-            x = TVDBCall("search?type=series&query=" + System.Web.HttpUtility.UrlEncode(s) + "&year=" + yr)
+            json = TVDBCall("search?type=series&query=" + System.Web.HttpUtility.UrlEncode(s) + "&year=" + yr)
         Else
-            x = TVDBCall("search?type=series&query=" + System.Web.HttpUtility.UrlEncode(s))
+            json = TVDBCall("search?type=series&query=" + System.Web.HttpUtility.UrlEncode(s))
         End If
-        If x = "" Then
+        If json = "" Then
             Return series
         End If
-        r = New StringReader(x)
+        r = New StringReader(json)
         reader = New JsonTextReader(r)
         tmpSeries = New TVDBSeries
         ' Only the first array is parsed, and the loop ends after it. A "status" property is
