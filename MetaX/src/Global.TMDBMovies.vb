@@ -244,7 +244,7 @@ Partial Module [Global]
         Dim m As TVDBSeries
         Dim JSON, url As String
         Dim d As DateTime
-        Dim C As New MP4Data
+        Dim movie As New MP4Data
         Dim jr As JsonTextReader = Nothing
         Dim key As String
 
@@ -287,9 +287,9 @@ Partial Module [Global]
                                     ' handed to the form, and a fresh MP4Data collects the next
                                     ' one.
                                     Case JsonToken.EndObject
-                                        C.Kind = "Movie"
-                                        theForm.SetLviItem(C.Title, C, SearchTypes.TMDB, m)
-                                        C = New MP4Data()
+                                        movie.Kind = "Movie"
+                                        theForm.SetLviItem(movie.Title, movie, SearchTypes.TMDB, m)
+                                        movie = New MP4Data()
                                     Case JsonToken.EndArray
                                         Exit While
                                     Case JsonToken.PropertyName
@@ -299,17 +299,17 @@ Partial Module [Global]
 
                                             Case "title"
                                                 jr.Read()
-                                                C.Title = jr.Value
+                                                movie.Title = jr.Value
 
                                             Case "id"
                                                 jr.ReadAsInt32()
-                                                C.CNID = jr.Value
-                                                C.IDisTMDB = True
+                                                movie.CNID = jr.Value
+                                                movie.IDisTMDB = True
 
                                             Case "release_date"
                                                 jr.ReadAsDateTime()
                                                 d = jr.Value
-                                                C.MovieDate = d.ToString(dateString)
+                                                movie.MovieDate = d.ToString(dateString)
                                             ' Skipping the whole genre_ids array is required. Its
                                             ' EndArray would otherwise reach the EndArray case
                                             ' below and end the results loop after the first
@@ -325,7 +325,7 @@ Partial Module [Global]
                                                     ' into stars. CInt rounds half to even, so 7.3 gives
                                                     ' 3.65 and then 4, 7.0 gives 3.5 and then 4, and 5.0
                                                     ' gives 2.5 and then 2.
-                                                    C.StarRating = CInt(CDec(jr.Value) / 2)
+                                                    movie.StarRating = CInt(CDec(jr.Value) / 2)
                                                 End If
                                             Case "poster_path"
                                                 jr.Read()
@@ -335,7 +335,7 @@ Partial Module [Global]
                                                 If TMDBImageURL = "" Then If Not TMDBGetConfig() Then LogStatus("Could not get configuration information from TMDB, cover art not retreived.")
                                                 ' The original size segment is placed between the
                                                 ' image base URL and the poster path.
-                                                If TMDBImageURL <> "" AndAlso CStr(jr.Value) <> "" Then C.CoverArtURL = TMDBImageURL & "original" & jr.Value
+                                                If TMDBImageURL <> "" AndAlso CStr(jr.Value) <> "" Then movie.CoverArtURL = TMDBImageURL & "original" & jr.Value
 
                                         End Select
                                 End Select
