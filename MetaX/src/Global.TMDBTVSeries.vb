@@ -328,7 +328,7 @@ Partial Friend Module [Global]
     ''' </summary>
     Friend Sub TMDBGetDVDOrder(ID As String)
         Dim tvmdvdo As New TVMazeDVDOrder
-        Dim res, groupType As Int32
+        Dim dvdOrder, groupType As Int32
         Dim JSONText As String
         Dim groupid As String
         Dim jsonreader As JsonTextReader = Nothing
@@ -376,7 +376,7 @@ Partial Friend Module [Global]
                             If jsonreader.TokenType = JsonToken.EndArray Then
                                 ' At the end of each group's episodes, the offset becomes the last
                                 ' raw order plus 2, which applies to any following group.
-                                DVDOffset = res + 2
+                                DVDOffset = dvdOrder + 2
                                 Exit While
                             ElseIf jsonreader.TokenType = JsonToken.EndObject Then
                                 episodeOrder.Add(tvmdvdo)
@@ -385,12 +385,12 @@ Partial Friend Module [Global]
                                 Select Case CType(jsonreader.Value, String)
                                     Case "order"
                                         jsonreader.Read()
-                                        If Not Int32.TryParse(CType(jsonreader.Value, String), res) Then
+                                        If Not Int32.TryParse(CType(jsonreader.Value, String), dvdOrder) Then
                                             LogError("Invalid value for order: " & CType(jsonreader.Value, String))
                                         Else
                                             ' Orders are zero-based, and the first group's offset
                                             ' is 1, so order 0 becomes episode 1.
-                                            tvmdvdo.episodeNumber = res + DVDOffset
+                                            tvmdvdo.episodeNumber = dvdOrder + DVDOffset
                                         End If
                                     Case "name"
                                         jsonreader.Read()
