@@ -18,13 +18,11 @@ Partial Module [Global]
         Dim jsontext, url As String
         Dim Json As JsonTextReader = Nothing
         Dim MovieNameEscaped As String = HttpUtility.UrlEncode(movieName)
-        Dim coverArtURL As String
 
         Try
             ' mpd is passed ByVal, so this new object stays local. Results reach the window only
             ' through SetLviItem.
             mpd = New MP4Data
-            coverArtURL = Nothing
 
             url = iTunesURL + "movie" + "&term=" + MovieNameEscaped + "&country=" + country + "&lang=" + lang
 
@@ -36,7 +34,7 @@ Partial Module [Global]
                     While Json.Read
                         If Json.TokenType = JsonToken.EndObject Then ' = End Object = End Movie, unless bugs make it the end of file
                             'Check the movie date is within the filter if we are filtering
-                            If Not (filterSearchOnYear AndAlso year <> "" AndAlso mpd.MovieDate <> "" AndAlso Not (CType(year, String) = releaseDate.Year.ToString)) Then
+                            If Not (filterSearchOnYear AndAlso year <> "" AndAlso mpd.MovieDate <> "" AndAlso Not (year = releaseDate.Year.ToString)) Then
                                 mpd.Kind = "Movie"
                                 mpd.Genre = genres.ToString
                                 ' theShow is never assigned in this method, so movies are listed
@@ -88,11 +86,10 @@ Partial Module [Global]
                                     ' The address changes only if it contains the literal
                                     ' "100x100". Otherwise it is kept as returned.
                                     mpd.CoverArtURL = CType(Json.Value, String).Replace("100x100", "100000x10000")
-                                    coverArtURL = mpd.CoverArtURL
                                     ' Only the first result's cover is queued, and only while the
                                     ' queue is empty.
                                     If GetiTunesCoverArtURLFromQueue() = "" Then
-                                        SetiTunesCoverArtURLToQueue(coverArtURL)
+                                        SetiTunesCoverArtURLToQueue(mpd.CoverArtURL)
                                     End If
                             End Select
                         End If
