@@ -21,7 +21,6 @@ Partial Module [Global]
         Dim response As HttpWebResponse = Nothing
         Dim receiveStream As Stream = Nothing
         Dim sr As StreamReader = Nothing
-        Dim reader As StreamReader
 
         'login if necessary
         If TVDBToken = "" Then
@@ -53,9 +52,8 @@ Partial Module [Global]
             sr = New StreamReader(receiveStream)
             ' ReadToEnd runs before the Finally block closes the reader, stream and response, so
             ' the text is complete when returned.
-            reader = sr
             ' Read the content.
-            Return reader.ReadToEnd()
+            Return sr.ReadToEnd()
 
         Catch webex As WebException
             ' Token expiry is recognized only by text in the exception message. Each retry logs in
