@@ -124,7 +124,7 @@ Module VideoStation
             Dim b As Byte
             Dim endPos As Integer
             Dim vs As vsMetaRecord = vsNull
-            Dim year As Integer
+            Dim varint As Integer
 
             ' The first byte must be 0x08 and the second 0x01 or 0x02. WriteVideostationFile
             ' always writes 08 01.
@@ -158,7 +158,7 @@ Module VideoStation
                         ReadVideostationFile.Title = ReadStringVS(br)
 
                     Case "TAG_YEAR"
-                        year = ReadUIntVS(br)
+                        varint = ReadUIntVS(br)
 
                     Case "TAG_EPISODE_RELEASE_DATE"
                         ReadVideostationFile.MovieDate = ReadStringVS(br)
@@ -177,15 +177,15 @@ Module VideoStation
                         ReadVideostationFile.Rating = ReadStringVS(br)
 
                     Case "TAG_RATING"
-                        year = ReadUIntVS(br)
+                        varint = ReadUIntVS(br)
                         ' The file stores ten times the star rating. CInt rounds half to even, so
                         ' 35 reads as 4 but 25 reads as 2. A zero leaves StarRating unchanged.
-                        If year > 0 Then
-                            ReadVideostationFile.StarRating = CInt(year / 10)
+                        If varint > 0 Then
+                            ReadVideostationFile.StarRating = CInt(varint / 10)
                         End If
 
                     Case "TAG_EPISODE_LOCKED"
-                        year = ReadUIntVS(br)
+                        varint = ReadUIntVS(br)
 
                     Case "TAG_EPISODE_THUMB_DATA"
                         ' Thumbnail records carry one extra byte before the length-prefixed
@@ -216,24 +216,24 @@ Module VideoStation
                         End If
 
                     Case "TAG_GROUP1"
-                        year = ReadUIntVS(br)
+                        varint = ReadUIntVS(br)
                         ' The length counts only the bytes after itself, so the group ends at the
                         ' current position plus that length.
-                        endPos = CInt(br.BaseStream.Position) + year
+                        endPos = CInt(br.BaseStream.Position) + varint
                         ReadGroup1(br, endPos, ReadVideostationFile)
 
                     Case "TAG_GROUP2"
                         ' Group 2 and group 3 headers have a marker byte before their length; the
                         ' writer uses 1 for group 2 and 0 for group 3. Group 1 has no marker byte.
                         b = br.ReadByte
-                        year = ReadUIntVS(br)
-                        endPos = CInt(br.BaseStream.Position) + year
+                        varint = ReadUIntVS(br)
+                        endPos = CInt(br.BaseStream.Position) + varint
                         ReadGroup2(br, endPos, ReadVideostationFile)
 
                     Case "TAG_GROUP3"
                         b = br.ReadByte
-                        year = ReadUIntVS(br)
-                        endPos = CInt(br.BaseStream.Position) + year
+                        varint = ReadUIntVS(br)
+                        endPos = CInt(br.BaseStream.Position) + varint
                         ReadGroup3(br, endPos, ReadVideostationFile)
 
                     ' Top-level tags with no case here, such as TAG_SHOW_TITLE2, are
