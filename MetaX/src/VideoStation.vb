@@ -447,8 +447,7 @@ Module VideoStation
     End Function
 
     Private Function FromBase64IgnoreSpaces(s As String) As Byte()
-        Dim b As Byte() = Convert.FromBase64String(s.Replace(" ", ""))
-        Return b
+        Return Convert.FromBase64String(s.Replace(" ", ""))
     End Function
 
     ''' <summary>
@@ -594,7 +593,7 @@ Module VideoStation
                     ' that year in the current culture's short format, e.g. "1999" gives
                     ' "1/1/1999" under en-US. The year must be 1 to 9999, or the DateTime
                     ' constructor throws and the Catch below ends the write.
-                    WriteStringTagVS(bw, TagNameToByte("TAG_EPISODE_RELEASE_DATE"), CDate(New DateTime(n, 1, 1)).ToShortDateString)
+                    WriteStringTagVS(bw, TagNameToByte("TAG_EPISODE_RELEASE_DATE"), New DateTime(n, 1, 1).ToShortDateString)
                 ElseIf Date.TryParse(mpd.MovieDate, dt) = False Then
                     LogError(mpd.MovieDate & " not a valid date.")
                 Else
@@ -648,7 +647,7 @@ Module VideoStation
             Else
                 finishbit = 0
             End If
-            bw.Write(CByte(byteval Or finishbit))
+            bw.Write(byteval Or finishbit)
         End While
     End Sub
 
@@ -664,8 +663,7 @@ Module VideoStation
     Private Sub WriteStringVS(bw As BinaryWriter, s As String)
         ' Characters outside ASCII are encoded as '?', so the length prefix counts one byte per
         ' character.
-        Dim ba As Byte() = Encoding.ASCII.GetBytes(s)
-        WriteBytesVS(bw, ba)
+        WriteBytesVS(bw, Encoding.ASCII.GetBytes(s))
     End Sub
 
     Private Sub WriteGroup1(bw As BinaryWriter, mpd As MP4Data)
