@@ -436,12 +436,11 @@ Public Class RecycleBin
         Dim drives() As String = System.IO.Directory.GetLogicalDrives()
         Dim items As Long, bytes As Long
         For Each drive In drives
-            Dim strHD As String = CStr(drive)
             Dim qrbi As SHQUERYRBINFO
             ' A 32-bit process needs the packed 20-byte layout from Pack:=1. This loop uses that
             ' layout on every drive, whatever the process bitness.
             qrbi.cbSize = Runtime.InteropServices.Marshal.SizeOf(GetType(SHQUERYRBINFO))
-            SHQueryRecycleBin(strHD, qrbi)
+            SHQueryRecycleBin(drive, qrbi)
             items += qrbi.i64NumItems
             bytes += qrbi.i64Size
         Next
