@@ -444,8 +444,7 @@ Public Class RecycleBin
             items += qrbi.i64NumItems
             bytes += qrbi.i64Size
         Next
-        Dim ret As New RecycleBinInfo(items, bytes)
-        Return ret
+        Return New RecycleBinInfo(items, bytes)
     End Function
 
     Private Structure SHQUERYRBINFO64
@@ -481,8 +480,7 @@ Public Class RecycleBin
             bytes += qrbi64.i64Size
         End If
 
-        Dim ret As New RecycleBinInfo(items, bytes)
-        Return ret
+        Return New RecycleBinInfo(items, bytes)
     End Function
 
 
