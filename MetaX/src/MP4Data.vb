@@ -1478,7 +1478,7 @@ Class MP4Data
 
 
     Friend Function NameFromFormat(type As String) As String
-        Dim formatt, movieFormat, episodeFormat As String
+        Dim tvShowFormat, movieFormat, episodeFormat As String
         Dim isTV As Boolean
         Dim isMovie As Boolean
         Dim f As String
@@ -1503,7 +1503,7 @@ Class MP4Data
 
             f = Filename
             Dim nameonly As String = Path.GetFileNameWithoutExtension(f)
-            formatt = fileTagTVShowFormat
+            tvShowFormat = fileTagTVShowFormat
             movieFormat = fileTagMovieFormat
             episodeFormat = episodeTagTVShowFormat
             isTV = fileTagTVShow
@@ -1522,7 +1522,7 @@ Class MP4Data
             End If
             f = Title
             Dim nameonly As String = ""
-            formatt = titleTagTVShowFormat
+            tvShowFormat = titleTagTVShowFormat
             episodeFormat = episodeTagTVShowFormat
             movieFormat = titleTagMovieFormat
             isTV = titleTagTVShow
@@ -1562,7 +1562,7 @@ Class MP4Data
             If HD >= 0 AndAlso HD < HDStrings.Length Then SafeReplace(result, "%7", HDStrings(HD)) Else SafeReplace(result, "%7", "")
 
         ElseIf Kind = "TV Show" Then
-            If type = "Title" OrElse type = "File" Then result = formatt Else result = episodeFormat
+            If type = "Title" OrElse type = "File" Then result = tvShowFormat Else result = episodeFormat
             ' The TV pattern is filled only when at least one placeholder it uses has a value.
             ' Otherwise result stays empty and the plain file name is returned below.
             If (result.Contains("%1") AndAlso Title <> "") OrElse
