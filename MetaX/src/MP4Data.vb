@@ -555,15 +555,15 @@ Class MP4Data
 
     ''' <summary>
     ''' Writes one record as field-number/value pairs ending with endCode. Only toggled fields are
-    ''' written unless wa is True. movieLib records carry a reduced field set plus file name,
+    ''' written unless writeAllFields is True. movieLib records carry a reduced field set plus file name,
     ''' duration and offset, and no toggle bit vector. Other records end with the bit vector.
     ''' </summary>
-    Friend Sub Write(bw As BinaryWriter, wa As Boolean, Optional movieLib As Boolean = False)
+    Friend Sub Write(bw As BinaryWriter, writeAllFields As Boolean, Optional movieLib As Boolean = False)
 
         Dim ms As New MemoryStream
         Dim bv As New BitVector(60)
 
-        writeAll = wa
+        writeAll = writeAllFields
 
         Try
             ' Without a Title nothing at all is written, not even endCode.
@@ -628,7 +628,7 @@ Class MP4Data
 
             ' Chapter layout: the count, then for each chapter its number, title, hours, minutes
             ' and seconds. Days and fractions are not stored, so 1:02:03.5 is written as 1, 2, 3.
-            If wa = True OrElse ChaptersToggle = True Then
+            If writeAllFields = True OrElse ChaptersToggle = True Then
                 If Chapters IsNot Nothing Then
                     bw.Write(FieldNumber.Chapters)
                     bw.Write(Chapters.Length)
@@ -647,7 +647,7 @@ Class MP4Data
                     Next
                 End If
             End If
-            If wa = True OrElse CoverToggle = True Then
+            If writeAllFields = True OrElse CoverToggle = True Then
                 If Cover IsNot Nothing Then
                     ' A cover identical to the default cover is not stored.
                     If CompareCovers(Cover, defaultCoverBytes) = False Then
