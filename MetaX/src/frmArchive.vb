@@ -56,7 +56,7 @@ Public Class frmArchive
     End Sub
 
     Private Sub FillDatagrid()
-        Dim zstr() As String
+        Dim rowValues() As String
         Dim ndx As Integer
         Dim mpd As MP4Data
         Dim noSearch As Boolean
@@ -79,12 +79,12 @@ Public Class frmArchive
                 ' Both sides are lowered so the search is case-insensitive; String.Contains
                 ' ignores Option Compare Text.
                 If noSearch OrElse mpd.Title.ToLower.Contains(searchText) Then
-                    zstr = mpd.dataRow
-                    If zstr IsNot Nothing AndAlso zstr.Length > 3 AndAlso zstr(4) IsNot Nothing Then
+                    rowValues = mpd.dataRow
+                    If rowValues IsNot Nothing AndAlso rowValues.Length > 3 AndAlso rowValues(4) IsNot Nothing Then
                         ' A combo cell only shows values from its item list, so a multi-genre
                         ' value like "Drama, Comedy" is cut to "Drama".
-                        If zstr(4).Contains(",") Then zstr(4) = zstr(4).Substring(0, zstr(4).IndexOf(","c))
-                        dgvArchive.Rows.Add(zstr)
+                        If rowValues(4).Contains(",") Then rowValues(4) = rowValues(4).Substring(0, rowValues(4).IndexOf(","c))
+                        dgvArchive.Rows.Add(rowValues)
                         ndx += 1
                         Continue Do
                     Else
