@@ -15,7 +15,7 @@ Public Class frmArchive
     ''' </summary>
     Private Sub frmArchive_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
-        Dim ratingGrid As DataGridViewComboBoxColumn    'Need to find default ratings for user countries, then fill form with known ratings for user countries
+        Dim ratingColumn As DataGridViewComboBoxColumn    'Need to find default ratings for user countries, then fill form with known ratings for user countries
         Dim s As String
         Dim ratingList As String()
         Dim t As [Global].CountryRating
@@ -26,14 +26,14 @@ Public Class frmArchive
             'set up ratings for current userCountries
             s = GetSetting([Global].sectionName, "ratings")
             ratingList = s.Split(","c)
-            ratingGrid = dgvArchive.Columns(3)
-            ratingGrid.Items.Clear()
+            ratingColumn = dgvArchive.Columns(3)
+            ratingColumn.Items.Clear()
             For Each strCountryShort As String In ratingList
                 s = strCountryShort
                 For Each t In countryRatings
                     If t.abbr = s Then
                         For Each ratingData In t.ratings
-                            ratingGrid.Items.Add(ratingData)
+                            ratingColumn.Items.Add(ratingData)
                         Next
                     End If
                 Next
