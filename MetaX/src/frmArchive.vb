@@ -210,9 +210,9 @@ Public Class frmArchive
                 Dim ios As New IO.FileStream(ff.FileName, IO.FileMode.Create)
                 Dim biw As New IO.BinaryWriter(ios)
 
-                ' File layout: Int32 version 10, Int32 record count, the records, then an empty
+                ' File layout: Int32 version DBVersion, Int32 record count, the records, then an empty
                 ' string after the last record.
-                biw.Write(10)
+                biw.Write(DBVersion)
                 biw.Write(drc.Count)
                 For Each r In drc
                     RowRecord(r).Write(biw, True, False)
@@ -249,8 +249,8 @@ Public Class frmArchive
                     iVer = bir.ReadInt32
 
                     cnt = bir.ReadInt32
-                    If 10 > iVer Then
-                        If [Global].MyMsgBox(My.Resources.LA_Strings.LA_String9 & iVer & My.Resources.LA_Strings.LA_String10 & 10 & My.Resources.LA_Strings.LA_String11, MsgBoxStyle.YesNo, "") = Windows.Forms.DialogResult.Yes Then
+                    If DBVersion > iVer Then
+                        If [Global].MyMsgBox(My.Resources.LA_Strings.LA_String9 & iVer & My.Resources.LA_Strings.LA_String10 & DBVersion & My.Resources.LA_Strings.LA_String11, MsgBoxStyle.YesNo, "") = Windows.Forms.DialogResult.Yes Then
                             bir.Close()
                             ios.Close()
                             Try
