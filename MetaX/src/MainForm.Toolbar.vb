@@ -35,11 +35,11 @@ Partial Public Class MainForm
                         Dim mpdv2 As MP4Data = CType(lvQueue.SelectedItems(i).Tag, MP4Data)
                         ' Entries without data are skipped rather than failing the cast.
                         If mpdv2 Is Nothing Then Continue For
-                        mpdv2.Cover = BitmapToByteArray(MP.pbCover)
+                        mpdv2.Cover = BitmapToByteArray(MP.grabbedCover)
                         lvQueue.SelectedItems(i).Tag = mpdv2
                     Next
-                    tbCoverSize.Text = MP.pbCover.Width & " x " & MP.pbCover.Height
-                    pbCover.Image = MP.pbCover
+                    tbCoverSize.Text = MP.grabbedCover.Width & " x " & MP.grabbedCover.Height
+                    pbCover.Image = MP.grabbedCover
                 End If
             Catch ex As Exception
                 MsgBox(LA_String564)

@@ -10,7 +10,7 @@ Public Class MoviePlayer
     Dim mv As QTMovie
     Dim rate As Single
 
-    Friend pbCover As Image
+    Friend grabbedCover As Image
     Private Sub MoviePlayer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         SetFont(Me, formFont)
 
@@ -84,7 +84,7 @@ Public Class MoviePlayer
 
         If (ifrmEdit.ShowDialog()) = Windows.Forms.DialogResult.OK Then
             ' The cover is taken only when the editor returns OK; the player closes either way.
-            pbCover = ifrmEdit.origCover
+            grabbedCover = ifrmEdit.origCover
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
         End If
 
