@@ -76,19 +76,19 @@ End Class
 
 Class ArchiveEnum
     Implements IEnumerator
-    Public _mpd As Collection
+    Public _items As Collection
     Dim position As Integer = 0
 
     Public Sub New(ByRef list As Collection)
         ' This is the same Collection object the archive holds. Adding or removing during
         ' enumeration changes the Count that MoveNext checks.
-        _mpd = list
+        _items = list
     End Sub
 
     Public Function MoveNext() As Boolean Implements IEnumerator.MoveNext
         ' position starts at 0, so the first MoveNext lands on the 1-based first item.
         position = position + 1
-        Return position <= _mpd.Count
+        Return position <= _items.Count
     End Function
 
     Public Sub Reset() Implements IEnumerator.Reset
@@ -98,7 +98,7 @@ Class ArchiveEnum
     Public ReadOnly Property Current() As Object Implements IEnumerator.Current
         Get
             Try
-                Return _mpd(position)
+                Return _items(position)
             Catch ex As IndexOutOfRangeException
                 ' IEnumerator.Current is expected to throw InvalidOperationException when not on
                 ' an item.
