@@ -492,26 +492,26 @@ Public Class RecycleBin
 
     Public Shared Function IsRecycleBinActive(ByVal d As String) As Boolean
         Dim dirname As String
-        Dim id As String = ""
+        Dim testFile As String = ""
         If d = "" OrElse d.Length < 2 Then Return False
         ' Only the drive letter part is kept, e.g. "D:\Videos" becomes "D:" ("/" under Mono).
         d = Left(Path.GetPathRoot(d), 2)
         Try
-            id = Path.GetTempFileName
+            testFile = Path.GetTempFileName
             ' The temp file is used only when it is on the same drive. Otherwise a random name in
             ' that drive's root is written.
-            If d <> Left(Path.GetPathRoot(id), 2) Then id = d & "\" & Path.GetRandomFileName
-            dirname = IO.Path.GetPathRoot(id)
+            If d <> Left(Path.GetPathRoot(testFile), 2) Then testFile = d & "\" & Path.GetRandomFileName
+            dirname = IO.Path.GetPathRoot(testFile)
         Catch ex As Exception
-            MsgBox(My.Resources.LA_Strings.LA_String654 & d & My.Resources.LA_Strings.LA_String655 & id)
+            MsgBox(My.Resources.LA_Strings.LA_String654 & d & My.Resources.LA_Strings.LA_String655 & testFile)
             Return False
         End Try
         Try
-            Dim sw = New StreamWriter(id)
+            Dim sw = New StreamWriter(testFile)
             sw.WriteLine("test file")
             sw.Close()
         Catch ex As Exception
-            MsgBox(My.Resources.LA_Strings.LA_String656 & id & My.Resources.LA_Strings.LA_String657)
+            MsgBox(My.Resources.LA_Strings.LA_String656 & testFile & My.Resources.LA_Strings.LA_String657)
             Return False
         End Try
 
@@ -519,7 +519,7 @@ Public Class RecycleBin
         Try
             Dim x = RecycleBin.GetDriveRecycleBinInfo(dirname)
             Dim items As Integer = x.Items
-            FileIO.FileSystem.DeleteFile(id, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, _
+            FileIO.FileSystem.DeleteFile(testFile, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, _
                                               Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin)
             x = RecycleBin.GetDriveRecycleBinInfo(dirname)
             ' An unchanged item count means the delete bypassed the recycle bin. On success the
