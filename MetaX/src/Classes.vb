@@ -174,11 +174,11 @@ TryAgain:
     ' tag then the routine will return the text
     '
     Public Function Read() As Boolean
-        ' Static locals in an instance method live per object across calls. line, ltc and index
+        ' Static locals in an instance method live per object across calls. line, lineChars and index
         ' hold the reading position between Read calls, and Nothing in line means the next call
         ' reads a fresh line.
         Static line As String = Nothing
-        Static ltc() As Char = Nothing
+        Static lineChars() As Char = Nothing
         Static index As Integer
         Dim startTag As Integer = -1
         Dim endTag As Integer
@@ -197,7 +197,7 @@ TryAgain:
                         If sr.EndOfStream Then Return False
                     End While
                     If line Is Nothing Then Return False
-                    ltc = line.ToCharArray
+                    lineChars = line.ToCharArray
                     index = 0
                     startTag = 0
                     ' move to the first tag.
@@ -216,10 +216,10 @@ TryAgain:
             If line Is Nothing Then Return False
 
 IsTag:
-            While index < ltc.Length
+            While index < lineChars.Length
                 ' startTag ends up at the last "<" before the first ">".
-                If ltc(index) = "<"c Then startTag = index
-                If ltc(index) = ">"c Then
+                If lineChars(index) = "<"c Then startTag = index
+                If lineChars(index) = ">"c Then
                     endTag = index
                     inTag = True
                     Exit While
@@ -229,7 +229,7 @@ IsTag:
 
             ' There is no ">" on the rest of the line. After an open tag the line is read as text
             ' from its start. Otherwise the page is marked invalid.
-            If startTag = -1 OrElse index = ltc.Length Then
+            If startTag = -1 OrElse index = lineChars.Length Then
                 If inTag Then
                     index = 0
                     GoTo nonTag
@@ -238,12 +238,12 @@ IsTag:
                 Return False ' bad html file
             End If
             ' Is the tag a close tag?
-            If ltc(startTag + 1) = "/"c Then
+            If lineChars(startTag + 1) = "/"c Then
                 ' For "</b>" with startTag 0 and endTag 3, Substring(2, 1) gives "b".
                 tag = line.Substring(startTag + 2, endTag - startTag - 2)
                 tagType = tagTypeEnum.ttClose
                 index = endTag + 1
-                If index = ltc.Length Then line = Nothing
+                If index = lineChars.Length Then line = Nothing
                 inTag = False
                 Return True
             Else
@@ -253,27 +253,27 @@ IsTag:
                     Continue While
                 End If
             End If
-            ' if here then we have the value of ltc and index from the end of a previous tag
+            ' if here then we have the value of lineChars and index from the end of a previous tag
             tag = line.Substring(startTag + 1, endTag - startTag - 1)
 
-            For index = endTag + 1 To ltc.Length - 1
-                If ltc(index) = " " Then Continue For
+            For index = endTag + 1 To lineChars.Length - 1
+                If lineChars(index) = " " Then Continue For
                 Exit For
             Next
 
-            If index = ltc.Length Then
+            If index = lineChars.Length Then
                 tagType = tagTypeEnum.ttOpen
                 line = Nothing
                 Return True
             End If
 
             ' is there an immediate close tag?
-            If ltc(index) = "<"c Then
+            If lineChars(index) = "<"c Then
                 ' <script type="text/javascript" />
-                If ltc(index + 1) = "/c" AndAlso ltc.Length > index + 2 + tag.Length AndAlso _
+                If lineChars(index + 1) = "/c" AndAlso lineChars.Length > index + 2 + tag.Length AndAlso _
                    String.Compare(tag, 0, line, index + 2, tag.Length) = 0 Then
                     index += tag.Length + 3
-                    If index = ltc.Length Then
+                    If index = lineChars.Length Then
                         line = Nothing
                         tagType = tagTypeEnum.ttComplete
                         Return True
@@ -288,15 +288,15 @@ IsTag:
 
 nonTag:
             Do While True
-                If ltc(index) <> "<"c Then ' looking for start of close tag
+                If lineChars(index) <> "<"c Then ' looking for start of close tag
                     startTag = index
-                    For index = startTag To ltc.Length - 1
-                        If ltc(index) = "<"c Then
+                    For index = startTag To lineChars.Length - 1
+                        If lineChars(index) = "<"c Then
                             endTag = index
                             Exit For
                         End If
                     Next
-                    If index = ltc.Length Then
+                    If index = lineChars.Length Then
                         ' end of line means we need to add a space
                         value &= line.Substring(startTag)
                         ' if value is not terminated with a space then append one
@@ -313,12 +313,12 @@ nonTag:
                             line = sr.ReadLine
                             value &= vbCrLf & vbCrLf
                         End While
-                        ltc = line.ToCharArray
+                        lineChars = line.ToCharArray
                         index = 0
                         startTag = 0
                         ' The new line starts with a tag, so the text gathered so far is returned
                         ' in value with ttOpen.
-                        If ltc(index) = "<"c Then
+                        If lineChars(index) = "<"c Then
                             tagType = tagTypeEnum.ttOpen
                             Return True
                         End If
@@ -337,7 +337,7 @@ nonTag:
                 If String.Compare("/" & tag, 0, line, index + 1, tag.Length + 1) = 0 Then
                     tagType = tagTypeEnum.ttComplete
                     index = index + tag.Length + 3 ' move beyond the close tag
-                    If index = ltc.Length Then line = Nothing
+                    If index = lineChars.Length Then line = Nothing
                     inTag = False
                     Return True
                 Else
@@ -347,8 +347,8 @@ nonTag:
 
             ' if her we have no value, revert back to looking for a new tag
             startTag = index + 1
-            For index = startTag To ltc.Length - 1
-                If ltc(index) = ">"c Then
+            For index = startTag To lineChars.Length - 1
+                If lineChars(index) = ">"c Then
                     endTag = index - 1
                     Exit For
                 End If
@@ -357,7 +357,7 @@ nonTag:
             tagType = tagTypeEnum.ttComplete
             ' endTag points at the character before ">", so adding 2 steps past ">".
             index = endTag + 2
-            If index = ltc.Length Then line = Nothing
+            If index = lineChars.Length Then line = Nothing
             Return True
         End While
     End Function
