@@ -406,7 +406,7 @@ Partial Public Class MainForm
         Dim frmSplitter As Splitter
         Dim chapnum As Integer
         Dim row As DataGridViewRow
-        Dim pDuration As Integer
+        Dim chapterNumber As Integer
         Dim i As Integer
 
         If lvQueue.SelectedItems.Count <> 1 Then Exit Sub
@@ -467,13 +467,13 @@ Partial Public Class MainForm
             prevDur = TimeSpan.Zero
         End If
 
-        pDuration = CType(row.Cells(0).Value, Integer)
+        chapterNumber = CType(row.Cells(0).Value, Integer)
 
         ' The new row starts at the original start plus the first part. Example: start 0:10:00 and
         ' origdur 0:03:00 put the new chapter at 0:13:00.
-        dgvChapters.Rows.Insert(chapnum + 1, pDuration + 1, My.Resources.LA_Strings.LA_String629, frmSplitter.newdur, prevDur.Add(frmSplitter.origdur))
+        dgvChapters.Rows.Insert(chapnum + 1, chapterNumber + 1, My.Resources.LA_Strings.LA_String629, frmSplitter.newdur, prevDur.Add(frmSplitter.origdur))
 
-        mpd.Chapters(chapnum + 1).number = pDuration + 1
+        mpd.Chapters(chapnum + 1).number = chapterNumber + 1
         mpd.Chapters(chapnum + 1).title = My.Resources.LA_Strings.LA_String629
         mpd.Chapters(chapnum + 1).duration = frmSplitter.newdur
 
@@ -509,7 +509,7 @@ Partial Public Class MainForm
         Dim prevDur As TimeSpan
         Dim myDur As TimeSpan
         Dim row As DataGridViewRow
-        Dim pDuration As Integer
+        Dim chapterNumber As Integer
 
         If dgvChapters.SelectedRows.Count = 0 Then Exit Sub
 
@@ -553,9 +553,9 @@ Partial Public Class MainForm
             dgvChapters.Rows.Remove(dgvChapters.Rows.Item(nextRow))
 
             While nextRow < dgvChapters.Rows.Count
-                pDuration = CType(dgvChapters.Rows.Item(nextRow).Cells(0).Value, Integer)
-                pDuration -= 1
-                dgvChapters.Rows.Item(nextRow).Cells(0).Value = pDuration
+                chapterNumber = CType(dgvChapters.Rows.Item(nextRow).Cells(0).Value, Integer)
+                chapterNumber -= 1
+                dgvChapters.Rows.Item(nextRow).Cells(0).Value = chapterNumber
                 ' Later chapters move down one slot and get the decremented number.
                 mpd.Chapters(nextRow) = mpd.Chapters(nextRow + 1)
                 mpd.Chapters(nextRow).number = CType(dgvChapters.Rows.Item(nextRow).Cells(0).Value, Integer)
