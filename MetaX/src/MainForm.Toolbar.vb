@@ -592,28 +592,28 @@ Partial Public Class MainForm
                 mpd = ReturnMPD()
             End If
             If mpd Is Nothing Then Exit Sub
-            Dim description As String
+            Dim lang As String
             Dim countryCode As String
             ' US with a non-English language uses the language for both values, e.g. "de" gives
             ' "de_DE" and country "de". UK is fixed to "en_GB" and "gb". Anything else pairs
             ' language and country, e.g. "fr" with "CA" gives "fr_CA".
             If searchCountry.Matches("US") AndAlso TVDBDefaultLanguage.code <> "en" Then
-                description = TVDBDefaultLanguage.code & "_" & TVDBDefaultLanguage.code.ToUpper
+                lang = TVDBDefaultLanguage.code & "_" & TVDBDefaultLanguage.code.ToUpper
                 countryCode = TVDBDefaultLanguage.code
             ElseIf searchCountry.Matches("UK") Then
-                description = "en_GB"
+                lang = "en_GB"
                 countryCode = "gb"
             Else
-                description = TVDBDefaultLanguage.code & "_" & searchCountry.countryAbbr
+                lang = TVDBDefaultLanguage.code & "_" & searchCountry.countryAbbr
                 countryCode = searchCountry.countryAbbr
             End If
 
             ' The kind comes from the queue entry, not the combo box. Anything other than "TV
             ' Show" is searched as a movie.
             If mpd.Kind = "TV Show" Then
-                iTunesGetTVShow(tbMovieName.Text, mpd, description, countryCode)
+                iTunesGetTVShow(tbMovieName.Text, mpd, lang, countryCode)
             Else
-                iTunesGetMovie(tbMovieName.Text, mpd, description, countryCode, mpd.MovieDate)
+                iTunesGetMovie(tbMovieName.Text, mpd, lang, countryCode, mpd.MovieDate)
             End If
 
         Catch ex As Exception
