@@ -228,7 +228,7 @@ Partial Public Class MainForm
     ''' Only changes made by the user are saved. Values set from code pass userchanged False and are
     ''' ignored here.
     ''' </summary>
-    Private Sub srStars_KeyUp(value As Integer, userchanged As Boolean) Handles srStars.ValueChanged
+    Private Sub srStars_ValueChanged(value As Integer, userchanged As Boolean) Handles srStars.ValueChanged
         If userchanged Then
             SaveMpdFieldToTags(FieldNumber.StarRating, value, True)
             SaveToggleToTags(FieldNumber.StarRating, True)
@@ -466,14 +466,13 @@ Partial Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Despite its name, this only copies the selected text to the clipboard. The text box is left
-    ''' unchanged.
+    ''' Copies the selected text to the clipboard. The text box is left unchanged.
     ''' </summary>
-    Private Sub cmnuShortDescCut_Click(sender As System.Object, e As System.EventArgs) Handles cmnuShortDescCopy.Click
+    Private Sub cmnuShortDescCopy_Click(sender As System.Object, e As System.EventArgs) Handles cmnuShortDescCopy.Click
         Clipboard.SetDataObject(tbShortDescription.SelectedText)
     End Sub
 
-    Private Sub cmnuLongDescCut_Click(sender As System.Object, e As System.EventArgs) Handles cmnuLongDescCopy.Click
+    Private Sub cmnuLongDescCopy_Click(sender As System.Object, e As System.EventArgs) Handles cmnuLongDescCopy.Click
         Clipboard.SetDataObject(tbLongDescription.SelectedText)
     End Sub
 

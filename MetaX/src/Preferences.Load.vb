@@ -301,7 +301,7 @@ Partial Public Class Preferences
     ''' Handles KeyDown on the tab control; the help topic follows whichever of the three pages is
     ''' visible, checked in order.
     ''' </summary>
-    Private Sub Preferences_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles mainTab.KeyDown
+    Private Sub mainTab_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles mainTab.KeyDown
         If e.KeyCode = Keys.F1 Then
             If tbGeneral.Visible Then
                 Help.ShowHelp(Me, "metax.chm", HelpNavigator.Topic, "general.html")
