@@ -63,7 +63,7 @@ Partial Public Class MainForm
         Dim theFile As MP4Data
         Dim theTime As TimeSpan
         Dim chaplen As String
-        Dim newChapLength As TimeSpan, extraChap As Integer
+        Dim fixedTotal As TimeSpan, chapterCount As Integer
 
         If tbChapFixedLen.Text = "" Then
             MsgBox(My.Resources.LA_Strings.LA_String631)
@@ -88,29 +88,29 @@ Partial Public Class MainForm
         chapDecoding = True
         For i = 0 To lvQueue.SelectedItems.Count - 1
             theFile = DirectCast(lvQueue.SelectedItems(i).Tag, MP4Data)
-            newChapLength = New TimeSpan(0)
+            fixedTotal = New TimeSpan(0)
             ' The chapter count is the number of whole lengths plus one for the remainder. For
             ' example, 47 min in 10-min chapters gives 4 + 1 = 5 chapters, the last one 7 min
             ' long. An exact multiple such as 40 min gives 5 chapters with a zero-length last
             ' chapter.
-            extraChap = Math.Floor(theFile.duration.Ticks / theTime.Ticks) + 1
+            chapterCount = Math.Floor(theFile.duration.Ticks / theTime.Ticks) + 1
             ' ReDim Preserve keeps the titles of chapters that survive the resize, drops any
             ' beyond the new count, and adds blank entries when the count grows.
-            ReDim Preserve theFile.Chapters(extraChap - 1)
+            ReDim Preserve theFile.Chapters(chapterCount - 1)
             For j = 0 To theFile.Chapters.Length - 2
                 ' Only blank titles get the default name plus number, so existing titles are kept.
                 If theFile.Chapters(j).title = "" Then theFile.Chapters(j).title = My.Resources.LA_Strings.LA_String293 & (j + 1).ToString
                 theFile.Chapters(j).number = j + 1
                 theFile.Chapters(j).duration = theTime
 
-                newChapLength = newChapLength + theTime
+                fixedTotal = fixedTotal + theTime
             Next
             If theFile.Chapters(theFile.Chapters.Length - 1).title = "" Then theFile.Chapters(theFile.Chapters.Length - 1).title = My.Resources.LA_Strings.LA_String293 & theFile.Chapters.Length
             theFile.Chapters(theFile.Chapters.Length - 1).title = My.Resources.LA_Strings.LA_String293 & theFile.Chapters.Length
             theFile.Chapters(theFile.Chapters.Length - 1).number = theFile.Chapters.Length
             ' The last chapter takes whatever the fixed-length chapters leave over, so the
             ' durations always add up to the file's duration.
-            theFile.Chapters(theFile.Chapters.Length - 1).duration = theFile.duration.Subtract(newChapLength)
+            theFile.Chapters(theFile.Chapters.Length - 1).duration = theFile.duration.Subtract(fixedTotal)
             theFile.ChaptersToggle = True
         Next
         chapDecoding = False
