@@ -14,8 +14,8 @@ Partial Public Class MainForm
         'Parse arguments
 
         Dim args As String()
-        Dim iniCount As Integer
-        Dim momd As Integer
+        Dim argIndex As Integer
+        Dim exeNameIndex As Integer
         Dim k As Integer
         Dim defaultLanguage As ISOCode
         Dim fileList As New List(Of String)
@@ -23,26 +23,26 @@ Partial Public Class MainForm
         args = Environment.GetCommandLineArgs()
         ' ExePath keeps everything before the executable name, including the trailing separator.
         ' It stays unchanged when the name is not found.
-        momd = args(0).IndexOf("MetaX.exe")
-        If momd <> -1 Then
-            ExePath = args(0).Substring(0, momd)
+        exeNameIndex = args(0).IndexOf("MetaX.exe")
+        If exeNameIndex <> -1 Then
+            ExePath = args(0).Substring(0, exeNameIndex)
         End If
 
         ' Index 0 is the program path, so switches start at 1.
-        For iniCount = 1 To args.Length - 1
+        For argIndex = 1 To args.Length - 1
             ' A single empty argument aborts the whole parse.
-            If args(iniCount).Length < 1 Then
-                LogError("Parameter " & args(iniCount) & " not valid")
+            If args(argIndex).Length < 1 Then
+                LogError("Parameter " & args(argIndex) & " not valid")
                 Return False
             End If
 
             ' Anything not starting with "/", or naming an existing file or folder (an absolute
             ' path under Mono), is a file name. Files are opened only after every switch has been
             ' read, so switches apply wherever they appear.
-            Dim firstChar As Char = args(iniCount).ToCharArray()(0)
-            If firstChar = "/" AndAlso Not IO.File.Exists(args(iniCount)) AndAlso Not IO.Directory.Exists(args(iniCount)) Then
+            Dim firstChar As Char = args(argIndex).ToCharArray()(0)
+            If firstChar = "/" AndAlso Not IO.File.Exists(args(argIndex)) AndAlso Not IO.Directory.Exists(args(argIndex)) Then
 
-                Select Case Char.ToUpper(args(iniCount).ToCharArray()(1))
+                Select Case Char.ToUpper(args(argIndex).ToCharArray()(1))
                     Case "?", "H"
                         Usage()
                         'Need to call this here or Main will start a session
@@ -51,21 +51,21 @@ Partial Public Class MainForm
                     Case "A"
                         ' A following argument must exist before it is consumed. /A takes a file
                         ' path and /AT takes a directory.
-                        If iniCount < args.Length - 1 Then
-                            If args(iniCount).Length = 2 Then
-                                iniCount += 1
-                                autoTagPath = args(iniCount)
-                            ElseIf args(iniCount).Length = 3 Then
-                                If args(iniCount).Substring(2).ToLower = "t" Then
-                                    iniCount += 1
-                                    autoTagDirectory = args(iniCount)
+                        If argIndex < args.Length - 1 Then
+                            If args(argIndex).Length = 2 Then
+                                argIndex += 1
+                                autoTagPath = args(argIndex)
+                            ElseIf args(argIndex).Length = 3 Then
+                                If args(argIndex).Substring(2).ToLower = "t" Then
+                                    argIndex += 1
+                                    autoTagDirectory = args(argIndex)
                                 Else
-                                    LogError(args(iniCount) & My.Resources.LA_Strings.LA_String496)
+                                    LogError(args(argIndex) & My.Resources.LA_Strings.LA_String496)
                                     Usage()
                                     Return False
                                 End If
                             Else
-                                LogError(args(iniCount) & My.Resources.LA_Strings.LA_String496)
+                                LogError(args(argIndex) & My.Resources.LA_Strings.LA_String496)
                                 Usage()
                                 Return False
                             End If
@@ -86,9 +86,9 @@ Partial Public Class MainForm
                         exitOnAutoTag = True
 
                     Case "D" 'database
-                        If iniCount < args.Length - 1 Then
-                            iniCount += 1
-                            MLDBName = args(iniCount)
+                        If argIndex < args.Length - 1 Then
+                            argIndex += 1
+                            MLDBName = args(argIndex)
                         Else
                             LogError(My.Resources.LA_Strings.LA_String499)
                             Return False
@@ -100,25 +100,25 @@ Partial Public Class MainForm
                     Case "F"
                         ' /FI and /FO exclude each other and the first one given wins. A later
                         ' one, or a missing value, only logs an error and parsing goes on.
-                        If args(iniCount).ToLower = "/fi" Then
+                        If args(argIndex).ToLower = "/fi" Then
                             ' An unset field is Nothing, which VB's = treats as equal to "".
                             If Not dumpTagDataDirectory = "" Then
                                 LogError("Can only have one of /FI /FO at a time")
                             Else
-                                If iniCount < args.Length - 1 Then
-                                    iniCount += 1
-                                    readTagDataFilename = args(iniCount)
+                                If argIndex < args.Length - 1 Then
+                                    argIndex += 1
+                                    readTagDataFilename = args(argIndex)
                                 Else
                                     LogError("/F must be followed by a directory name.")
                                 End If
                             End If
-                        ElseIf args(iniCount).ToLower = "/fo" Then
+                        ElseIf args(argIndex).ToLower = "/fo" Then
                             If Not readTagDataFilename = "" Then
                                 LogError("Can only have one of /FI /FO at a time")
                             Else
-                                If iniCount < args.Length - 1 Then
-                                    iniCount += 1
-                                    dumpTagDataDirectory = args(iniCount)
+                                If argIndex < args.Length - 1 Then
+                                    argIndex += 1
+                                    dumpTagDataDirectory = args(argIndex)
                                 Else
                                     LogError("/F must be followed by a directory name.")
                                 End If
@@ -134,10 +134,10 @@ Partial Public Class MainForm
 
                     Case "I"
                         ' A missing file name after /I is ignored without an error.
-                        If iniCount < args.Length - 1 Then
-                            iniCount += 1
-                            coverArtFilename = args(iniCount)
-                            LogStatus("coverArtFilename = " & args(iniCount))
+                        If argIndex < args.Length - 1 Then
+                            argIndex += 1
+                            coverArtFilename = args(argIndex)
+                            LogStatus("coverArtFilename = " & args(argIndex))
                         End If
 
                     Case "J"
@@ -151,11 +151,11 @@ Partial Public Class MainForm
                     Case "L"
                         defaultLanguage = TVDBDefaultLanguage
                         TVDBDefaultLanguage = Nothing
-                        If iniCount < args.Length - 1 Then
-                            iniCount += 1
-                            TVDBDefaultLanguage.code = args(iniCount)
+                        If argIndex < args.Length - 1 Then
+                            argIndex += 1
+                            TVDBDefaultLanguage.code = args(argIndex)
                             For Each l As ISOCode In LanguageCodes
-                                If l.code = args(iniCount) Then
+                                If l.code = args(argIndex) Then
                                     TVDBDefaultLanguage.name = l.name
                                     TVDBDefaultLanguage.Code6292 = NameTo6292Code(TVDBDefaultLanguage.name)
                                     Exit For
@@ -165,7 +165,7 @@ Partial Public Class MainForm
                             ' language in force before /L is put back.
                             If TVDBDefaultLanguage.name = "" Then
                                 TVDBDefaultLanguage = defaultLanguage
-                                LogError(args(iniCount) & My.Resources.LA_Strings.LA_String500)
+                                LogError(args(argIndex) & My.Resources.LA_Strings.LA_String500)
                             End If
                         Else
                             LogError(My.Resources.LA_Strings.LA_String501)
@@ -178,8 +178,8 @@ Partial Public Class MainForm
                     Case "N"
                         ' /N alone sets oneDigitSeason and /NR sets dontRename. Any other letter
                         ' after /N is ignored without a message.
-                        If args(iniCount).Length > 2 Then
-                            If Char.ToLower(args(iniCount).ToCharArray()(2)) = "r" Then
+                        If args(argIndex).Length > 2 Then
+                            If Char.ToLower(args(argIndex).ToCharArray()(2)) = "r" Then
                                 dontRename = True
                                 LogStatus("dontRename set to true.")
                             End If
@@ -196,9 +196,9 @@ Partial Public Class MainForm
                     ' next argument is always taken as a comma-separated list of preference files,
                     ' even if it begins with "/".
                     Case "P"
-                        If iniCount < args.Length - 1 Then
-                            iniCount += 1
-                            Dim tmp = args(iniCount).Split(",")
+                        If argIndex < args.Length - 1 Then
+                            argIndex += 1
+                            Dim tmp = args(argIndex).Split(",")
                             For Each s As String In tmp
                                 ImportPreferences(s, False)
                             Next
@@ -211,9 +211,9 @@ Partial Public Class MainForm
                     ' "D:\Play" becomes "D:\Play\". A missing directory after /Q is ignored
                     ' silently.
                     Case "Q"
-                        If iniCount < args.Length - 1 Then
-                            iniCount += 1
-                            taggedDirAlternate = args(iniCount)
+                        If argIndex < args.Length - 1 Then
+                            argIndex += 1
+                            taggedDirAlternate = args(argIndex)
                             If Not taggedDirAlternate.EndsWith("\") Then
                                 taggedDirAlternate += "\"
                             End If
@@ -230,15 +230,15 @@ Partial Public Class MainForm
                     Case "T"
                         ' /T alone makes TV Show the default type. Longer forms must start with
                         ' /TVDBAlternateOrder.
-                        If args(iniCount).Length > 2 Then
-                            If args(iniCount).ToLower.StartsWith("/tvdbalternateorder") Then
-                                k = args(iniCount).IndexOf("=")
+                        If args(argIndex).Length > 2 Then
+                            If args(argIndex).ToLower.StartsWith("/tvdbalternateorder") Then
+                                k = args(argIndex).IndexOf("=")
                                 If k <> -1 Then
                                     ' The argument is overwritten with just the text after "=",
                                     ' and the error below reports that text. For example
                                     ' "/TVDBAlternateOrder=production" becomes "production".
-                                    args(iniCount) = args(iniCount).Substring(k + 1)
-                                    Select Case args(iniCount)
+                                    args(argIndex) = args(argIndex).Substring(k + 1)
+                                    Select Case args(argIndex)
                                         ' Option Compare Text makes these cases case-insensitive,
                                         ' so "=Streaming" also matches.
                                         Case "streaming"
@@ -246,13 +246,13 @@ Partial Public Class MainForm
                                         Case "production"
                                             tvdbProductionOrder = True
                                         Case Else
-                                            LogError(args(iniCount) & " is not a valid TVDB alternate order.")
+                                            LogError(args(argIndex) & " is not a valid TVDB alternate order.")
                                     End Select
                                 Else
                                     tvdbAlternateOrder = True
                                 End If
                             Else
-                                MsgBox("Invalid parm: " & args(iniCount))
+                                MsgBox("Invalid parm: " & args(argIndex))
                             End If
                         Else
                             defaultFileType = "TV Show"
@@ -263,32 +263,32 @@ Partial Public Class MainForm
 
                     Case "V"
                         ' /V alone makes Movie the default type.
-                        If args(iniCount).Length = 2 Then
+                        If args(argIndex).Length = 2 Then
                             defaultFileType = "Movie"
                         Else
-                            If args(iniCount).Substring(1).ToUpper = My.Resources.LA_Strings.LA_String504 Then
+                            If args(argIndex).Substring(1).ToUpper = My.Resources.LA_Strings.LA_String504 Then
                                 ' The number after this switch is optional and is consumed only
                                 ' when it is numeric. IsNumeric accepts decimals and CInt rounds
                                 ' half to even, so "2.5" gives 2.
-                                If args.Length > iniCount + 1 AndAlso Not args(iniCount + 1).Substring(0, 1) = "/" AndAlso IsNumeric(args(iniCount + 1)) Then
-                                    VMMinimum = CInt(args(iniCount + 1))
-                                    iniCount += 1
+                                If args.Length > argIndex + 1 AndAlso Not args(argIndex + 1).Substring(0, 1) = "/" AndAlso IsNumeric(args(argIndex + 1)) Then
+                                    VMMinimum = CInt(args(argIndex + 1))
+                                    argIndex += 1
                                 End If
                                 enableVMCheck = True
-                            ElseIf args(iniCount).Substring(1).ToUpper = "VE" Then
+                            ElseIf args(argIndex).Substring(1).ToUpper = "VE" Then
                                 virtualEntries = True
                             End If
                         End If
 
                     Case "W"
-                        If iniCount < args.Length - 1 Then
-                            If args(iniCount).Length = 2 Then
-                                watchPath = args(iniCount + 1)
-                            ElseIf args(iniCount).Length = 3 Then
-                                If Char.ToUpper(args(iniCount).ToCharArray()(2)) = "T" Then
-                                    watchPathTV = args(iniCount + 1)
-                                ElseIf Char.ToUpper(args(iniCount).ToCharArray()(2)) = "M" Then
-                                    watchPathMovie = args(iniCount + 1)
+                        If argIndex < args.Length - 1 Then
+                            If args(argIndex).Length = 2 Then
+                                watchPath = args(argIndex + 1)
+                            ElseIf args(argIndex).Length = 3 Then
+                                If Char.ToUpper(args(argIndex).ToCharArray()(2)) = "T" Then
+                                    watchPathTV = args(argIndex + 1)
+                                ElseIf Char.ToUpper(args(argIndex).ToCharArray()(2)) = "M" Then
+                                    watchPathMovie = args(argIndex + 1)
                                 Else
                                     LogError(My.Resources.LA_Strings.LA_String502)
                                 End If
@@ -297,17 +297,17 @@ Partial Public Class MainForm
                             End If
                             ' The next argument is consumed even when the suffix was invalid, so
                             ' the path after a bad /W switch is never read as a file.
-                            iniCount += 1
+                            argIndex += 1
                         Else
                             LogError(My.Resources.LA_Strings.LA_String497)
                             Return False
                         End If
 
                     Case "X"
-                        If args(iniCount).Length = 2 Then
+                        If args(argIndex).Length = 2 Then
                             dontCreateChapter = True
                             LogStatus("dontCreateChapter set to true.")
-                        ElseIf args(iniCount).Substring(1).ToUpper = "XP" Then
+                        ElseIf args(argIndex).Substring(1).ToUpper = "XP" Then
                             XPSupport = True
                             LogStatus("XPSupport set to true.")
                         End If
@@ -321,11 +321,11 @@ Partial Public Class MainForm
 
                     Case Else
                         Usage()
-                        LogError(My.Resources.LA_Strings.LA_String505 & args(iniCount).ToString)
+                        LogError(My.Resources.LA_Strings.LA_String505 & args(argIndex).ToString)
                         Return False
                 End Select
             Else
-                fileList.Add(args(iniCount))
+                fileList.Add(args(argIndex))
             End If
         Next
 
