@@ -293,7 +293,7 @@ Partial Public Class MainForm
 
     Private Sub btnSaveCoverAsFile_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSaveCoverAsFile.Click
         Dim mp As MP4Data
-        Dim results As String
+        Dim coverPath As String
 
         If pbCover.Image IsNot Nothing AndAlso lvQueue.SelectedIndices.Count <> 0 Then
             For Each lvi As ListViewItem In lvQueue.SelectedItems
@@ -302,17 +302,17 @@ Partial Public Class MainForm
                     Dim cover2 As System.Drawing.Bitmap = ByteArrayToBitmap(mp.Cover)
                     Dim cover3 As New Bitmap(cover2)
 
-                    results = Path.GetFileNameWithoutExtension(mp.NameFromFormat("File"))
+                    coverPath = Path.GetFileNameWithoutExtension(mp.NameFromFormat("File"))
                     ' The cover goes beside the video as <name from the "File" format>.jpg.
-                    results = Path.Combine(Path.GetDirectoryName(mp.Filename), results & ".jpg")
-                    If File.Exists(results) Then
+                    coverPath = Path.Combine(Path.GetDirectoryName(mp.Filename), coverPath & ".jpg")
+                    If File.Exists(coverPath) Then
                         ' Answering No skips this item and leaves the existing file untouched.
-                        If MyMsgBox(results & My.Resources.LA_Strings.LA_String248, MsgBoxStyle.YesNo, "") = System.Windows.Forms.DialogResult.Yes Then
-                            File.Delete(results)
-                            cover3.Save(results, System.Drawing.Imaging.ImageFormat.Jpeg)
+                        If MyMsgBox(coverPath & My.Resources.LA_Strings.LA_String248, MsgBoxStyle.YesNo, "") = System.Windows.Forms.DialogResult.Yes Then
+                            File.Delete(coverPath)
+                            cover3.Save(coverPath, System.Drawing.Imaging.ImageFormat.Jpeg)
                         End If
                     Else
-                        cover3.Save(results, System.Drawing.Imaging.ImageFormat.Jpeg)
+                        cover3.Save(coverPath, System.Drawing.Imaging.ImageFormat.Jpeg)
                     End If
 
                     cover3.Dispose()
