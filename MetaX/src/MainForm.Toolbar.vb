@@ -140,7 +140,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub tsbToggle_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbToggle.Click
-        Dim cpPreserve As Boolean = (Control.ModifierKeys = Keys.Shift)
+        Dim shiftKey As Boolean = (Control.ModifierKeys = Keys.Shift)
         If lvQueue.SelectedItems.Count = 0 Then
             LogStatus(LA_String570)
             Exit Sub
@@ -156,9 +156,9 @@ Partial Public Class MainForm
                 End If
             Next
             If allToggled Then
-                SetToggles(CheckState.Unchecked, True, cpPreserve)
+                SetToggles(CheckState.Unchecked, True, shiftKey)
             Else
-                SetToggles(CheckState.Checked, True, cpPreserve)
+                SetToggles(CheckState.Checked, True, shiftKey)
             End If
             SaveMpdFieldToTags(FieldNumber.ToggleState, True, False)
             For Each lvi As ListViewItem In lvQueue.SelectedItems
@@ -174,9 +174,9 @@ Partial Public Class MainForm
                 tsbToggle.ToolTipText = LA_String92
             End If
             If isToggled Then
-                SetToggles(CheckState.Checked, True, cpPreserve)
+                SetToggles(CheckState.Checked, True, shiftKey)
             Else
-                SetToggles(CheckState.Unchecked, True, cpPreserve)
+                SetToggles(CheckState.Unchecked, True, shiftKey)
             End If
             ' ImageIndex 0 is the mark the write loop looks for, so toggling a single entry marks
             ' it for writing.
@@ -352,8 +352,8 @@ Partial Public Class MainForm
                 Dim mpd As New MP4Data
                 mpd.Filename = tbMovieName.Text
                 thisDefaultFileType = defaultFileType
-                Dim nullCheck As Boolean
-                If CheckKind(mpd, nullCheck) Then
+                Dim canceled As Boolean
+                If CheckKind(mpd, canceled) Then
                     cmbKind.SelectedItem = mpd.Kind
                 End If
             End If
@@ -446,17 +446,17 @@ Partial Public Class MainForm
                 lvi.Tag = mpd.Clone(True)
             Else
                 ' Only ID, name, debut date and description are carried into the stored series.
-                Dim zTVSeries As TVDBSeries
-                zTVSeries.ID = tvSeries.ID
-                zTVSeries.name = tvSeries.name
-                zTVSeries.debutDate = tvSeries.debutDate
-                zTVSeries.seriesDescription = tvSeries.seriesDescription
+                Dim storedSeries As TVDBSeries
+                storedSeries.ID = tvSeries.ID
+                storedSeries.name = tvSeries.name
+                storedSeries.debutDate = tvSeries.debutDate
+                storedSeries.seriesDescription = tvSeries.seriesDescription
                 text = NormalizeString(text, False)
                 If tvSeries.debutDate <> Nothing AndAlso Not text.Contains(tvSeries.debutDate.Year) Then
                     text = text & " (" & tvSeries.debutDate.Year & ")"
                 End If
                 Dim lvi As ListViewItem = lvResults.Items.Add(text, image)
-                lvi.Tag = zTVSeries
+                lvi.Tag = storedSeries
             End If
             decoding = False
         End If
