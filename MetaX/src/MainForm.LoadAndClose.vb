@@ -244,47 +244,47 @@ Partial Public Class MainForm
         netCfg.HttpWebRequest.UseUnsafeHeaderParsing = True
 
         Dim s As System.IO.Stream = Me.GetType().Assembly.GetManifestResourceStream("MetaX.Black.png")
-        Dim bmptemp1 As New Bitmap(s)
+        Dim bmpBlack As New Bitmap(s)
         s.Close()
 
         Dim g As Graphics = Me.CreateGraphics
-        g.DrawImage(bmptemp1, 0, 0)
+        g.DrawImage(bmpBlack, 0, 0)
 
         s = Me.GetType().Assembly.GetManifestResourceStream("MetaX.Blue.png")
-        Dim bmptemp2 As New Bitmap(s)
+        Dim bmpBlue As New Bitmap(s)
         s.Close()
         g = Me.CreateGraphics
-        g.DrawImage(bmptemp2, 0, 0)
+        g.DrawImage(bmpBlue, 0, 0)
 
         s = Me.GetType().Assembly.GetManifestResourceStream("MetaX.Green.png")
-        Dim bmptemp3 As New Bitmap(s)
+        Dim bmpGreen As New Bitmap(s)
         s.Close()
         g = Me.CreateGraphics
-        g.DrawImage(bmptemp3, 0, 0)
+        g.DrawImage(bmpGreen, 0, 0)
 
         s = Me.GetType().Assembly.GetManifestResourceStream("MetaX.tvdb.gif")
-        Dim bmptemp4 As New Bitmap(s)
+        Dim bmpTVDB As New Bitmap(s)
         s.Close()
         g = Me.CreateGraphics
-        g.DrawImage(bmptemp4, 0, 0)
+        g.DrawImage(bmpTVDB, 0, 0)
 
         s = Me.GetType().Assembly.GetManifestResourceStream("MetaX.tmdb.gif")
-        Dim bmptemp5 As New Bitmap(s)
+        Dim bmpTMDB As New Bitmap(s)
         s.Close()
         g = Me.CreateGraphics
-        g.DrawImage(bmptemp5, 0, 0)
+        g.DrawImage(bmpTMDB, 0, 0)
 
         s = Me.GetType().Assembly.GetManifestResourceStream("MetaX.iTunes.gif")
-        Dim bmptemp6 As New Bitmap(s)
+        Dim bmpITunes As New Bitmap(s)
         s.Close()
         g = Me.CreateGraphics
-        g.DrawImage(bmptemp6, 0, 0)
+        g.DrawImage(bmpITunes, 0, 0)
 
         s = Me.GetType().Assembly.GetManifestResourceStream("MetaX.TVMaze.gif")
-        Dim bmptemp7 As New Bitmap(s)
+        Dim bmpTVMaze As New Bitmap(s)
         s.Close()
         g = Me.CreateGraphics
-        g.DrawImage(bmptemp7, 0, 0)
+        g.DrawImage(bmpTVMaze, 0, 0)
 
         ' defaultCover and its bytes are kept for the life of the form.
         s = Me.GetType().Assembly.GetManifestResourceStream("MetaX.Metax.jpg")
@@ -297,29 +297,29 @@ Partial Public Class MainForm
 
         ' Queue image keys 0 to 2 are Black, Blue and Green. On close, any queue item showing
         ' index 0 triggers the confirmation prompt.
-        smallImageList.Images.Add("0", bmptemp1)
-        smallImageList.Images.Add("1", bmptemp2)
-        smallImageList.Images.Add("2", bmptemp3)
+        smallImageList.Images.Add("0", bmpBlack)
+        smallImageList.Images.Add("1", bmpBlue)
+        smallImageList.Images.Add("2", bmpGreen)
 
         lvQueue.SmallImageList = smallImageList
 
         ' Results keys 0 to 2 all use Black.png. Keys 3 to 6 are the tvdb, tmdb, iTunes and TVMaze
         ' logos.
-        resultsImageList.Images.Add("0", bmptemp1)
-        resultsImageList.Images.Add("1", bmptemp1)
-        resultsImageList.Images.Add("2", bmptemp1)
-        resultsImageList.Images.Add("3", bmptemp4)
-        resultsImageList.Images.Add("4", bmptemp5)
-        resultsImageList.Images.Add("5", bmptemp6)
-        resultsImageList.Images.Add("6", bmptemp7)
+        resultsImageList.Images.Add("0", bmpBlack)
+        resultsImageList.Images.Add("1", bmpBlack)
+        resultsImageList.Images.Add("2", bmpBlack)
+        resultsImageList.Images.Add("3", bmpTVDB)
+        resultsImageList.Images.Add("4", bmpTMDB)
+        resultsImageList.Images.Add("5", bmpITunes)
+        resultsImageList.Images.Add("6", bmpTVMaze)
         lvResults.SmallImageList = resultsImageList
         ' Mono copies the images into the lists only when their handles are made, so before the disposes.
         Dim imageListHandles() As IntPtr = {smallImageList.Handle, resultsImageList.Handle}
-        bmptemp1.Dispose()
+        bmpBlack.Dispose()
 
-        bmptemp2.Dispose()
+        bmpBlue.Dispose()
 
-        bmptemp3.Dispose()
+        bmpGreen.Dispose()
 
         g.Dispose()
 
