@@ -13,7 +13,7 @@ Partial Public Class MainForm
 #Region "DB Helper Functions"
 
     Friend Sub TVDBSearch()
-        Dim newest As Date
+        Dim parsedDate As Date
         Dim firstTVDB As Boolean
         Dim movieName As String = GetMovieName()
         Dim movieYear As String = GetMovieYear()
@@ -28,8 +28,8 @@ Partial Public Class MainForm
                 ' and anything else searches without a year.
                 If IsNumeric(movieYear) Then
                     year = movieYear
-                ElseIf DateTime.TryParse(movieYear, newest) Then
-                    year = CStr(newest.Year)
+                ElseIf DateTime.TryParse(movieYear, parsedDate) Then
+                    year = CStr(parsedDate.Year)
                 Else
                     year = ""
                 End If
@@ -66,8 +66,8 @@ Partial Public Class MainForm
 
                 ' Movies try a full date first, then a bare integer. An unparsable value searches
                 ' with no year.
-                If DateTime.TryParse(year, newest) Then
-                    year = newest.Year.ToString()
+                If DateTime.TryParse(year, parsedDate) Then
+                    year = parsedDate.Year.ToString()
                 ElseIf Int32.TryParse(year, intyear) Then
                     year = intyear.ToString
                 Else
