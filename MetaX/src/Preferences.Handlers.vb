@@ -453,24 +453,25 @@ Partial Public Class Preferences
     End Sub
 
     ''' <summary>
-    ''' The two naming options exclude each other. dualCB stops the cleared box's own handler from
-    ''' clearing this one back. Any change here, uncheck included, leaves the other box unchecked.
+    ''' The two naming options exclude each other. syncingNameOptions stops the cleared box's own
+    ''' handler from clearing this one back. Any change here, uncheck included, leaves the other box
+    ''' unchecked.
     ''' </summary>
     Private Sub cbKodiFilename_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles cbKodiFilename.CheckedChanged
-        If dualCB Then Exit Sub
-        dualCB = True
+        If syncingNameOptions Then Exit Sub
+        syncingNameOptions = True
         cbUseGenericNames.Checked = False
-        dualCB = False
+        syncingNameOptions = False
     End Sub
 
     ''' <summary>
-    ''' Mirror of cbKodiFilename_CheckedChanged, sharing the same dualCB guard.
+    ''' Mirror of cbKodiFilename_CheckedChanged, sharing the same syncingNameOptions guard.
     ''' </summary>
     Private Sub cbUseGenericNames_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles cbUseGenericNames.CheckedChanged
-        If dualCB Then Exit Sub
-        dualCB = True
+        If syncingNameOptions Then Exit Sub
+        syncingNameOptions = True
         cbKodiFilename.Checked = False
-        dualCB = False
+        syncingNameOptions = False
     End Sub
 
     ''' <summary>

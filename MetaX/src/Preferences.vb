@@ -15,7 +15,7 @@ Partial Public Class Preferences
     ''' <summary>
     ''' This also starts False on each new instance.
     ''' </summary>
-    Private dualCB As Boolean
+    Private syncingNameOptions As Boolean
     ''' <summary>
     ''' Both names are String because of the shared As clause, and both stay Nothing until assigned.
     ''' </summary>
