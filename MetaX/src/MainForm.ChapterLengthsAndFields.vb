@@ -145,7 +145,6 @@ Partial Public Class MainForm
     Private Sub btnChapterExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnChapterExport.Click
         Dim newFile As StreamWriter
         Dim theFile As MP4Data
-        Dim theChap As chapterData
         Dim ofd As New OpenFileDialog
 
         If lvQueue.SelectedItems.Count = 0 Then Exit Sub
@@ -179,13 +178,12 @@ Partial Public Class MainForm
 
                 newFile = New StreamWriter(ofd.FileName)
                 For Each c As chapterData In theFile.Chapters
-                    theChap = CType(c, chapterData)
                     ' Chapters with zero duration are written as "3. Title". The others are
                     ' written with the duration in brackets, for example "3. Title [00:05:00]".
-                    If theChap.duration.TotalSeconds = 0 Then
-                        newFile.WriteLine(theChap.number & ". " & theChap.title)
+                    If c.duration.TotalSeconds = 0 Then
+                        newFile.WriteLine(c.number & ". " & c.title)
                     Else
-                        newFile.WriteLine(theChap.number & ". " & theChap.title & " [" & theChap.duration.ToString & "]")
+                        newFile.WriteLine(c.number & ". " & c.title & " [" & c.duration.ToString & "]")
                     End If
                 Next
                 newFile.Close()
