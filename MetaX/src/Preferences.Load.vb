@@ -82,8 +82,7 @@ Partial Public Class Preferences
 
 
         For Each langcode As ISOCode In LanguageCodes
-            Dim l As ISOCode = langcode
-            lbLanguage.Items.Add(l)
+            lbLanguage.Items.Add(langcode)
         Next
 
         Dim li As ISOCode
