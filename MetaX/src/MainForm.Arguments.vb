@@ -198,8 +198,7 @@ Partial Public Class MainForm
                     Case "P"
                         If argIndex < args.Length - 1 Then
                             argIndex += 1
-                            Dim tmp = args(argIndex).Split(",")
-                            For Each s As String In tmp
+                            For Each s As String In args(argIndex).Split(",")
                                 ImportPreferences(s, False)
                             Next
                             usingPrefFile = True
@@ -658,7 +657,6 @@ Partial Public Class MainForm
         'apply a preset to the selected items
 
         Dim c As ListViewItem
-        Dim pst As MP4Data
         Dim d As MP4Data
         Dim mpd As MP4Data
         Dim t As String
@@ -678,11 +676,9 @@ Partial Public Class MainForm
         If mpd Is Nothing Then
             LogError(My.Resources.LA_Strings.LA_String563)
             Exit Sub
-        Else
-            pst = mpd
         End If
 
-        y = New Presets(pst)
+        y = New Presets(mpd)
 
         ' Runs before the directory is listed, so any .pst files it writes are included.
         UpdateFromOldFiles("*.pst")
