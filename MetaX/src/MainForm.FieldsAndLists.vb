@@ -399,13 +399,11 @@ Partial Public Class MainForm
 
     Private Sub cmnuPaste_Click(sender As System.Object, e As System.EventArgs) Handles cmnuPaste.Click
         Dim iData As IDataObject = Clipboard.GetDataObject
-        Dim bm As Bitmap
 
         ' Only bitmap clipboard data is accepted, and other formats are ignored silently. The size
         ' line reads, for example, "640 x 480".
         If iData.GetDataPresent(DataFormats.Bitmap) Then
-            bm = CType(iData.GetData(DataFormats.Bitmap), Bitmap)
-            pbCover.Image = bm
+            pbCover.Image = CType(iData.GetData(DataFormats.Bitmap), Bitmap)
             tbCoverSize.Text = pbCover.Image.Size.Width & " x " & pbCover.Image.Size.Height
             SaveMpdFieldToTags(FieldNumber.Cover, pbCover.Image, True)
             cbCover.Checked = True
@@ -426,14 +424,12 @@ Partial Public Class MainForm
 
     Private Sub cmnuShortDescPaste_Click(sender As System.Object, e As System.EventArgs) Handles cmnuShortDescPaste.Click
         Dim iData As IDataObject = Clipboard.GetDataObject
-        Dim str As String
         Dim t As String()
 
         If iData.GetDataPresent(DataFormats.Text) Then
             tbShortDescription.SelectionStart = 0
             tbShortDescription.SelectionLength = tbLongDescription.TextLength
-            str = CStr(iData.GetData(DataFormats.Text))
-            tbShortDescription.Text = str
+            tbShortDescription.Text = CStr(iData.GetData(DataFormats.Text))
         Else
             Dim x As Integer
             Dim sb As New System.Text.StringBuilder
@@ -451,15 +447,13 @@ Partial Public Class MainForm
 
     Private Sub cmnuLongDescPaste_Click(sender As System.Object, e As System.EventArgs) Handles cmnuLongDescPaste.Click
         Dim iData As IDataObject = Clipboard.GetDataObject
-        Dim str As String
 
 
         If iData.GetDataPresent(DataFormats.Text) Then
             ' The whole description is replaced by the clipboard text.
             tbLongDescription.SelectionStart = 0
             tbLongDescription.SelectionLength = tbLongDescription.TextLength
-            str = CStr(iData.GetData(DataFormats.Text))
-            tbLongDescription.Text = str
+            tbLongDescription.Text = CStr(iData.GetData(DataFormats.Text))
         Else
             MsgBox(My.Resources.LA_Strings.LA_String646)
         End If
