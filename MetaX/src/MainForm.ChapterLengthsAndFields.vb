@@ -344,11 +344,11 @@ Partial Public Class MainForm
             SaveMpdFieldToTags(FieldNumber.ShortDescription, tbShortDescription.Text, True)
             tags.ShortDescription = tbShortDescription.Text
 
-            If tags.ShortDescription IsNot Nothing AndAlso tags.ShortDescription.Length > 255 Then
+            If tags.ShortDescription IsNot Nothing AndAlso tags.ShortDescription.Length > maxShortDescLength Then
                 If ellipsize Then
-                    lShortDescription.Text = My.Resources.LA_Strings.LA_String99 & (tbShortDescription.Text.Length) & My.Resources.LA_Strings.LA_String636 & 255 & My.Resources.LA_Strings.LA_String637
+                    lShortDescription.Text = My.Resources.LA_Strings.LA_String99 & (tbShortDescription.Text.Length) & My.Resources.LA_Strings.LA_String636 & maxShortDescLength & My.Resources.LA_Strings.LA_String637
                 Else
-                    lShortDescription.Text = My.Resources.LA_Strings.LA_String99 & (tbShortDescription.Text.Length) & My.Resources.LA_Strings.LA_String638 & 255
+                    lShortDescription.Text = My.Resources.LA_Strings.LA_String99 & (tbShortDescription.Text.Length) & My.Resources.LA_Strings.LA_String638 & maxShortDescLength
                 End If
                 tbShortDescription.ForeColor = Color.Blue
             Else
@@ -385,11 +385,11 @@ Partial Public Class MainForm
             SaveMpdFieldToTags(FieldNumber.LongDescription, tbLongDescription.Text, True)
             tags.LongDescription = tbLongDescription.Text
 
-            If tags.LongDescription IsNot Nothing AndAlso tags.LongDescription.Length > 622 Then
+            If tags.LongDescription IsNot Nothing AndAlso tags.LongDescription.Length > maxLongDescLength Then
                 If ellipsize Then
-                    lLongDescription.Text = My.Resources.LA_Strings.LA_String103 & (tbLongDescription.Text.Length) & My.Resources.LA_Strings.LA_String636 & 622 & My.Resources.LA_Strings.LA_String637
+                    lLongDescription.Text = My.Resources.LA_Strings.LA_String103 & (tbLongDescription.Text.Length) & My.Resources.LA_Strings.LA_String636 & maxLongDescLength & My.Resources.LA_Strings.LA_String637
                 Else
-                    lLongDescription.Text = My.Resources.LA_Strings.LA_String103 & (tbLongDescription.Text.Length) & My.Resources.LA_Strings.LA_String638 & 622
+                    lLongDescription.Text = My.Resources.LA_Strings.LA_String103 & (tbLongDescription.Text.Length) & My.Resources.LA_Strings.LA_String638 & maxLongDescLength
                 End If
                 tbLongDescription.ForeColor = Color.Blue
             Else
@@ -420,7 +420,7 @@ Partial Public Class MainForm
             ' The full text is restored from the first selected queued file, not from the text
             ' box.
             Dim orig As String = DirectCast(lvQueue.SelectedItems(0).Tag, MP4Data).ShortDescription
-            lShortDescription.Text = My.Resources.LA_Strings.LA_String99 & (orig.Length) & My.Resources.LA_Strings.LA_String100 & 255 & My.Resources.LA_Strings.LA_String495
+            lShortDescription.Text = My.Resources.LA_Strings.LA_String99 & (orig.Length) & My.Resources.LA_Strings.LA_String100 & maxShortDescLength & My.Resources.LA_Strings.LA_String495
             tbShortDescription.Text = orig
             tbShortDescription.ForeColor = Color.Blue
         End If
@@ -435,7 +435,7 @@ Partial Public Class MainForm
         ElseIf lLongDescription.Text = restoreText Then
             Dim orig As String
             orig = DirectCast(lvQueue.SelectedItems(0).Tag, MP4Data).LongDescription
-            lLongDescription.Text = My.Resources.LA_Strings.LA_String103 & (orig.Length) & My.Resources.LA_Strings.LA_String100 & 622 & My.Resources.LA_Strings.LA_String495
+            lLongDescription.Text = My.Resources.LA_Strings.LA_String103 & (orig.Length) & My.Resources.LA_Strings.LA_String100 & maxLongDescLength & My.Resources.LA_Strings.LA_String495
             tbLongDescription.Text = orig
             tbLongDescription.ForeColor = Color.Blue
         End If
