@@ -492,9 +492,9 @@ Partial Public Class MainForm
         mpd.ChaptersToggle = True
         cbChapters.Checked = True
 
-        ' The title column is 196 wide below 21 chapters and 180 otherwise. Merge, reset and
-        ' delete use the same rule.
-        If mpd.Chapters.Length < 21 Then
+        ' The title column is 196 wide below MinRowsForSB (21) chapters and 180 otherwise. Merge,
+        ' reset and delete use the same rule.
+        If mpd.Chapters.Length < MinRowsForSB Then
             theForm.dgvChapters.Columns(1).Width = 196
         Else
             theForm.dgvChapters.Columns(1).Width = 180
@@ -565,7 +565,7 @@ Partial Public Class MainForm
             ReDim Preserve mpd.Chapters(mpd.Chapters.Length - 2)
         End If
 
-        If mpd.Chapters.Length < 21 Then
+        If mpd.Chapters.Length < MinRowsForSB Then
             theForm.dgvChapters.Columns(1).Width = 196
         Else
             theForm.dgvChapters.Columns(1).Width = 180
@@ -603,7 +603,7 @@ Partial Public Class MainForm
                 prevDur = prevDur.Add(ch.duration)
             Next
 
-            If mpd.Chapters.Length < 21 Then
+            If mpd.Chapters.Length < MinRowsForSB Then
                 theForm.dgvChapters.Columns(1).Width = 196
             Else
                 theForm.dgvChapters.Columns(1).Width = 180
@@ -655,7 +655,7 @@ Partial Public Class MainForm
             prevDur = prevDur.Add(ch.duration)
         Next
 
-        If mpd.Chapters.Length < 21 Then
+        If mpd.Chapters.Length < MinRowsForSB Then
             theForm.dgvChapters.Columns(1).Width = 196
         Else
             theForm.dgvChapters.Columns(1).Width = 180
