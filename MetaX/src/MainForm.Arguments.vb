@@ -623,8 +623,8 @@ Partial Public Class MainForm
                 If Not open.FileNames Is Nothing Then
                     If open.FileNames.Length <> 0 Then
                         For x = 0 To open.FileNames.Length - 1
-                            'Watch this id OS supports names longer than 255.
-                            If open.FileNames(x).Length > 255 Then
+                            'Watch this id OS supports names longer than maxPathLength (255).
+                            If open.FileNames(x).Length > maxPathLength Then
                                 MsgBox(open.FileNames(x) & My.Resources.LA_Strings.LA_String561)
                                 Exit Sub
                             End If

@@ -210,8 +210,9 @@ Partial Public Class MainForm
                 shutSystemDownOnWrite = False
             End If
         End If
-        ' Over 250 queue items with the memory check off, a Yes answer cancels the write.
-        If lvQueue.Items.Count > 250 AndAlso Not enableVMCheck AndAlso MsgBox(LA_String572 & LA_String573 & LA_String574 & LA_String575, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+        ' Over maxFilesToTag (250) queue items with the memory check off, a Yes answer cancels the
+        ' write.
+        If lvQueue.Items.Count > maxFilesToTag AndAlso Not enableVMCheck AndAlso MsgBox(LA_String572 & LA_String573 & LA_String574 & LA_String575, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
             Exit Sub
         End If
         ' The loops below stop when killSwitch is set. It is cleared here so an earlier cancel
