@@ -41,12 +41,12 @@ Partial Public Class MainForm
                 For Each ser As TVDBSeries In sl
                     ' Series the service reports as not permitted are never listed.
                     If ser.name <> "** 403: Series Not Permitted **" Then
-                        SetLviItem(ser.name, Nothing, 3, ser)
+                        SetLviItem(ser.name, Nothing, SearchTypes.TVDB, ser)
 
                         ' In auto tag, a source that is not primary adds one result and stops. As
                         ' primary it adds two and flags moreThanOnePrimary.
                         If inAutoTag And onlyUseFirstSource Then
-                            If searchOrder(0) = 3 Then
+                            If searchOrder(0) = SearchTypes.TVDB Then
                                 If firstTVDB Then
                                     moreThanOnePrimary = True
                                     Exit Sub
@@ -108,14 +108,14 @@ Partial Public Class MainForm
                 Dim sl As List(Of TVDBSeries) = TVMazeGetSeries(movieName)
 
                 For Each ser As TVDBSeries In sl
-                    SetLviItem(ser.name, Nothing, 6, ser)
+                    SetLviItem(ser.name, Nothing, SearchTypes.TVMaze, ser)
 
                     ' Changed from onlyUseFirstSource to just using the primary source.
                     '   it will still search other sources if the primary is not found
                     ' BUT, I check to make sure the primary has not already been searched -- which is possible
                     '   since onlyUseFirstSource is not enforced.
                     If inAutoTag Then
-                        If searchOrder(0) = 6 Then
+                        If searchOrder(0) = SearchTypes.TVMaze Then
                             If firstTVMaze Then
                                 moreThanOnePrimary = True
                                 Exit Sub

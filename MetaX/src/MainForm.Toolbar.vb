@@ -373,7 +373,7 @@ Partial Public Class MainForm
                 If lvQueue.SelectedItems.Count = 1 Then
                     Dim QueueMpd As MP4Data
                     QueueMpd = CType(lvQueue.SelectedItems(0).Tag, MP4Data)
-                    If QueueMpd.Title <> "" Then SetLviItem(QueueMpd.NameFromFormat("Title"), QueueMpd, 2, Nothing)
+                    If QueueMpd.Title <> "" Then SetLviItem(QueueMpd.NameFromFormat("Title"), QueueMpd, SearchTypes.Local, Nothing)
                 End If
                 If getTVDB Then
                     tTVDBSearch = New Thread(AddressOf TVDBSearch)

@@ -301,7 +301,7 @@ Partial Public Class MainForm
                             ' MP4Data results are compared on Title, against TVShow for "TV Show"
                             ' entries and against Title otherwise. TVDBSeries results are compared
                             ' on name against TVShow.
-                            If lvResults.Items(i).ImageIndex <> 2 Then
+                            If lvResults.Items(i).ImageIndex <> SearchTypes.Local Then
                                 If lvResults.Items(i).Tag.GetType.Name = "MP4Data" Then
                                     Dim results As MP4Data
 

@@ -20,11 +20,11 @@ Partial Public Class Preferences
 
 #Region "Search Order"
 
-        ' Each searchOrder value indexes into searches; -1 marks an empty slot, and values below 2
-        ' are never listed here.
+        ' Each searchOrder value indexes into searches; -1 marks an empty slot, and values below
+        ' SearchTypes.Local are never listed here.
         For s As Integer = 0 To searchOrder.Length - 1
             If Not searchOrder(s) = -1 Then
-                If searchOrder(s) >= 2 Then lbSearchOrder.Items.Add(searches(searchOrder(s)))
+                If searchOrder(s) >= SearchTypes.Local Then lbSearchOrder.Items.Add(searches(searchOrder(s)))
             End If
         Next
 

@@ -435,7 +435,8 @@ Partial Public Class Preferences
     End Function
 
     ''' <summary>
-    ''' Returns the position of s in searches. An unknown name is logged and mapped to index 2.
+    ''' Returns the position of s in searches. An unknown name is logged and mapped to the local
+    ''' entry, SearchTypes.Local.
     ''' </summary>
     Private Function GetSearchIndex(ByVal s As String) As Integer
         Dim i As Integer
@@ -444,7 +445,7 @@ Partial Public Class Preferences
             If searches(i) = s Then Return i
         Next i
         [Global].LogError(My.Resources.LA_Strings.LA_String444 + s)
-        Return 2 'this should be a None search
+        Return SearchTypes.Local
     End Function
 
     ''' <summary>
