@@ -545,7 +545,7 @@ Partial Public Class Preferences
     Private Sub btnClearUserGenres_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClearUserGenres.Click
         If MsgBox(My.Resources.LA_Strings.LA_String451, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
             ' The file name is relative, so it resolves against the current directory.
-            If File.Exists("usergenres.DB") Then File.Delete("usergenres.DB")
+            If File.Exists(UserGenreDBName) Then File.Delete(UserGenreDBName)
             Dim aStr As String
             ' Genres are removed from the main form's list before the collection is replaced,
             ' while their names are still available.
