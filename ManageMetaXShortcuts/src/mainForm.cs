@@ -43,7 +43,7 @@ namespace ManageMetaXShortcuts
                     clbTypes.SetItemChecked(i, true);
                 }
             }
-            if (SendToShortCutExists(CreateSendToDirectory(), sendToShortcutName))
+            if (SendToShortCutExists(GetSendToDirectory(), sendToShortcutName))
             {
                 cbSendTo.Checked = true;
             }
@@ -68,15 +68,15 @@ namespace ManageMetaXShortcuts
                     DeleteShortcut("." + clbTypes.Items[i]);
                 }
             }
-            // When CreateSendToDirectory returns an empty string, both SendTo calls do nothing
+            // When GetSendToDirectory returns an empty string, both SendTo calls do nothing
             // because they guard against an empty path.
             if (cbSendTo.Checked)
             {
-                CreateSendToShortCut(sendToTarget, CreateSendToDirectory(), sendToShortcutName);
+                CreateSendToShortCut(sendToTarget, GetSendToDirectory(), sendToShortcutName);
             }
             else
             {
-                DeleteSendToShortCut(CreateSendToDirectory(), sendToShortcutName);
+                DeleteSendToShortCut(GetSendToDirectory(), sendToShortcutName);
             }
         }
 
@@ -219,7 +219,7 @@ namespace ManageMetaXShortcuts
             LogStatus("Short cut for ." + ext + " deleted.");
         }
 
-        private string CreateSendToDirectory()
+        private string GetSendToDirectory()
         {
             int iPos;
 
