@@ -488,8 +488,7 @@ namespace AVILibrary
             // than 4 characters, and the comparisons that follow then fail.
             fourCC = br.ReadChars(4);
 
-            string returnFourCC = new string(fourCC);
-            return returnFourCC;
+            return new string(fourCC);
         }
 
         /// <summary>
@@ -574,7 +573,6 @@ namespace AVILibrary
         /// <returns>The INFO block in bytes.</returns>
         private static byte[] CreateInfoBlock(AVITags tags)
         {
-            byte[] infoBlock;
             // The block starts with the "INFO" type. The LIST ID and size are supplied by
             // ReplaceInfoBlock, so data.Length equals the LIST size.
             List<byte> infoByte = new List<byte>();
@@ -583,8 +581,7 @@ namespace AVILibrary
             
             CreateTags(ref infoByte, tags);
 
-            infoBlock = infoByte.ToArray();
-            return infoBlock;
+            return infoByte.ToArray();
         }
 
         /// <summary>
