@@ -1,4 +1,4 @@
-''' <summary>The trial rule, and the rules the program's helpers rest on (issue 6).</summary>
+''' <summary>The trial rule, and the rules the program's helpers rest on.</summary>
 Public Class RuleTests
     ' A trial ("Try Again") has ten writes: the tenth is written and counted, then writes stop
     ' and leave the file as it is.

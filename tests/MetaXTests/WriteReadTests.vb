@@ -1,4 +1,4 @@
-''' <summary>Writing queue entries and reading back what the program wrote (issues 8 and 13).</summary>
+''' <summary>Writing queue entries and reading back what the program wrote.</summary>
 Public Class WriteReadTests
     Private Shared Function ReadBack(file As String) As MP4Data
         Dim canceled As Boolean
