@@ -66,7 +66,7 @@ Public Class HandlerTests
     Public Sub ChosenResultFillsTheEntryAndFields()
         Dim f = MainWindow()
         Dim lvi = OpenInQueue(MakeMedia("mp4", "Harbor Lights"))
-        Search(4, 0, "Harbor Lights")
+        Search(SearchTypes.TMDB, 0, "Harbor Lights")
         OnUI(Sub()
                  f.lvResults.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "Harbor Lights (2015)").Selected = True
                  Raise(f.lvResults, "MouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
@@ -142,9 +142,9 @@ Public Class HandlerTests
         With CType(lvi.Tag, MP4Data)
             .Kind = "TV Show" : .TVSeason = 1 : .TVEpisode = 2
         End With
-        Search(4, 3, "Copper Street")
+        Search(SearchTypes.TMDB, 3, "Copper Street")
         OnUI(Sub()
-                 f.lvResults.Items.Cast(Of ListViewItem).First(Function(i) i.ImageIndex = 4).Selected = True
+                 f.lvResults.Items.Cast(Of ListViewItem).First(Function(i) i.ImageIndex = SearchTypes.TMDB).Selected = True
                  Raise(f.lvResults, "MouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
              End Sub)
         Dim mpd = CType(lvi.Tag, MP4Data)

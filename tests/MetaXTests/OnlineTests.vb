@@ -52,18 +52,18 @@ End Class
 
 Friend Module OnlineSupport
     ''' <summary>
-    ''' The program's search (Search button) with only source src on (3 TVDB, 4 TMDB, 5 iTunes,
-    ''' 6 TVMaze) for title, the selected entry of kind cmbKind index kind; returns what src listed.
+    ''' The program's search (Search button) with only source src on (a SearchTypes value) for
+    ''' title, the selected entry of kind cmbKind index kind; returns what src listed.
     ''' </summary>
     Friend Function Search(src As Integer, kind As Integer, title As String) As List(Of String)
         Dim f = MainWindow()
-        getTVDB = src = 3 : getTMDB = src = 4 : getiTunes = src = 5 : getTVMaze = src = 6
+        getTVDB = src = SearchTypes.TVDB : getTMDB = src = SearchTypes.TMDB : getiTunes = src = SearchTypes.iTunes : getTVMaze = src = SearchTypes.TVMaze
         OnUI(Sub()
                  f.cmbKind.SelectedIndex = kind
                  f.tbMovieName.Text = title
                  f.btnSearchGo_Click(Nothing, Nothing)
              End Sub)
-        Dim t = {tTVDBSearch, tTMDBSearch, tiTunesSearch, tTVMazeSearch}(src - 3)
+        Dim t = {tTVDBSearch, tTMDBSearch, tiTunesSearch, tTVMazeSearch}(src - SearchTypes.TVDB)
         Assert.True(t.Join(30000))
         Return OnUI(Function() f.lvResults.Items.Cast(Of ListViewItem).Where(Function(i) i.ImageIndex = src).Select(Function(i) i.Text).OrderBy(Function(s) s).ToList())
     End Function
