@@ -218,7 +218,14 @@ Public Class Copy
         Next
 
         If Me.cbRecurse.Checked Then
-            For Each fn As String In System.IO.Directory.GetDirectories(dirName)
+            Dim subDirs As String()
+            Try
+                subDirs = System.IO.Directory.GetDirectories(dirName)
+            Catch ex As Exception
+                LogError(dirName & " is not a valid directory name.")
+                Exit Sub
+            End Try
+            For Each fn As String In subDirs
                 ' Skips the destination folder when it sits inside the source, so destination
                 ' files are not also scanned as sources.
                 If Not (fn.ToLower + "\" = Me.destDir) Then
@@ -328,7 +335,10 @@ Public Class Copy
 
     Private Function GetFiles(ByVal srcDir As String) As ArrayList
         Dim fns As New ArrayList
-        Dim files As String() = System.IO.Directory.GetFiles(srcDir)
+        Dim files As String() = SafeGetFiles(srcDir, "*")
+        If (files Is Nothing) Then
+            Return fns
+        End If
         For Each fn As String In files
             If (IsVideoFile(System.IO.Path.GetExtension(fn))) Then
                 fns.Add(fn)
@@ -408,13 +418,14 @@ Public Class Copy
     End Sub
 
     Private Sub lbStatus_MouseDoubleClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles lbStatus.MouseDoubleClick
-        Dim dlg As New StatusMessages
-        Dim msg As String
+        Using dlg As New StatusMessages
+            Dim msg As String
 
-        For Each msg In Me.lbStatus.Items
-            dlg.lbMessages.Items.Add(msg)
-        Next
-        dlg.ShowDialog()
+            For Each msg In Me.lbStatus.Items
+                dlg.lbMessages.Items.Add(msg)
+            Next
+            dlg.ShowDialog()
+        End Using
     End Sub
 
     Private Sub LogStatus(ByVal s As String)
