@@ -57,9 +57,9 @@ Public Class EditCover
     ' This runs after SetFont, because the new font can widen the checkbox into the button.
     If cbKeepSquare.Right > btnOK.Left Then
       btnOK.Left = cbKeepSquare.Right + 20
-      If btnOK.Right > Me.Right Then
-        cbKeepSquare.Left = Me.Left + 5
-        btnOK.Left = Me.Right - btnOK.Width - 5
+      If btnOK.Right > Me.ClientSize.Width Then
+        cbKeepSquare.Left = 5
+        btnOK.Left = Me.ClientSize.Width - btnOK.Width - 5
       End If
     End If
     pbCover.Visible = True
@@ -83,28 +83,12 @@ Public Class EditCover
     ' A zero-width or zero-height drag keeps the last drawn frame.
     If m_X1 = m_X2 OrElse m_Y1 = m_Y2 Then Exit Sub
 
-    If m_X1 > m_X2 Then
-      m_X1 = m_X2
-      m_X2 = m_X1
-    Else
-      m_X1 = m_X1
-      m_X2 = m_X2
-    End If
-
-    If m_Y1 > m_Y2 Then
-      m_Y1 = m_Y2
-      m_Y2 = m_Y1
-    Else
-      m_Y1 = m_Y1
-      m_Y2 = m_Y2
-    End If
-
     ' Square mode trims the longer side, so an 80 x 50 drag becomes 50 x 50.
     If keepSquare Then
-      If (m_X2 - m_X1) > (m_Y2 - m_Y1) Then
-        m_X2 = m_X1 + m_Y2 - m_Y1
+      If Math.Abs(m_X2 - m_X1) > Math.Abs(m_Y2 - m_Y1) Then
+        m_X2 = m_X1 + Math.Sign(m_X2 - m_X1) * Math.Abs(m_Y2 - m_Y1)
       Else
-        m_Y2 = m_Y1 + m_X2 - m_X1
+        m_Y2 = m_Y1 + Math.Sign(m_Y2 - m_Y1) * Math.Abs(m_X2 - m_X1)
       End If
     End If
 
@@ -113,11 +97,13 @@ Public Class EditCover
     Dim bm As Bitmap = DirectCast(m_OriginalBm.Clone, Bitmap)
 
     Using g As Graphics = Graphics.FromImage(bm)
-      Dim rc As Rectangle = New Rectangle(m_X1, m_Y1, m_X2 - m_X1, m_Y2 - m_Y1)
+      Dim rc As Rectangle = New Rectangle(Math.Min(m_X1, m_X2), Math.Min(m_Y1, m_Y2), Math.Abs(m_X2 - m_X1), Math.Abs(m_Y2 - m_Y1))
       g.DrawRectangle(Pens.Red, rc)
-      lblSize.Text = (CInt((m_X2 - m_X1) * actualXRatio)) & " x " & CInt((m_Y2 - m_Y1) * actualYRatio)
+      lblSize.Text = (CInt(rc.Width * actualXRatio)) & " x " & CInt(rc.Height * actualYRatio)
     End Using
+    Dim oldImage As Image = pbCover.Image
     pbCover.Image = bm
+    If oldImage IsNot Nothing AndAlso oldImage IsNot m_OriginalBm AndAlso oldImage IsNot origCover Then oldImage.Dispose()
   End Sub
 
   Private Sub pbCover_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles pbCover.MouseUp
@@ -156,8 +142,8 @@ Public Class EditCover
   End Sub
 
   Private Sub pbCover_SizeChanged(ByVal sender As Object, ByVal e As EventArgs) Handles pbCover.SizeChanged
-    xRatio = origH / pbCover.Height
-    yRatio = origW / pbCover.Width
+    xRatio = origW / pbCover.Width
+    yRatio = origH / pbCover.Height
   End Sub
 
   Private Sub btnOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnOK.Click
