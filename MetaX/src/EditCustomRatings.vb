@@ -54,8 +54,8 @@ Public Class EditCustomRatings
             End If
         Else
             cmbCountries.SelectedItem = selectedCR
+            lastCR = selectedCR
         End If
-        lastCR = selectedCR
 
     End Sub
 
@@ -119,7 +119,7 @@ Public Class EditCustomRatings
         Dim ng As New NewCountry
 
         Dim cr As New CountryRating
-        Dim ard() As knownRatingsData = Nothing
+        Dim ard() As knownRatingsData = New knownRatingsData() {}
 
         If ng.ShowDialog() = Windows.Forms.DialogResult.OK Then
             dgvRatings.Rows.Clear()
@@ -128,7 +128,8 @@ Public Class EditCustomRatings
             ' Selecting it fires SelectedIndexChanged, which saves any pending edits to the
             ' previous country first.
             cmbCountries.SelectedItem = cr
-            countryRatings.Add(cr)
+            localCountryRatings.Add(cr)
+            dirty = True
         End If
 
     End Sub
@@ -184,8 +185,8 @@ Public Class EditCustomRatings
         For Each row As DataGridViewRow In dgvRatings.Rows
             ' The grid's blank new-entry row has no category, so reading stops there.
             If row.Cells(0).Value Is Nothing Then Exit For
-            disp = row.Cells(1).Value.ToString()
-            key = row.Cells(0).Value.ToString() + "|" + row.Cells(1).Value.ToString() + "|" + row.Cells(2).Value.ToString() + "|"
+            disp = Convert.ToString(row.Cells(1).Value)
+            key = row.Cells(0).Value.ToString() + "|" + Convert.ToString(row.Cells(1).Value) + "|" + Convert.ToString(row.Cells(2).Value) + "|"
             ar.Add(New knownRatingsData(key, disp))
         Next
 
@@ -258,6 +259,7 @@ Public Class EditCustomRatings
 
             If MsgBox(My.Resources.LA_Strings.LA_String49 + cr.name + "?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 localCountryRatings.Remove(cr)
+                dirtyCountry = False
                 EditCustomRatings_Load(Nothing, Nothing)
                 dirty = True
             End If
