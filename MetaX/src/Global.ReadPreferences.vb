@@ -409,10 +409,13 @@ Partial Module [Global]
         Dim key As RegistryKey
         ' An empty machine name opens the local machine's hive. Only the presence of the subkey is
         ' tested; no value under it is read.
-        key = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey(
-            Microsoft.Win32.RegistryHive.LocalMachine, "").OpenSubKey(
+        Using baseKey As RegistryKey = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey(
+            Microsoft.Win32.RegistryHive.LocalMachine, "")
+            key = baseKey.OpenSubKey(
             "SOFTWARE\Microsoft\NET Framework Setup\NDP\v4\Full")
+        End Using
         If key Is Nothing Then Return False
+        key.Close()
         Return True
     End Function 'IsNetV4Installed
     ''' <summary>
