@@ -73,6 +73,7 @@ Partial Module [Global]
 
         ' This fixed name marks a failed fetch. The handle must still be closed before returning.
         If t.name = "Error reading file" Then
+            If Not dontReadData Then MP4V2Wrapper.VBMP4TagsFree(t)
             MP4V2Wrapper.MP4Close(h)
             Return Nothing
         End If
@@ -137,6 +138,7 @@ Partial Module [Global]
                         newMpd.Kind = "Movie"
                     Else
                         If Not CheckKind(newMpd, canceled) Then
+                            If Not dontReadData Then MP4V2Wrapper.VBMP4TagsFree(t)
                             MP4V2Wrapper.MP4Close(h)
                             Return Nothing
                         End If
@@ -596,6 +598,7 @@ Partial Module [Global]
     Friend Function RemoveFileNameInvalidChars(ByVal fn As String) As String
         ' Substitutions run first, so invalid characters they introduce are still removed below.
         ' Hashtable key order is undefined, so overlapping keys may apply in any order.
+        If fn Is Nothing Then Return fn
         If stringSubstitution Then
             Dim s As String
             For Each s In replacementStrings.Keys
@@ -604,8 +607,6 @@ Partial Module [Global]
                 End If
             Next
         End If
-
-        If fn Is Nothing Then Return fn
 
         Dim ar() As Char = Path.GetInvalidFileNameChars
 
@@ -692,6 +693,9 @@ Partial Module [Global]
                 FileIO.FileSystem.DeleteFile(mpd.Filename, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
             Catch ex As Exception
                 LogError(My.Resources.LA_Strings.LA_String224 & Path.GetFileName(mpd.Filename) & My.Resources.LA_Strings.LA_String225 & ex.Message)
+                If File.Exists(tempCopyPath) Then
+                    File.Delete(tempCopyPath)
+                End If
                 Return False
             End Try
 
