@@ -148,6 +148,8 @@ Partial Module [Global]
             GoTo writeok
 nowrite:
             If MyMsgBox(My.Resources.LA_Strings.LA_String247, MsgBoxStyle.YesNo, "") = Windows.Forms.DialogResult.No Then
+                mpd.lock = False
+                LockItemUpdate(False, Path.GetExtension(mpd.Filename))
                 Return False
             End If
         End If
@@ -198,6 +200,7 @@ writeok:
                                 j += 1
                             Case Windows.Forms.DialogResult.Cancel
                                 waitOnHungThread = False
+                                Exit Do
                             Case Windows.Forms.DialogResult.Abort
                                 ' Ends the writer mid-write. threadStatus below still decides the
                                 ' result.
@@ -294,11 +297,12 @@ writeok:
                     End If
                 End If
                 Try
-                    Dim mpdCoverStream As FileStream = New FileStream(imageFilename, FileMode.CreateNew)
-                    objWriter = New BinaryWriter(mpdCoverStream)
-                    objWriter.Write(threadMPD.Cover)
-                    objWriter.Close()
-                    mpdCoverStream.Close()
+                    Using mpdCoverStream As FileStream = New FileStream(imageFilename, FileMode.CreateNew)
+                        objWriter = New BinaryWriter(mpdCoverStream)
+                        objWriter.Write(threadMPD.Cover)
+                        objWriter.Close()
+                        mpdCoverStream.Close()
+                    End Using
                 Catch e As Exception
                     LogError("Could not create " & imageFilename & ", " & e.Message)
                     Continue For
@@ -422,7 +426,7 @@ writeok:
         Dim srtFiles() = Directory.GetFiles(Path.GetDirectoryName(mpd.Filename), Path.GetFileNameWithoutExtension(mpd.Filename) & "*.srt")
         Dim srtNewFN As String
         For Each srtFile In srtFiles
-            srtNewFN = newParentFolder & "\" & Path.GetFileName(CaseInsensitiveReplace(srtFile, oldFN, newBaseFN))
+            srtNewFN = newParentFolder & "\" & CaseInsensitiveReplace(Path.GetFileName(srtFile), oldFN, newBaseFN)
             If File.Exists(srtFile) Then
                 Try
                     File.Move(srtFile, srtNewFN)
@@ -434,7 +438,7 @@ writeok:
 
         srtFiles = Directory.GetFiles(Path.GetDirectoryName(mpd.Filename), Path.GetFileNameWithoutExtension(mpd.Filename) & "*.vtt")
         For Each srtFile In srtFiles
-            srtNewFN = newParentFolder & "\" & Path.GetFileName(CaseInsensitiveReplace(srtFile, oldFN, newBaseFN))
+            srtNewFN = newParentFolder & "\" & CaseInsensitiveReplace(Path.GetFileName(srtFile), oldFN, newBaseFN)
             If File.Exists(srtFile) Then
                 Try
                     File.Move(srtFile, srtNewFN)
@@ -664,7 +668,6 @@ writeok:
         Dim movDate As Date
         Dim settings As Xml.XmlWriterSettings = New Xml.XmlWriterSettings
         Dim newFN As String
-        Dim fe As String
         Dim values(), csvString As String
         Dim sb As Text.StringBuilder
 
@@ -679,69 +682,69 @@ writeok:
                 LogError(My.Resources.LA_Strings.LA_String261)
                 Exit Sub
             End If
-            fe = Path.GetExtension(mpd.Filename)
             ' The sidecar sits next to the video with its extension swapped for .xml. Answering No
             ' to the overwrite prompt keeps the existing file.
-            newFN = mpd.Filename.Replace(fe, ".xml")
+            newFN = Path.ChangeExtension(mpd.Filename, ".xml")
             If File.Exists(newFN) AndAlso MyMsgBox(newFN & My.Resources.LA_Strings.LA_String262, MsgBoxStyle.YesNo, "") = Windows.Forms.DialogResult.No Then Exit Sub
-            Dim mp4XMLWriter As Xml.XmlWriter = Xml.XmlWriter.Create(newFN, settings)
+            Using mp4XMLWriter As Xml.XmlWriter = Xml.XmlWriter.Create(newFN, settings)
 
-            With mp4XMLWriter
-                .WriteStartDocument()
-                If Not noAttribution Then .WriteComment("This file created by MetaX for Windows")
-                .WriteStartElement("details")
-                Dim val As String
-                If mpd.Genre IsNot Nothing Then
-                    sb = New Text.StringBuilder
-                    csvString = mpd.Genre
-                    ' Genre is split on commas, not on peopleSepChar, so "Drama, Comedy" becomes
-                    ' "Drama / Comedy". An empty genre leaves only " / " (3 chars), so no genre
-                    ' element is written; the cast element behaves the same way.
-                    values = csvString.Split(","c)
-                    For Each value In values
-                        sb.Append(value.Trim & " / ")
-                    Next
-                    If sb.Length > 3 Then
-                        sb.Remove(sb.Length - 3, 3)
-                        val = sb.ToString
-                        WriteNFOElement(mp4XMLWriter, "genre", val, Nothing)
+                With mp4XMLWriter
+                    .WriteStartDocument()
+                    If Not noAttribution Then .WriteComment("This file created by MetaX for Windows")
+                    .WriteStartElement("details")
+                    Dim val As String
+                    If mpd.Genre IsNot Nothing Then
+                        sb = New Text.StringBuilder
+                        csvString = mpd.Genre
+                        ' Genre is split on commas, not on peopleSepChar, so "Drama, Comedy" becomes
+                        ' "Drama / Comedy". An empty genre leaves only " / " (3 chars), so no genre
+                        ' element is written; the cast element behaves the same way.
+                        values = csvString.Split(","c)
+                        For Each value In values
+                            sb.Append(value.Trim & " / ")
+                        Next
+                        If sb.Length > 3 Then
+                            sb.Remove(sb.Length - 3, 3)
+                            val = sb.ToString
+                            WriteNFOElement(mp4XMLWriter, "genre", val, Nothing)
+                        End If
                     End If
-                End If
-                WriteNFOElement(mp4XMLWriter, "id", mpd.CNID.ToString, Nothing)
-                WriteNFOElement(mp4XMLWriter, "plot", mpd.ShortDescription, Nothing)
-                WriteNFOElement(mp4XMLWriter, "overview", mpd.LongDescription, Nothing)
-                WriteNFOElement(mp4XMLWriter, "mpaa", mpd.Rating, Nothing)
-                If mpd.MovieDate IsNot Nothing AndAlso MyDateTryParse(mpd.MovieDate, movDate) Then
-                    ' Despite the element name, this is the full date, for example "2010-03-07".
-                    WriteNFOElement(mp4XMLWriter, "year", movDate.Year & "-" & movDate.Month.ToString("00") & "-" & movDate.Day.ToString("00"), Nothing)
-                End If
-                ' Minutes with two decimals, so 90 min 30 s gives "90.50" in the current culture's
-                ' format.
-                WriteNFOElement(mp4XMLWriter, "runtime", mpd.duration.TotalMinutes.ToString("N2"), Nothing)
-                WriteNFOElement(mp4XMLWriter, "title", mpd.NameFromFormat("Title"), Nothing)
-                If mpd.Actors IsNot Nothing Then
-                    sb = New Text.StringBuilder
-                    csvString = mpd.Actors
-                    If peopleSepChar Is Nothing Then
-                        LogError("WriteWDTVXML: null peopleSepChar")
-                        Exit Sub
+                    WriteNFOElement(mp4XMLWriter, "id", mpd.CNID.ToString, Nothing)
+                    WriteNFOElement(mp4XMLWriter, "plot", mpd.ShortDescription, Nothing)
+                    WriteNFOElement(mp4XMLWriter, "overview", mpd.LongDescription, Nothing)
+                    WriteNFOElement(mp4XMLWriter, "mpaa", mpd.Rating, Nothing)
+                    If mpd.MovieDate IsNot Nothing AndAlso MyDateTryParse(mpd.MovieDate, movDate) Then
+                        ' Despite the element name, this is the full date, for example "2010-03-07".
+                        WriteNFOElement(mp4XMLWriter, "year", movDate.Year & "-" & movDate.Month.ToString("00") & "-" & movDate.Day.ToString("00"), Nothing)
                     End If
-                    ' Actors are split only on the first character of peopleSepChar.
-                    values = csvString.Split(peopleSepChar.ToCharArray()(0))
-                    For Each atr In values
-                        sb.Append(atr.Trim & " / ")
-                    Next
-                    If sb.Length > 3 Then
-                        sb.Remove(sb.Length - 3, 3)
-                        val = sb.ToString
-                        WriteNFOElement(mp4XMLWriter, "cast", val, Nothing)
+                    ' Minutes with two decimals, so 90 min 30 s gives "90.50" in the current culture's
+                    ' format.
+                    WriteNFOElement(mp4XMLWriter, "runtime", mpd.duration.TotalMinutes.ToString("N2"), Nothing)
+                    WriteNFOElement(mp4XMLWriter, "title", mpd.NameFromFormat("Title"), Nothing)
+                    If mpd.Actors IsNot Nothing Then
+                        sb = New Text.StringBuilder
+                        csvString = mpd.Actors
+                        If peopleSepChar Is Nothing Then
+                            LogError("WriteWDTVXML: null peopleSepChar")
+                            Exit Sub
+                        End If
+                        ' Actors are split only on the first character of peopleSepChar.
+                        values = csvString.Split(peopleSepChar.ToCharArray()(0))
+                        For Each atr In values
+                            sb.Append(atr.Trim & " / ")
+                        Next
+                        If sb.Length > 3 Then
+                            sb.Remove(sb.Length - 3, 3)
+                            val = sb.ToString
+                            WriteNFOElement(mp4XMLWriter, "cast", val, Nothing)
+                        End If
                     End If
-                End If
-                WriteNFOElement(mp4XMLWriter, "director", mpd.Director, Nothing)
-                .WriteEndElement()
-                .WriteEndDocument()
-                .Close()
-            End With
+                    WriteNFOElement(mp4XMLWriter, "director", mpd.Director, Nothing)
+                    .WriteEndElement()
+                    .WriteEndDocument()
+                    .Close()
+                End With
+            End Using
         Catch ex As Exception
             LogError(My.Resources.LA_Strings.LA_String263 & ex.Message & ex.StackTrace)
         End Try
