@@ -19,14 +19,17 @@ Partial Module [Global]
 		' A header file given instead of a folder selects the fields to export, and then the
 		' folder holding that file is exported.
 		If File.Exists(dir) Then
+			Dim readr As StreamReader = Nothing
 			Try
-				Dim readr As StreamReader = New StreamReader(dir)
+				readr = New StreamReader(dir)
 				ReadCSVHeader(readr)
 				hasCSVHeader = True
 				readr.Close()
 				dir = Path.GetDirectoryName(dir)
 			Catch ex As Exception
 				MsgBox("Could not open " & dir & ", defaulting to old behavior.")
+				If readr IsNot Nothing Then readr.Close()
+				dir = Path.GetDirectoryName(dir)
 			End Try
 		End If
 
@@ -60,34 +63,37 @@ Partial Module [Global]
 			Return
 		End Try
 
-		ProcessFolder(dir, FL)
+		Try
+			ProcessFolder(dir, FL)
 
-		pForm.pbFiles.Minimum = 1
-		pForm.pbFiles.Maximum = FL.Count
-		pForm.Show()
-		fCnt = 0
-		sw.Write("filename")
-		' Names go out in field-number order; ReadCSVHeader maps them back by name, not by
-		' position.
-		For fCnt2 = 1 To fieldCols.Length - 1
-			If fieldCols(fCnt2) <> 0 Then
-				sw.Write(vbTab & CSVFileFieldNames(fCnt2))
-			End If
-		Next
-		sw.WriteLine("")
-
-		For Each fn In FL
-			fCnt += 1
-			pForm.pbFiles.Value = fCnt
-			pForm.Text = "Processing " & fCnt & " of " & FL.Count
-			' DoEvents keeps the progress form painting during the loop.
-			Application.DoEvents()
-			sw.Write(fn & vbTab)
-			WriteCSV(sw, fn)
+			pForm.pbFiles.Minimum = 1
+			pForm.pbFiles.Maximum = FL.Count
+			pForm.Show()
+			fCnt = 0
+			sw.Write("filename")
+			' Names go out in field-number order; ReadCSVHeader maps them back by name, not by
+			' position.
+			For fCnt2 = 1 To fieldCols.Length - 1
+				If fieldCols(fCnt2) <> 0 Then
+					sw.Write(vbTab & CSVFileFieldNames(fCnt2))
+				End If
+			Next
 			sw.WriteLine("")
-		Next
 
-		sw.Close()
+			For Each fn In FL
+				fCnt += 1
+				pForm.pbFiles.Value = fCnt
+				pForm.Text = "Processing " & fCnt & " of " & FL.Count
+				' DoEvents keeps the progress form painting during the loop.
+				Application.DoEvents()
+				sw.Write(fn & vbTab)
+				WriteCSV(sw, fn)
+				sw.WriteLine("")
+			Next
+
+		Finally
+			sw.Close()
+		End Try
 	End Sub
 
 	Friend Sub WriteCSV(ByVal sw As StreamWriter, ByVal fn As String)
@@ -163,6 +169,8 @@ Partial Module [Global]
 			' equal to "" here.
 			If field = "" Then
 				sw.Write(tab)
+			ElseIf field.IndexOfAny(New Char() {ControlChars.Cr, ControlChars.Lf, ControlChars.Tab}) <> -1 Then
+				sw.Write(Chr(34) & field.Replace(tab, " ") & Chr(34) & tab)
 			Else
 				sw.Write(field & tab)
 			End If
@@ -312,7 +320,7 @@ Partial Module [Global]
 			If c = Chr(34) Then x += 1
 		Next
 
-		If x Mod 2 <> 0 Then
+		If x Mod 2 <> 0 AndAlso Not sr.EndOfStream Then
 			Return (ReadTSVWithLF(sr, (s & crlf & sr.ReadLine())))
 		Else
 			Return s
@@ -464,6 +472,7 @@ Partial Module [Global]
 
 		Catch ex As Exception
 			LogError(My.Resources.LA_Strings.LA_String263 & ex.Message & ex.StackTrace)
+			Return Nothing
 		End Try
 
 		Return System.Text.Encoding.UTF8.GetBytes(NFOStringWriter.ToString)
@@ -479,10 +488,8 @@ Partial Module [Global]
 		Dim nfoFileStream As FileStream
 		Dim nfoFilename As String
 
-		Dim ext As String = Path.GetExtension(mpd.Filename)
-		' film.mp4 becomes film.nfo. Replace changes every occurrence of the extension text in the
-		' path.
-		nfoFilename = mpd.Filename.Replace(ext, ".nfo")
+		' film.mp4 becomes film.nfo. Only the extension at the end of the path is changed.
+		nfoFilename = Path.ChangeExtension(mpd.Filename, ".nfo")
 
 
 		If File.Exists(nfoFilename) Then
@@ -490,10 +497,12 @@ Partial Module [Global]
 		End If
 
 		Try
+			Dim nfoBytes() As Byte = WriteNFO(mpd)
+			If nfoBytes Is Nothing Then Exit Sub
 			' Create truncates an existing file, which the user agreed to above.
 			nfoFileStream = New FileStream(nfoFilename, FileMode.Create)
 			NFOWriter = New BinaryWriter(nfoFileStream)
-			NFOWriter.Write(WriteNFO(mpd))
+			NFOWriter.Write(nfoBytes)
 			NFOWriter.Close()
 		Catch ex As Exception
 			LogError("Could not create NFO file, " & ex.Message)
@@ -544,7 +553,7 @@ Partial Module [Global]
 				' a name.
 				x = dataItem.IndexOf("(")
 				If x <> -1 Then
-					name = dataItem.Substring(0, x - 1)
+					name = dataItem.Substring(0, Math.Max(x - 1, 0))
 					role = dataItem.Substring(x)
 					x = role.IndexOf(")")
 					If x <> -1 Then
