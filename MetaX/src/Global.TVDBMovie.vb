@@ -134,6 +134,8 @@ Partial Module [Global]
                                                 ' This is keyed by language code. The
                                                 ' preferred-language entry overwrites any
                                                 ' description already set.
+                                                reader.Read()
+                                                If reader.TokenType = JsonToken.StartObject Then
                                                 Do While reader.Read()
                                                     If reader.TokenType = JsonToken.EndObject Then
                                                         Exit Do
@@ -142,6 +144,7 @@ Partial Module [Global]
                                                         SetDescriptions(mpd, CStr(reader.Value))
                                                     End If
                                                 Loop
+                                                End If
 
                                             Case "translations"
 

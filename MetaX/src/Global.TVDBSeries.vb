@@ -11,6 +11,8 @@ Partial Module [Global]
 
 #Region "TRVDB download and login code"
 
+    Private TVDBRetrying As Boolean
+
     ''' <summary>
     ''' Returns the response body, or "" on any failure; callers treat "" as "no data". A blank
     ''' TVDBToken means not logged in, so the first call logs in.
@@ -56,14 +58,18 @@ Partial Module [Global]
             Return sr.ReadToEnd()
 
         Catch webex As WebException
-            ' Token expiry is recognized only by text in the exception message. Each retry logs in
-            ' again and calls TVDBCall anew, and this repeats for as long as login succeeds and
-            ' the same error returns.
-            If webex.Message.Contains(My.Resources.LA_Strings.LA_String348) Then
+            ' Token expiry is recognized only by text in the exception message. A retry logs in
+            ' again and calls TVDBCall anew, at most once per original call.
+            If webex.Message.Contains(My.Resources.LA_Strings.LA_String348) AndAlso Not TVDBRetrying Then
                 ' Then refresh our token and try again
                 TVDBToken = TVDBLogin()
                 If Not TVDBToken = "" Then
-                    Return TVDBCall(endpoint)
+                    TVDBRetrying = True
+                    Try
+                        Return TVDBCall(endpoint)
+                    Finally
+                        TVDBRetrying = False
+                    End Try
                 Else
                     LogError(My.Resources.LA_Strings.LA_String349)
                     Return ""
@@ -241,6 +247,7 @@ Partial Module [Global]
                                                 ' without adding it.
                                                 If Not IsNumeric(reader.Value) Then
                                                     LogError(My.Resources.LA_Strings.LA_String352 + CType(reader.Value, String) + My.Resources.LA_Strings.LA_String353)
+                                                    tmpSeries = New TVDBSeries
                                                     Exit While
                                                 Else
                                                     tmpSeries.ID = CInt(reader.Value)
@@ -280,6 +287,8 @@ Partial Module [Global]
                                                 End If
                                             Case "overviews"
                                                 ' this is an obejct with language code as key tag, with the description as value
+                                                reader.Read()
+                                                If reader.TokenType = JsonToken.StartObject Then
                                                 Do While reader.Read
                                                     If reader.TokenType = JsonToken.EndObject Then
                                                         Exit Do
@@ -290,6 +299,7 @@ Partial Module [Global]
                                                         End If
                                                     End If
                                                 Loop
+                                                End If
 
                                         End Select
                                     ElseIf reader.TokenType = JsonToken.EndObject Then
