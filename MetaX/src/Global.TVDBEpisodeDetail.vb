@@ -336,11 +336,7 @@ restart:
                                         ' A fresh object per episode keeps fields of one episode
                                         ' from carrying into the next.
                                         mpd = New MP4Data
-                                        If useEpisodeCoverArt Then
-                                            mpd.CoverArtURL = prevTVDBEpisodeData.coverURL
-                                        Else
-                                            mpd.CoverArtURL = cachedTVDBSeries.coverURL
-                                        End If
+                                        mpd.CoverArtURL = cachedTVDBSeries.coverURL
                                         mpd.Kind = "TV Show"
                                         mpd.Filename = title
 
