@@ -191,7 +191,7 @@ Partial Module [Global]
                                         strCharacter = ""
                                         Do While jr.Read
                                             If jr.TokenType = JsonToken.EndObject Then
-                                                If personName = "" OrElse personType = "" Then Continue Do
+                                                If personName = "" OrElse personType = "" Then Exit Do
                                                 Select Case personType
                                                     Case "Guest Star", "Actor"
                                                         If includeCharacterNameInActors AndAlso strCharacter <> "" Then
