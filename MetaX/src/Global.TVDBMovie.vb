@@ -29,9 +29,9 @@ Partial Module [Global]
         Dim sb As StringBuilder
         ' The year is sent only when year filtering is on and a year was given.
         If filterSearchOnYear AndAlso yr <> "" Then
-            txt = TVDBCall("search?type=movie&query=" & HttpUtility.UrlEncode(s) & "&year=" & yr & "&meta = translations")
+            txt = TVDBCall("search?type=movie&query=" & HttpUtility.UrlEncode(s) & "&year=" & yr & "&meta=translations")
         Else
-            txt = TVDBCall("search?type=movie&query=" & HttpUtility.UrlEncode(s) & "&meta = translations")
+            txt = TVDBCall("search?type=movie&query=" & HttpUtility.UrlEncode(s) & "&meta=translations")
         End If
 
         If txt = "" Then Return False
