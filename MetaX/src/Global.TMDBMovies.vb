@@ -211,6 +211,7 @@ Partial Module [Global]
 
                     ElseIf jr.TokenType = JsonToken.PropertyName AndAlso CStr(jr.Value) = "release_dates" Then
                         While jr.Read
+                            If jr.TokenType = JsonToken.EndArray Then Exit While
                             While jr.Read
                                 If jr.TokenType = JsonToken.EndObject Then Exit While
 
@@ -395,6 +396,7 @@ Partial Module [Global]
         Dim coverURL As String
 
         If TMDBImageURL = "" Then If Not TMDBGetConfig() Then LogStatus("Could not get configuration information from TMDB, cover art not retreived.")
+        If TMDBImageURL = "" Then Exit Sub
 
         ' type becomes the path segment, as in tv/123/images or movie/123/images.
         url = TMDBRootURL & type & "/" & id.ToString & "/images" & TMDBApiKey_question & "&language=" & TVDBDefaultLanguage.code
