@@ -324,6 +324,8 @@ Partial Module [Global]
                                         End If
                                     End While
                                     Exit While
+                                ElseIf reader.TokenType = JsonToken.EndArray Then
+                                    Exit While
                                 End If
                             End While
                     End Select
@@ -393,12 +395,13 @@ Partial Module [Global]
                 If useEpisodeNameOverNumber Then
                     LogStatus("No entry found for " & mpd.TVShow & " season " & season & " and episode title " & epName)
                 Else
-                    LogStatus("No entry found for " & mpd.TVShow & " season " & season & " and episode " & episodeNumber)
+                    LogStatus("No entry found for " & mpd.TVShow & " season " & season & " and episode " & episode)
                 End If
                 Return False
             End If
         Catch ex As Exception
             LogStatus(My.Resources.LA_Strings.LA_String369 & id & ex.Message & ex.StackTrace)
+            Return False
         Finally
             If reader IsNot Nothing Then
                 reader.Close()
@@ -476,6 +479,8 @@ Partial Module [Global]
                                             Exit While
                                         End If
                                     End While
+                                    Exit While
+                                ElseIf reader.TokenType = JsonToken.EndArray Then
                                     Exit While
                                 End If
                             End While
