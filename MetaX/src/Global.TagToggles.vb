@@ -395,7 +395,7 @@ Partial Module [Global]
     For Each Name2 As String In strArray
       myWriteStartElement(sb, "dict", True)
       myWriteElementString(sb, "key", "name", False)
-      myWriteElementString(sb, "string", Name2.Trim, False)
+      myWriteElementString(sb, "string", Security.SecurityElement.Escape(Name2.Trim), False)
       ' Lowered by hand before the end call, because myWriteEndElement indents at the current
       ' depth. This puts </dict> level with <dict>.
       tabDepth -= 1
