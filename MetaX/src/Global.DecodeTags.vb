@@ -189,7 +189,7 @@ Partial Module [Global]
           e += 1
         End If
       Next
-      Array.Resize(ch, dch.Length)
+      Array.Resize(ch, e)
       For b = 0 To ch.Length - 1
         ch(b) = dch(b)
       Next
@@ -259,6 +259,10 @@ Partial Module [Global]
               End Select
             End If
           Next
+          If k = ch.Length Then
+            dch(e) = ch(b)
+            e += 1
+          End If
         Else
           dch(e) = ch(b)
           e += 1
@@ -687,9 +691,8 @@ Partial Module [Global]
       If theForm.lvQueue.SelectedItems.Count = 0 Then Return ""
       If theForm.lvQueue.SelectedItems.Count > 1 Then
         For b As Integer = 1 To theForm.lvQueue.SelectedItems.Count - 1
-          ' IsNot compares string references, so equal URLs held in different string instances
-          ' return "".
-          If DirectCast(theForm.lvQueue.SelectedItems.Item(0).Tag, MP4Data).iTunesCoverArtURL IsNot DirectCast(theForm.lvQueue.SelectedItems.Item(b).Tag, MP4Data).iTunesCoverArtURL Then
+          ' URLs are compared by value, so differing URLs return "".
+          If Not String.Equals(DirectCast(theForm.lvQueue.SelectedItems.Item(0).Tag, MP4Data).iTunesCoverArtURL, DirectCast(theForm.lvQueue.SelectedItems.Item(b).Tag, MP4Data).iTunesCoverArtURL) Then
             Return ""
           End If
         Next
