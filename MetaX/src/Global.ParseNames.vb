@@ -208,7 +208,13 @@ Partial Module [Global]
         Dim regstrings As String() = TVRegExString.Split("_")
         For Each rs As String In regstrings    'multiple regexps are separated by underscores
             ' Any match counts here, with or without capture groups.
-            Dim x = New Regex(rs)
+            Dim x As Regex
+            Try
+                x = New Regex(rs)
+            Catch Ex As Exception
+                LogError("TV Parsing regular expression " & rs & " is invalid.")
+                Continue For
+            End Try
             theMatch = x.Match(s)
             If theMatch.Success Then
                 found = True
@@ -311,7 +317,7 @@ Partial Module [Global]
         ' A failed read returns this one-byte array, not Nothing.
         Dim rs(0) As Byte
         Try
-            Dim fs As New FileStream(path, FileMode.Open)
+            Dim fs As New FileStream(path, FileMode.Open, FileAccess.Read)
             Dim binaryReader As New BinaryReader(fs)
             Array.Resize(rs, binaryReader.BaseStream.Length)
             rs = binaryReader.ReadBytes(binaryReader.BaseStream.Length)
@@ -376,7 +382,7 @@ Partial Module [Global]
         LogWriter.WriteLine("setDirectorForiTunes," & setDirectorForiTunes.ToString)
         LogWriter.WriteLine("enableNetworkStreaming," & enableNetworkStreaming.ToString)
         LogWriter.WriteLine("XBMC," & XBMC.ToString)
-        LogWriter.WriteLine("XBMCTVOnly," & XBMC.ToString)
+        LogWriter.WriteLine("XBMCTVOnly," & XBMCTVOnly.ToString)
         LogWriter.WriteLine("XBMCNoTVDate," & XBMCNoTVDate.ToString)
         LogWriter.WriteLine("twoDigits," & twoDigits.ToString)
         LogWriter.WriteLine("ignoreTitleInFile," & ignoreTitleInFile.ToString)
