@@ -279,12 +279,18 @@ Partial Module [Global]
                     Case "useEpisodeNameOverNumber"
                         useEpisodeNameOverNumber = CBool(preferences(1))
                     Case "frameWidth720p"
-                        ' When parsing fails, TryParse still writes 0 into the setting.
-                        If Not Integer.TryParse(preferences(1), frameWidth720p) Then
+                        ' When parsing fails, the previous setting is kept.
+                        Dim width720 As Integer
+                        If Integer.TryParse(preferences(1), width720) Then
+                            frameWidth720p = width720
+                        Else
                             LogError("Invalid value for frameWidth720p: " & preferences(1))
                         End If
                     Case "frameWidth1280p"
-                        If Not Integer.TryParse(preferences(1), frameWidth1280p) Then
+                        Dim width1280 As Integer
+                        If Integer.TryParse(preferences(1), width1280) Then
+                            frameWidth1280p = width1280
+                        Else
                             LogError("Invalid value for frameWidth1280p: " & preferences(1))
                         End If
                     Case "autoSearch"
