@@ -97,11 +97,11 @@ Partial Module [Global]
                         threadMPD.Cast = noThumbs
                     End If
 
-                    ' Actors is replaced only after noThumbs was taken from it, so the artist
-                    ' written below is still the actor list. Only the in-memory value changes
-                    ' here.
-                    If forceShownameToArtist = True Then
+                    ' Actors is replaced only after the cast above was taken from it. For a TV show,
+                    ' both the in-memory value and the artist written below become the show name.
+                    If forceShownameToArtist = True AndAlso threadMPD.Kind = "TV Show" Then
                         threadMPD.Actors = threadMPD.TVShow
+                        noThumbs = threadMPD.TVShow
                     End If
 
                     If dontWriteArtists = False Then
