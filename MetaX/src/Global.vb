@@ -200,7 +200,7 @@ Partial Module [Global]
                             dest = Nothing
                         End If
                         If MyOptimize(src, dest, 0) Then
-                            File.Delete(src)
+                            If dest IsNot Nothing Then File.Delete(src)
                             Exit Do
                         End If
                         LogError(My.Resources.LA_Strings.LA_String85)
@@ -850,12 +850,12 @@ Partial Module [Global]
     Friend Declare Function SetForegroundWindow Lib "user32.dll" (ByVal hwnd As IntPtr) As Boolean
     Friend Declare Function GetForegroundWindow Lib "user32.dll" () As IntPtr
     Friend Declare Function BringWindowToTop Lib "user32.dll" (ByVal hwnd As IntPtr) As Boolean
-    Friend Declare Function GetWindowText Lib "user32" Alias "GetWindowTextA" (ByVal hwnd As IntPtr, ByVal lpString As String, ByVal cch As Long) As Long
+    Friend Declare Function GetWindowText Lib "user32" Alias "GetWindowTextA" (ByVal hwnd As IntPtr, ByVal lpString As String, ByVal cch As Integer) As Integer
     Friend Declare Function GetParent Lib "user32" (ByVal hwnd As IntPtr) As IntPtr
     ''' <summary>
     ''' Passing GW_HWNDNEXT as wCmd steps to the next window in Z order.
     ''' </summary>
-    Friend Declare Function GetWindow Lib "user32" (ByVal hwnd As IntPtr, ByVal wCmd As Long) As IntPtr
+    Friend Declare Function GetWindow Lib "user32" (ByVal hwnd As IntPtr, ByVal wCmd As Integer) As IntPtr
     Friend Const STANDARD_RIGHTS_REQUIRED As Integer = &HF0000
     Friend Const TOKEN_ASSIGN_PRIMARY As Integer = &H1
     Friend Const TOKEN_DUPLICATE As Integer = &H2
