@@ -197,6 +197,7 @@ Partial Public Class MainForm
             sm.lbMessages.Items.Add(msg)
         Next msg
         sm.ShowDialog()
+        sm.Dispose()
     End Sub
 
     Private Sub cmbAdvisory_KeyUp(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles cmbAdvisory.KeyUp
@@ -586,9 +587,9 @@ Partial Public Class MainForm
                     episodeNumber += 1
                 End If
             Next lvi
-            ' If the start is 1 and no TV Show entry is selected, the counter stays at 1 and the
+            ' If no TV Show entry is selected, the counter stays at the start and the
             ' display is left unchanged.
-            If episodeNumber <> 1 Then
+            If episodeNumber <> CInt(renumberDialog.tbStartEpisode.Text) Then
                 ClearDisplay(False)
                 If lvQueue.SelectedItems.Count = 1 Then DecodeMPD(CType(lvi.Tag, MP4Data), True)
             End If
