@@ -9,10 +9,10 @@ Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Initialized before New applies the saved language, so this resource is read under the
-    ''' earlier culture.
+    ''' Set in New after the saved language is applied, so this resource is read under the
+    ''' chosen culture.
     ''' </summary>
-    Dim restoreText As String = My.Resources.LA_Strings.LA_String477
+    Dim restoreText As String
 
     ''' <summary>
     ''' Overwrites private static fields of CultureInfo by reflection, so the process default
@@ -43,6 +43,7 @@ Partial Public Class MainForm
             CurrentThread.CurrentUICulture = New CultureInfo(Language)
             SetDefaultCulture(CurrentThread.CurrentUICulture)
         End If
+        restoreText = My.Resources.LA_Strings.LA_String477
         'This call is required by the Windows Form Designer.
         InitializeComponent()
 
