@@ -644,7 +644,7 @@ Partial Public Class MainForm
             AutoTimer.Stop()
             inAutoTag = False
             tsbAutoTag.Enabled = True
-            noConfirms = False
+            noConfirms = noConfirm
             btnCancel.Enabled = False
 
             autoTagState = atState.Completed

@@ -60,6 +60,7 @@ Partial Public Class MainForm
             If killSwitch Then Exit Sub
         End If
         ' Confirmation prompts stay suppressed for the whole auto-tag run.
+        noConfirm = noConfirms
         noConfirms = True
         tsbAutoTag.Enabled = False
         autoTagState = atState.Start

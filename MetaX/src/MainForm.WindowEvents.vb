@@ -26,6 +26,7 @@ Partial Public Class MainForm
         Dim activeControl As Control
 
         activeControl = CType(sender, Form).ActiveControl
+        If activeControl Is Nothing Then Exit Sub
         If activeControl.Name.StartsWith("tb") OrElse activeControl.Name.StartsWith("lv") OrElse activeControl.Name.StartsWith("lb") Then
             ResizeFont(e, activeControl)
         ElseIf activeControl.Name.StartsWith("lv") Then
@@ -211,11 +212,11 @@ Partial Public Class MainForm
         Return False
     End Function
 
-    Private Sub AutoTimer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AutoTimer.Tick
-        ' Static initialisers run once per form, so noConfirm keeps the noConfirms value from the
-        ' first tick and is restored when the run ends.
-        Static noConfirm As Boolean = noConfirms
+    ' The user's noConfirms, taken when a run starts suppressing confirmations and restored when
+    ' it ends.
+    Private noConfirm As Boolean
 
+    Private Sub AutoTimer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AutoTimer.Tick
         Dim result As TVDBSeries
         Dim i As Integer
 
@@ -227,6 +228,7 @@ Partial Public Class MainForm
 
                 SaveSearchSources()
                 inAutoTag = True
+                noConfirm = noConfirms
                 noConfirms = True
                 AutoTimer.Stop()
                 OpenFilesInDirectory(autoTagPath)
@@ -329,6 +331,9 @@ Partial Public Class MainForm
                         If i = lvResults.Items.Count Then
                             i = 0
                         End If
+                        If lvResults.Items.Count = 0 Then
+                            GoTo SkipCQAW
+                        End If
 
                         lvResults.Items(i).Selected = True
                         lvResults_MouseDoubleClick(Nothing, Nothing)
@@ -421,7 +426,7 @@ SkipCQAW:
         autoSearch = saveAutoSearch
         lvQueue.Enabled = True
         lvResults.Enabled = True
-        noConfirms = False
+        noConfirms = noConfirm
         LockItemUpdate(False, "")
         ' The form only closes when exitOnAutoTag is set and no watch path is configured.
         If exitOnAutoTag AndAlso watchPath = "" AndAlso watchPathTV = "" AndAlso watchPathMovie = "" Then
@@ -491,7 +496,7 @@ SkipCQAW:
 
     ''' <summary>
     ''' This only acts while Ctrl is held. Either the keypad or the main-keyboard plus and minus
-    ''' keys change the size by one point, and the size is only reduced from 1 or more.
+    ''' keys change the size by one point, and the size is only reduced from more than 1.
     ''' </summary>
     Friend Sub ResizeFont(ByVal e As System.Windows.Forms.KeyEventArgs, ByVal sender As Control)
         Dim fnt As Font
@@ -502,7 +507,7 @@ SkipCQAW:
                 fnt = New Font(fnt.FontFamily, fnt.Size + 1)
                 sender.Font = fnt
             ElseIf e.KeyCode = Keys.OemMinus OrElse e.KeyCode = Keys.Subtract Then
-                If fnt.Size >= 1 Then
+                If fnt.Size > 1 Then
                     fnt = New Font(fnt.FontFamily, fnt.Size - 1)
                     sender.Font = fnt
                 End If
