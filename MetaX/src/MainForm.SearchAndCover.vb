@@ -343,6 +343,7 @@ Partial Public Class MainForm
             Exit Sub
         End If
 
+        If lvQueue.SelectedItems.Count = 0 Then Exit Sub
         mpd = CType(lvQueue.SelectedItems(0).Tag, MP4Data)
 
         CoverArtURLCache = New Collection
@@ -350,8 +351,8 @@ Partial Public Class MainForm
         Dim c2 As TVDBCachedPoster
         ' CoverArtURLCache is a 1-based VB Collection, so per counts from 1 while mp.covers is
         ' filled from 0 through i.
-        For i As Integer = 1 To TVDBSeasonPosterCache.Count - 1
-            c2 = CType(TVDBSeasonPosterCache.Item(i), TVDBCachedPoster)
+        For Each obj As Object In TVDBSeasonPosterCache
+            c2 = CType(obj, TVDBCachedPoster)
             If c2.Url <> "" Then CoverArtURLCache.Add(c2.Url)
         Next
 
@@ -578,12 +579,17 @@ Partial Public Class MainForm
         dst = New Bitmap(newWd, newHt)
         gfx = Graphics.FromImage(dst)
         gfx.DrawImage(cov, 0, 0, dst.Width + 1, dst.Height + 1)
+        gfx.Dispose()
+        cov.Dispose()
 
         ' Make a copy so it is writable, then write it to the MPD
         cov = CType(dst.Clone(), Bitmap)
         mpd.Cover = BitmapToByteArray(cov)
+        cov.Dispose()
 
-        Return dst.Size
+        newSize = dst.Size
+        dst.Dispose()
+        Return newSize
     End Function
 
     Private Sub btnClearDisplay_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles btnClearDisplay.Click
