@@ -79,7 +79,7 @@ Partial Public Class MainForm
             chaplen = tbChapFixedLen.Text
         End If
 
-        If TimeSpan.TryParse(chaplen, theTime) = False Then
+        If TimeSpan.TryParse(chaplen, theTime) = False OrElse theTime.Ticks = 0 Then
             MsgBox(My.Resources.LA_Strings.LA_String631)
             Exit Sub
         End If
@@ -106,7 +106,6 @@ Partial Public Class MainForm
                 fixedTotal = fixedTotal + theTime
             Next
             If theFile.Chapters(theFile.Chapters.Length - 1).title = "" Then theFile.Chapters(theFile.Chapters.Length - 1).title = My.Resources.LA_Strings.LA_String293 & theFile.Chapters.Length
-            theFile.Chapters(theFile.Chapters.Length - 1).title = My.Resources.LA_Strings.LA_String293 & theFile.Chapters.Length
             theFile.Chapters(theFile.Chapters.Length - 1).number = theFile.Chapters.Length
             ' The last chapter takes whatever the fixed-length chapters leave over, so the
             ' durations always add up to the file's duration.
