@@ -41,6 +41,7 @@ Public Class MoviePlayer
     End Sub
 
     Private Sub tsbFR_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbFR.Click
+        If mv Is Nothing Then Return
         Dim index As Integer
         index = mv.CurrentChapterIndex
         ' Chapter indexes are treated as 1-based, so going back stops at the first chapter.
@@ -49,18 +50,22 @@ Public Class MoviePlayer
         End If
     End Sub
     Private Sub tsbReverse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbReverse.Click
+        If mv Is Nothing Then Return
         mv.Reverse()
     End Sub
 
     Private Sub tsbStop_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbStop.Click
+        If mv Is Nothing Then Return
         mv.Stop()
     End Sub
 
     Private Sub tsbPlay_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbPlay.Click
+        If mv Is Nothing Then Return
         mv.Play()
     End Sub
 
     Private Sub tsbFF_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbFF.Click
+        If mv Is Nothing Then Return
         Dim index As Integer
         index = mv.CurrentChapterIndex
         ' Going forward stops at the last chapter, whose index equals Chapters.Count.
@@ -73,7 +78,10 @@ Public Class MoviePlayer
         Dim mp4 As MP4Data
         Dim ifrmEdit As EditCover = New EditCover(True)
 
-        If theForm.lvQueue.SelectedItems.Count <> 1 Then Return
+        If theForm.lvQueue.SelectedItems.Count <> 1 OrElse mv Is Nothing Then
+            ifrmEdit.Dispose()
+            Return
+        End If
 
         mp4 = theForm.lvQueue.SelectedItems(0).Tag
         ' Copy puts the current frame on the clipboard, which GetImage then reads, so this must
@@ -87,11 +95,13 @@ Public Class MoviePlayer
             grabbedCover = ifrmEdit.origCover
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
         End If
+        ifrmEdit.Dispose()
 
         Me.Close()
     End Sub
 
     Private Sub btnFaster_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFaster.Click
+        If mv Is Nothing Then Return
         ' Each click doubles the rate, 1 to 2 to 4; a rate of 0 stays 0.
         mv.Rate *= 2
     End Sub
