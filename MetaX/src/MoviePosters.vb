@@ -35,17 +35,27 @@ Public Class MoviePosters
         End While
     End Sub
     ''' <summary>
-    ''' Runs on the worker thread and fills slots in the order of covers, tagging each with its
+    ''' Runs on the worker thread and fills slots through the UI thread in the order of covers, tagging each with its
     ''' path. covers must hold at most twelve paths.
     ''' </summary>
     Friend Sub RetrieveCoverArt()
         Dim idx As Integer
         For Each thePath As String In covers
-            pbs(idx).Image = ByteArrayToBitmap(GetCoverArt(thePath))
-            pbs(idx).Tag = thePath
+            Dim img As System.Drawing.Image = ByteArrayToBitmap(GetCoverArt(thePath))
+            Try
+                Me.Invoke(New Action(Of Integer, System.Drawing.Image, String)(AddressOf SetCover), idx, img, thePath)
+            Catch ex As InvalidOperationException
+                ' The form was closed before this cover arrived.
+                Exit For
+            End Try
             idx += 1
             If idx = covers.Length Then Exit For
         Next
+    End Sub
+
+    Private Sub SetCover(ByVal idx As Integer, ByVal img As System.Drawing.Image, ByVal thePath As String)
+        pbs(idx).Image = img
+        pbs(idx).Tag = thePath
     End Sub
 
     Private Sub pb_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles pb00.Click, pb01.Click, pb02.Click, pb03.Click, pb10.Click, pb11.Click, pb12.Click, pb13.Click, pb20.Click, pb21.Click, pb22.Click, pb23.Click
