@@ -322,6 +322,7 @@ Partial Public Class Preferences
     Private Sub lbSearchOrder_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles lbSearchOrder.DragDrop
         ' Drop coordinates are in screen space and must be converted to client space;
         ' IndexFromPoint gives -1 below the last item, so the entry is appended instead.
+        If lbSearchOrder.SelectedIndex = -1 OrElse Not lbSearchOrder.Text = TryCast(e.Data.GetData(DataFormats.Text), String) Then Exit Sub
         Dim index As Integer = lbSearchOrder.IndexFromPoint(lbSearchOrder.PointToClient(New Point(e.X, e.Y)))
         If Not index = -1 Then
             lbSearchOrder.Items.Insert(index, e.Data.GetData(DataFormats.Text))
