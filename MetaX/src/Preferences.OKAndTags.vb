@@ -577,6 +577,7 @@ Partial Public Class Preferences
             If Not ([Global].GetMovieLibraryDB()) Then
                 [Global].LogError(My.Resources.LA_Strings.LA_String453)
                 Me.cbMovieLibrary.Checked = False
+                Exit Sub
             End If
             Me.lblFlags.Visible = True
             Me.lbFlags.Visible = True
