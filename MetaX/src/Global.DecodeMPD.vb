@@ -198,6 +198,7 @@ Partial Module [Global]
             If theForm.pbCover.Enabled AndAlso theForm.cbCover.CheckState <> CheckState.Checked Then
 
                 ' assign cover
+                If Not IsNothing(cover) Then cover.Dispose()
                 If useiTunesCoverArt Then
                     ' use artwork from iTunes if it's there
                     If GetiTunesCoverArtURLFromQueue() <> "" AndAlso IsNothing(GetiTunesCoverArtFromQueue) Then
@@ -279,7 +280,7 @@ Partial Module [Global]
             End If
 
             If theForm.tbDirector.Enabled AndAlso theForm.cbDirector.CheckState <> CheckState.Checked Then theForm.tbDirector.Text = NormalizeString(mpd.Director, False)
-            If theForm.tbShow.Enabled AndAlso Not theForm.cbShow.Checked Then theForm.tbShow.Text = NormalizeString(mpd.TVShow, False)
+            If theForm.tbShow.Enabled AndAlso theForm.cbShow.CheckState <> CheckState.Checked Then theForm.tbShow.Text = NormalizeString(mpd.TVShow, False)
             If theForm.tbSeason.Enabled AndAlso theForm.cbSeason.CheckState <> CheckState.Checked Then
                 ' -1 means no season and shows an empty box.
                 If mpd.TVSeason <> -1 Then theForm.tbSeason.Text = mpd.TVSeason Else theForm.tbSeason.Text = ""
@@ -318,7 +319,7 @@ Partial Module [Global]
             End If
 
             If theForm.tbTVNetwork.Enabled AndAlso theForm.cbTVNetwork.CheckState <> CheckState.Checked Then theForm.tbTVNetwork.Text = NormalizeString(mpd.TVNetwork, False)
-            If theForm.tbDirector.Enabled AndAlso theForm.cbDirector.CheckState <> CheckState.Checked Then theForm.tbDirector.Text = mpd.Director
+            If theForm.tbDirector.Enabled AndAlso theForm.cbDirector.CheckState <> CheckState.Checked Then theForm.tbDirector.Text = NormalizeString(mpd.Director, False)
             If theForm.tbProducer.Enabled AndAlso theForm.cbProducer.CheckState <> CheckState.Checked Then theForm.tbProducer.Text = NormalizeString(mpd.Producer, False)
             If theForm.tbScreenWriter.Enabled AndAlso theForm.cbScreenWriter.CheckState <> CheckState.Checked Then theForm.tbScreenWriter.Text = NormalizeString(mpd.Screenwriter, False)
 
