@@ -85,6 +85,14 @@ Public Class OnlineTests
         Assert.Empty(Search(src, kind, "Qwzx Unheard Of"))
     End Sub
 
+    ' A movie with no certification for the search country (US) gets no rating from TMDB, not the
+    ' next country's.
+    <Fact>
+    Public Sub TMDBRatingIsNotTakenFromAnotherCountry()
+        MainWindow()
+        Assert.Equal("", TMDBGetMovieRating("1004"))
+    End Sub
+
     ' The purchase stand-in answers unpaid, so the user is not registered and a trial at its limit
     ' may not store tags; a test's own purchase makes both pass.
     <Fact>
