@@ -150,4 +150,24 @@ Public Class HandlerTests
         Dim mpd = CType(lvi.Tag, MP4Data)
         Assert.Equal({"Cold Trail", "Crime, Drama", "North Channel", "North Channel"}, {mpd.TVEpisodeID, mpd.Genre, mpd.Studio, mpd.TVNetwork})
     End Sub
+
+    ' A selection dragged up and to the left crops the dragged area.
+    <Fact>
+    Public Sub CoverSelectionDraggedUpAndLeftIsCropped()
+        MainWindow()
+        Dim size = OnUI(Function()
+                            Using d As New EditCover(True)
+                                d.SetImage(New Drawing.Bitmap(100, 100))
+                                d.Show()
+                                Raise(d.pbCover, "MouseDown", New MouseEventArgs(MouseButtons.Left, 1, 80, 80, 0))
+                                For Each p In {70, 60, 50, 40}
+                                    Raise(d.pbCover, "MouseMove", New MouseEventArgs(MouseButtons.Left, 0, p, p, 0))
+                                Next
+                                Raise(d.pbCover, "MouseUp", New MouseEventArgs(MouseButtons.Left, 1, 40, 40, 0))
+                                d.btnOK.PerformClick()
+                                Return d.origCover.Size
+                            End Using
+                        End Function)
+        Assert.Equal(New Drawing.Size(40, 40), size)
+    End Sub
 End Class
