@@ -170,4 +170,32 @@ Public Class HandlerTests
                         End Function)
         Assert.Equal(New Drawing.Size(40, 40), size)
     End Sub
+
+    ' When no configured rating names a country, the first country is shown, and its edited grid is
+    ' saved under it.
+    <Fact>
+    Public Sub EditOfTheFirstShownCountryIsSavedUnderIt()
+        MainWindow()
+        Dim file = DBPath & "CountryRatings.dat"
+        Dim kept = If(IO.File.Exists(file), IO.File.ReadAllBytes(file), Nothing)
+        Dim savedCountries = countryRatings.ToList(), savedRatings = ratings
+        Try
+            countryRatings.Clear()
+            countryRatings.Add(New CountryRating("Testland", "tl", {New knownRatingsData("tl|A|100|", "A")}))
+            ratings = "zz"
+            OnUI(Sub()
+                     Using d As New EditCustomRatings
+                         d.Show()
+                         d.dgvRatings.Rows(0).Cells(1).Value = "B"
+                         Raise(d.dgvRatings, "CellEndEdit", New DataGridViewCellEventArgs(1, 0))
+                         d.btnOK.PerformClick()
+                     End Using
+                 End Sub)
+            Assert.Equal({"Testland tl|B|100|"}, countryRatings.Select(Function(c) c.name & " " & String.Join(",", c.ratings.Select(Function(r) r.atomString))))
+        Finally
+            countryRatings.Clear() : countryRatings.AddRange(savedCountries)
+            ratings = savedRatings
+            If kept IsNot Nothing Then IO.File.WriteAllBytes(file, kept) Else IO.File.Delete(file)
+        End Try
+    End Sub
 End Class
