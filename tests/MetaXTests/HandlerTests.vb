@@ -198,4 +198,32 @@ Public Class HandlerTests
             If kept IsNot Nothing Then IO.File.WriteAllBytes(file, kept) Else IO.File.Delete(file)
         End Try
     End Sub
+
+    ' A chapter length of zero is refused; the entry's chapters stay as they were.
+    <Fact>
+    Public Sub ZeroChapterLengthIsRefused()
+        Dim f = MainWindow()
+        Dim mpd = CType(OpenInQueue(MakeMedia("mp4", "zero length")).Tag, MP4Data)
+        Dim before = mpd.Chapters
+        OnUI(Sub()
+                 f.tbChapFixedLen.Text = "0:00"
+                 Raise(f.btnChapFixedLen, "Click", EventArgs.Empty)
+             End Sub)
+        Assert.Same(before, mpd.Chapters)
+    End Sub
+
+    ' Fixed-length chapters keep the titles the entry's chapters have, the last one's too.
+    <Fact>
+    Public Sub FixedLengthChaptersKeepTheirTitles()
+        Dim f = MainWindow()
+        Dim mpd = CType(OpenInQueue(MakeMedia("mp4", "titled")).Tag, MP4Data)
+        mpd.duration = TimeSpan.FromSeconds(1)
+        mpd.Chapters = {New chapterData With {.title = "Opening"}, New chapterData With {.title = "Middle"}, New chapterData With {.title = "Finale"}}
+        OnUI(Sub()
+                 f.tbChapFixedLen.Text = "0:00.5"
+                 Raise(f.btnChapFixedLen, "Click", EventArgs.Empty)
+             End Sub)
+        Assert.Equal({"Opening", "Middle", "Finale"}, mpd.Chapters.Select(Function(c) c.title))
+    End Sub
+
 End Class
