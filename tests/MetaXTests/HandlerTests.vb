@@ -226,4 +226,16 @@ Public Class HandlerTests
         Assert.Equal({"Opening", "Middle", "Finale"}, mpd.Chapters.Select(Function(c) c.title))
     End Sub
 
+    ' The player opened with no entry selected has no movie; Play then does nothing.
+    <Fact>
+    Public Sub PlayWithoutAMovieDoesNothing()
+        Dim f = MainWindow()
+        OnUI(Sub()
+                 f.lvQueue.SelectedItems.Clear()
+                 Using mp As New MoviePlayer
+                     mp.Show()
+                     mp.tsbPlay.PerformClick()
+                 End Using
+             End Sub)
+    End Sub
 End Class
