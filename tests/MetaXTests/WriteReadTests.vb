@@ -58,6 +58,22 @@ Public Class WriteReadTests
         Assert.Equal("Blade Runner", DirectCast(lvi.Tag, MP4Data).Title)
     End Sub
 
+    ' With streaming optimisation on, moving an MP4 onto its own path optimises it in place and
+    ' keeps it.
+    <Fact>
+    Public Sub StreamingMoveOntoItsOwnPathKeepsTheFile()
+        MainWindow()
+        Dim file = MakeMedia("mp4")
+        Dim saved = enableNetworkStreaming
+        Try
+            enableNetworkStreaming = True
+            Assert.True(OnUI(Function() FileMove(file, file)))
+        Finally
+            enableNetworkStreaming = saved
+        End Try
+        Assert.True(IO.File.Exists(file))
+    End Sub
+
     ' With renaming on, the entry is written under its format's name, and the NFO and WDTV XML
     ' written beside it are read back by the queue's Import NFO and Import XML; the vsmeta of this
     ' unrated movie is written whole and read back by Import vsMeta.
