@@ -74,6 +74,24 @@ Public Class WriteReadTests
         Assert.True(IO.File.Exists(file))
     End Sub
 
+    ' With "Use show name as artist (TV)" on, an episode's artist is written as the show name.
+    <Fact>
+    Public Sub ShowNameIsWrittenAsTheEpisodeArtist()
+        Dim f = MainWindow()
+        Dim lvi = OpenInQueue(MakeMedia("mp4"))
+        Dim mpd = Heat(DirectCast(lvi.Tag, MP4Data))
+        mpd.Kind = "TV Show" : mpd.TVShow = "Lost"
+        Dim saved = forceShownameToArtist
+        Try
+            forceShownameToArtist = True
+            useCount = 0
+            Assert.True(OnUI(Function() f.WriteSelectedEntry(lvi)))
+        Finally
+            forceShownameToArtist = saved
+        End Try
+        Assert.Equal("Lost", ReadBack(mpd.Filename).Actors)
+    End Sub
+
     ' With renaming on, the entry is written under its format's name, and the NFO and WDTV XML
     ' written beside it are read back by the queue's Import NFO and Import XML; the vsmeta of this
     ' unrated movie is written whole and read back by Import vsMeta.
