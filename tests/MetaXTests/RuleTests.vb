@@ -66,6 +66,19 @@ Public Class RuleTests
         Assert.Equal(4000000000UI, CUInt(lib2.offset))
     End Sub
 
+    ' A description keeps a "<" that starts no known tag, beside a decoded entity and tag.
+    <Fact>
+    Public Sub DescriptionKeepsALessThanSignThatStartsNoTag()
+        MainWindow()
+        Dim text = OnUI(Function()
+                            Using rtb As New RichTextBox With {.Text = "1 < 2 &amp; <b>3</b>"}
+                                DecodeTags(rtb)
+                                Return rtb.Text
+                            End Using
+                        End Function)
+        Assert.Equal("1 < 2 & 3", text)
+    End Sub
+
     <Fact>
     Public Sub NormalizeStringComposesAndTidiesUnlessLayoutIsKept()
         Dim s = "  e" & ChrW(&H301) & "te" & ChrW(7) & " a  " & vbTab & " b " & vbLf & " c" & vbCr & "d  "
