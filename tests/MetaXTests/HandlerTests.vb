@@ -238,4 +238,26 @@ Public Class HandlerTests
                  End Using
              End Sub)
     End Sub
+
+    ' Auto Tag passes over an entry its search finds nothing for (untitled, so not even its own
+    ' tags are listed), and the run ends.
+    <Fact>
+    Public Sub AutoTagEndsWhenTheSearchFindsNothing()
+        Dim f = MainWindow()
+        OnUI(Sub() f.lvQueue.Items.Clear())
+        CType(OpenInQueue(MakeMedia("mp4")).Tag, MP4Data).Title = ""
+        Dim saved = writeAfterAutoTag
+        Try
+            writeAfterAutoTag = False
+            OnUI(Sub() f.tsbAutoTag.PerformClick())
+            For i = 1 To 100
+                If Not OnUI(Function() inAutoTag) Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+        Finally
+            writeAfterAutoTag = saved
+        End Try
+        Assert.False(inAutoTag)
+        Assert.Empty(UIErrors)
+    End Sub
 End Class
