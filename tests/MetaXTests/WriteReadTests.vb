@@ -190,6 +190,26 @@ Public Class WriteReadTests
         Assert.Equal("Heat", ReadMP4(mpd.Filename, ok).Title)
     End Sub
 
+    ' A long description of two lines, exported with a header file that names it, is taken back
+    ' whole.
+    <Fact>
+    Public Sub TagDumpKeepsALongDescriptionOfTwoLines()
+        Dim f = MainWindow()
+        Dim lvi = OpenInQueue(MakeMedia("mp4"))
+        Dim mpd = Heat(DirectCast(lvi.Tag, MP4Data))
+        mpd.LongDescription = "A thief plans one last job." & vbCrLf & "A detective hunts him." : mpd.LongDescriptionToggle = True
+        useCount = 0
+        Assert.True(OnUI(Function() f.WriteSelectedEntry(lvi)))
+        Dim dir = Path.GetDirectoryName(mpd.Filename)
+        File.WriteAllText(Path.Combine(dir, "fields.txt"), "filename" & vbTab & "title" & vbTab & "longdescription" & vbCrLf)
+        OnUI(Sub()
+                 WriteCSVsFromDirectory(Path.Combine(dir, "fields.txt"))
+                 ReadCSVFile(Path.Combine(dir, "MetaXDump.tab"))
+             End Sub)
+        Dim ok As Boolean
+        Assert.Equal(mpd.LongDescription, ReadMP4(mpd.Filename, ok).LongDescription)
+    End Sub
+
     ' A preset saved as the Presets dialog saves it reads back with its values and check marks.
     <Fact>
     Public Sub PresetReadsBackWhatPresetsSaved()
