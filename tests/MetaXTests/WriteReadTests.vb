@@ -210,6 +210,24 @@ Public Class WriteReadTests
         Assert.Equal(mpd.LongDescription, ReadMP4(mpd.Filename, ok).LongDescription)
     End Sub
 
+    ' A title with an inch mark leaves one quote in the dump's last row: the import takes it back.
+    <Fact>
+    Public Sub TagDumpWithAnInchMarkInItsLastRowIsTakenBack()
+        Dim f = MainWindow()
+        Dim lvi = OpenInQueue(MakeMedia("mp4"))
+        Dim mpd = DirectCast(lvi.Tag, MP4Data)
+        mpd.Title = "The 12"" Single" : mpd.TitleToggle = True
+        useCount = 0
+        Assert.True(OnUI(Function() f.WriteSelectedEntry(lvi)))
+        Dim dir = Path.GetDirectoryName(mpd.Filename)
+        OnUI(Sub()
+                 WriteCSVsFromDirectory(dir)
+                 ReadCSVFile(Path.Combine(dir, "MetaXDump.tab"))
+             End Sub)
+        Dim ok As Boolean
+        Assert.Equal("The 12"" Single", ReadMP4(mpd.Filename, ok).Title)
+    End Sub
+
     ' A preset saved as the Presets dialog saves it reads back with its values and check marks.
     <Fact>
     Public Sub PresetReadsBackWhatPresetsSaved()
