@@ -289,16 +289,16 @@ Partial Module [Global]
                                                 ' this is an obejct with language code as key tag, with the description as value
                                                 reader.Read()
                                                 If reader.TokenType = JsonToken.StartObject Then
-                                                Do While reader.Read
-                                                    If reader.TokenType = JsonToken.EndObject Then
-                                                        Exit Do
-                                                    ElseIf reader.TokenType = JsonToken.PropertyName Then
-                                                        If CType(reader.Value, String) = TVDBDefaultLanguage.Code6292 Then
-                                                            reader.Read()
-                                                            tmpSeries.seriesDescription = CType(reader.Value, String)
+                                                    Do While reader.Read
+                                                        If reader.TokenType = JsonToken.EndObject Then
+                                                            Exit Do
+                                                        ElseIf reader.TokenType = JsonToken.PropertyName Then
+                                                            If CType(reader.Value, String) = TVDBDefaultLanguage.Code6292 Then
+                                                                reader.Read()
+                                                                tmpSeries.seriesDescription = CType(reader.Value, String)
+                                                            End If
                                                         End If
-                                                    End If
-                                                Loop
+                                                    Loop
                                                 End If
 
                                         End Select
