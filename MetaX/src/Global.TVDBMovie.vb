@@ -136,14 +136,14 @@ Partial Module [Global]
                                                 ' description already set.
                                                 reader.Read()
                                                 If reader.TokenType = JsonToken.StartObject Then
-                                                Do While reader.Read()
-                                                    If reader.TokenType = JsonToken.EndObject Then
-                                                        Exit Do
-                                                    ElseIf reader.TokenType = JsonToken.PropertyName AndAlso CStr(reader.Value) = TVDBDefaultLanguage.Code6292 Then
-                                                        reader.Read()
-                                                        SetDescriptions(mpd, CStr(reader.Value))
-                                                    End If
-                                                Loop
+                                                    Do While reader.Read()
+                                                        If reader.TokenType = JsonToken.EndObject Then
+                                                            Exit Do
+                                                        ElseIf reader.TokenType = JsonToken.PropertyName AndAlso CStr(reader.Value) = TVDBDefaultLanguage.Code6292 Then
+                                                            reader.Read()
+                                                            SetDescriptions(mpd, CStr(reader.Value))
+                                                        End If
+                                                    Loop
                                                 End If
 
                                             Case "translations"
