@@ -35,8 +35,8 @@ Public Class MoviePosters
         End While
     End Sub
     ''' <summary>
-    ''' Runs on the worker thread and fills slots through the UI thread in the order of covers, tagging each with its
-    ''' path. covers must hold at most twelve paths.
+    ''' Runs on the worker thread and, through the UI thread, fills slots in the order of covers,
+    ''' tagging each with its path. covers must hold at most twelve paths.
     ''' </summary>
     Friend Sub RetrieveCoverArt()
         Dim idx As Integer
