@@ -426,7 +426,6 @@ SkipCQAW:
         autoSearch = saveAutoSearch
         lvQueue.Enabled = True
         lvResults.Enabled = True
-        noConfirms = noConfirm
         LockItemUpdate(False, "")
         ' The form only closes when exitOnAutoTag is set and no watch path is configured.
         If exitOnAutoTag AndAlso watchPath = "" AndAlso watchPathTV = "" AndAlso watchPathMovie = "" Then
