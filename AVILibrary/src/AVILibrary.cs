@@ -731,9 +731,10 @@ namespace AVILibrary
                     }
                     else
                     {
-                        // Runs at most once per call. The INFO LIST is relabelled JUNK, and the
-                        // next loop turns the top-level JUNK into the INFO LIST instead.
-                        if ((JunkOffset != -1) && (retry == false)) // Try Junk From start and break out to try again
+                        // Runs at most once per call, and not when the INFO LIST already is the
+                        // converted JUNK. The INFO LIST is relabelled JUNK, and the next loop turns
+                        // the top-level JUNK into the INFO LIST instead.
+                        if ((JunkOffset != -1) && (retry == false) && (infoOffset != JunkOffset)) // Try Junk From start and break out to try again
                         {
                             retry = true;
                             br.BaseStream.Seek(infoOffset, SeekOrigin.Begin);

@@ -48,6 +48,12 @@ Class ArchiveCollection
         End Get
     End Property
 
+    Default Public ReadOnly Property Item(ByVal key As String) As MP4Data
+        Get
+            Return archive(key)
+        End Get
+    End Property
+
     Public Sub Remove(ByVal i As Integer)
         If i = 0 OrElse i > archive.Count Then Throw New System.IndexOutOfRangeException
         archive.Remove(i)
@@ -436,13 +442,10 @@ Public Class RecycleBin
         Dim drives() As String = System.IO.Directory.GetLogicalDrives()
         Dim items As Long, bytes As Long
         For Each drive In drives
-            Dim qrbi As SHQUERYRBINFO
-            ' A 32-bit process needs the packed 20-byte layout from Pack:=1. This loop uses that
-            ' layout on every drive, whatever the process bitness.
-            qrbi.cbSize = Runtime.InteropServices.Marshal.SizeOf(GetType(SHQUERYRBINFO))
-            SHQueryRecycleBin(drive, qrbi)
-            items += qrbi.i64NumItems
-            bytes += qrbi.i64Size
+            ' GetDriveRecycleBinInfo uses the structure layout that fits the process bitness.
+            Dim info As RecycleBinInfo = GetDriveRecycleBinInfo(drive)
+            items += info.Items
+            bytes += info.Bytes
         Next
         Return New RecycleBinInfo(items, bytes)
     End Function

@@ -455,9 +455,9 @@ skipit:
                     tTVDBSearch.Abort()
                     tTVDBSearch.Join()
                 End If
-                If Not tTVDBSearch Is Nothing AndAlso tTVDBSearch.IsAlive AndAlso tTVDBSearch.Name IsNot Nothing Then
-                    tTVDBSearch.Abort()
-                    tTVDBSearch.Join()
+                If Not tTMDBSearch Is Nothing AndAlso tTMDBSearch.IsAlive AndAlso tTMDBSearch.Name IsNot Nothing Then
+                    tTMDBSearch.Abort()
+                    tTMDBSearch.Join()
                 End If
                 If Not tTVMazeSearch Is Nothing AndAlso tTVMazeSearch.IsAlive AndAlso tTVMazeSearch.Name IsNot Nothing Then
                     tTVMazeSearch.Abort()

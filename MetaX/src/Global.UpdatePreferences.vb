@@ -44,7 +44,7 @@ Partial Module [Global]
         UpdateSinglePref(p.cbLinkArtistsActors, forceArtistsActors, "linkArtistsActors", False)
         UpdateSinglePref(p.cbDontWriteArtists, dontWriteArtists, "dontWriteArtists", False)
         UpdateSinglePref(p.cbForceShowToArtist, forceShownameToArtist, "forceShowToArtist", False)
-        UpdateSinglePref(p.cbLinkEpisodetoTrack, forceArtistsActors, "linkEpisodeTrack", False)
+        UpdateSinglePref(p.cbLinkEpisodetoTrack, forceEpisodeTrack, "linkEpisodeTrack", False)
         UpdateSinglePref(p.cbForceSeasonToDisc, forceSeasonToDisc, "linkSeasonToDisc", False)
         UpdateSinglePref(p.cbShortToLong, linkShortToLong, "linkShortToLong", False)
         UpdateSinglePref(p.cbForceLongToShort, forceLongToShort, "ForceLongToShort", False)

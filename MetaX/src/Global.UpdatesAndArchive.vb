@@ -253,8 +253,9 @@ Partial Module [Global]
         End Try
     End Sub
     Private Sub ForceCopy(fn As String)
-        If IO.File.Exists(fn & ".old") Then IO.File.Delete(fn & ".old")
-        IO.File.Copy(fn, fn & ".old")
+        Dim dest As String = DBPath & Path.GetFileName(fn)
+        If IO.File.Exists(dest) Then IO.File.Delete(dest)
+        IO.File.Copy(fn, dest)
     End Sub
     Private Sub ForceMove(fn As String)
         If IO.File.Exists(fn & ".old") Then IO.File.Delete(fn & ".old")

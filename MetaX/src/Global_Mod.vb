@@ -93,9 +93,9 @@ Partial Module [Global]
 
         Else
             ' This branch is reached when a default type is set or the file already had a kind.
-            ' Kind is replaced by the default type, and only TV Show and Movie get file name
+            ' A set default type replaces the kind, and only TV Show and Movie get file name
             ' parsing.
-            mpd.Kind = thisDefaultFileType
+            If thisDefaultFileType <> My.Resources.LA_Strings.LA_String210 Then mpd.Kind = thisDefaultFileType
 
             If mpd.Kind = "TV Show" Then
                 ParseTVEpisode(mpd, True)
@@ -425,7 +425,7 @@ Partial Module [Global]
                 End If
             End If
         Else
-            mpd.Kind = thisDefaultFileType
+            If thisDefaultFileType <> My.Resources.LA_Strings.LA_String210 Then mpd.Kind = thisDefaultFileType
             If mpd.Kind = "TV Show" Then
                 ParseTVEpisode(mpd, True)
             ElseIf mpd.Kind = "Movie" Then

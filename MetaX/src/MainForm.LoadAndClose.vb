@@ -679,7 +679,7 @@ Partial Public Class MainForm
         ' open.
         If error_OccuredOpeningFile = False AndAlso noConfirms = False AndAlso errorFlag = True Then
             If MsgBox(My.Resources.LA_Strings.LA_String491, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                Dim lf As New IO.StreamReader(DBPath & "MetaX.log", True)
+                Dim lf As New IO.StreamReader(logFileDirectory & "MetaX.log", True)
                 Dim f As New StatusMessages
                 Dim line As String
                 line = lf.ReadLine

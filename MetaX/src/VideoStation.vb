@@ -113,7 +113,7 @@ Module VideoStation
         Dim br As BinaryReader
         Dim s As Stream
         Try
-            s = New FileStream(fn, FileMode.Open)
+            s = New FileStream(fn, FileMode.Open, FileAccess.Read)
             br = New BinaryReader(s)
         Catch ex As Exception
             LogError("Failed opening input file.")

@@ -1,7 +1,7 @@
 Option Compare Text
 ''' <summary>
-''' Browses the saved archive in a grid. The archive is indexed from 1; RowLeave treats grid row i
-''' as archive item i + 1.
+''' Browses the saved archive in a grid. Each row holds its entry's archive key in the hidden Key
+''' column, and RowLeave finds the entry by it.
 ''' </summary>
 Public Class frmArchive
     Dim rowChanged As Boolean
@@ -136,7 +136,7 @@ Public Class frmArchive
         ' Also called with Nothing arguments from FormClosing, so it reads the current row rather
         ' than the event arguments.
         If loaded = False Or rowChanged = False Then Exit Sub
-        Dim md As MP4Data = archive(r.Index + 1)
+        Dim md As MP4Data = archive(CStr(r.Cells("Key").Value))
         ' Compare before md.Title is overwritten below. A retitled entry is removed first and then
         ' stored again by AddArchive.
         If md.Title <> CStr(r.Cells(0).Value) Then
@@ -158,6 +158,8 @@ Public Class frmArchive
         md.TVEpisodeID = CStr(r.Cells(12).Value)
         md.TVNetwork = CStr(r.Cells(14).Value)
         AddArchive(md)
+        ' AddArchive stores a copy last; the row takes its key, which an edited title or date changes.
+        r.Cells("Key").Value = archive(archive.Count).dataRow()(15)
 
     End Sub
 

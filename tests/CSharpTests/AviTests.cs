@@ -20,9 +20,9 @@ namespace CSharpTests
         static byte[] List(string type, params byte[][] data) => Chunk("LIST", new[] { A(type) }.Concat(data).ToArray());
 
         // A small AVI: hdrl, then an INFO LIST or a JUNK (top level, or as the last chunk of hdrl), movi, idx1.
-        static string Avi(byte[] info, bool junkInHdrl = false)
+        static string Avi(byte[] info, bool junkInHdrl = false, int junkSize = 300)
         {
-            var junk = Chunk("JUNK", new byte[300]);
+            var junk = Chunk("JUNK", new byte[junkSize]);
             var file = Path.GetTempFileName();
             File.WriteAllBytes(file, Chunk("RIFF", A("AVI "), List("hdrl", Chunk("avih", new byte[56]), junkInHdrl ? junk : new byte[0]),
                 info ?? (junkInHdrl ? new byte[0] : junk), List("movi", Chunk("00dc", new byte[4])), Chunk("idx1", new byte[16])));
@@ -54,6 +54,16 @@ namespace CSharpTests
                 Assert.Equal(f, AVILib.ReadAVITags(f).name);
                 File.Delete(f);
             }
+        }
+
+        // Tags too long for the JUNK at the end of hdrl are refused, and hdrl still holds its avih.
+        [Fact]
+        public void TagsTooLongForTheJunkLeaveTheHeaderListWhole()
+        {
+            var file = Avi(null, true, 40);
+            Assert.Throws<AVILibException>(() => AVILib.WriteAVI(file, new AVILib.AVITags { name = new string('x', 100), nameToggle = true }));
+            Assert.True(BitConverter.ToInt32(File.ReadAllBytes(file), 16) >= 4 + 8 + 56);
+            File.Delete(file);
         }
 
         [Fact]

@@ -49,6 +49,33 @@ Public Class WriteReadTests
         Assert.Equal({"Start", "End"}, back.Chapters.Select(Function(c) c.title))
         Assert.Equal({400.0, 600.0}, back.Chapters.Select(Function(c) c.duration.TotalMilliseconds))
         Assert.Equal(mpd.Cover, back.Cover)
+        ' The file's own kind is kept when the default type is left to detection.
+        Dim savedType = thisDefaultFileType
+        Try
+            thisDefaultFileType = MetaX.My.Resources.LA_Strings.LA_String210
+            Assert.Equal("Movie", ReadBack(mpd.Filename).Kind)
+        Finally
+            thisDefaultFileType = savedType
+        End Try
+    End Sub
+
+    ' A data file that an older version left in My Documents\MetaX is moved into the database
+    ' folder, and the one left behind is renamed .old.
+    <Fact>
+    Public Sub OlderDataFileMovesIntoTheDatabaseFolder()
+        MainWindow()
+        Dim saved = DBPath, old = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\MetaX\Moved.dat"
+        Try
+            DBPath = TempFolder() & "/"
+            Directory.CreateDirectory(Path.GetDirectoryName(old))
+            File.WriteAllText(old, "kept")
+            UpdateFromOldFiles("Moved.dat")
+            Assert.Equal("kept", File.ReadAllText(DBPath & "Moved.dat"))
+            Assert.True(File.Exists(old & ".old"))
+        Finally
+            DBPath = saved
+            File.Delete(old) : File.Delete(old & ".old")
+        End Try
     End Sub
 
     ' A file with no title tag is queued under the name of the file.
@@ -119,7 +146,11 @@ Public Class WriteReadTests
                  ReadNFOFile(nfo)
                  ReadXMLFile(xml)
              End Sub)
-        Dim vs = OnUI(Function() VideoStation.ReadVideostationFile(mpd.Filename, "Movie", False))
+        ' The vsmeta is read while another program holds it open for reading only.
+        Dim vs As MP4Data
+        Using held As New FileStream(mpd.Filename & ".vsmeta", FileMode.Open, FileAccess.Read, FileShare.Read)
+            vs = OnUI(Function() VideoStation.ReadVideostationFile(mpd.Filename, "Movie", False))
+        End Using
         Assert.Equal({"Heat", "R", "Michael Mann"}, {vs.Title, vs.Rating, vs.Director})
         For Each back In {nfo, xml}
             Assert.Equal({"Heat", "1995-12-15", "Crime, Drama", "R", "Michael Mann", "Al Pacino, Robert De Niro"},
