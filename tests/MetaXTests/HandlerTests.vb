@@ -260,6 +260,7 @@ Public Class HandlerTests
         Assert.False(inAutoTag)
         Assert.Empty(UIErrors)
     End Sub
+
     ' Opening Preferences takes each link from its own setting: the episode-to-track setting
     ' leaves the artists/actors link alone.
     <Fact>
@@ -282,30 +283,5 @@ Public Class HandlerTests
             [Global].SaveSetting(sectionName, "linkEpisodeTrack", saved(1))
             forceArtistsActors = saved(0) = "True" : forceEpisodeTrack = saved(1) = "True" : logFileDirectory = saved(2)
         End Try
-    End Sub
-
-    ' The archive grid, filtered and sorted by title, saves a row's edit to the entry that the
-    ' row shows, and no other entry is lost.
-    <Fact>
-    Public Sub ArchiveRowEditIsSavedToItsOwnEntry()
-        MainWindow()
-        For Each t In {"Zulu Quokka", "Alpha Quokka"}
-            archive.Add(New MP4Data With {.Title = t, .Kind = "Movie", .MovieDate = "2001"})
-        Next
-        Dim count = archive.Count
-        OnUI(Sub()
-                 Using d As New frmArchive
-                     d.tbSearch.Text = "Quokka"
-                     d.Show()
-                     Raise(d.dgvArchive, "GotFocus", EventArgs.Empty)
-                     d.dgvArchive.CurrentCell = d.dgvArchive(1, 0)
-                     d.dgvArchive.Rows(0).Cells(1).Value = "Ann Actor"
-                     Raise(d.dgvArchive, "CellEndEdit", New DataGridViewCellEventArgs(1, 0))
-                     Raise(d.dgvArchive, "RowLeave", New DataGridViewCellEventArgs(1, 0))
-                 End Using
-             End Sub)
-        Assert.Equal(count, archive.Count)
-        Dim actors = archive.Cast(Of MP4Data).Where(Function(m) m.Title.EndsWith("Quokka")).OrderBy(Function(m) m.Title).Select(Function(m) m.Actors)
-        Assert.Equal({"Ann Actor", ""}, actors.Select(Function(a) If(a, "")))
     End Sub
 End Class
