@@ -223,9 +223,9 @@ namespace AVILibrary
             JunkOffset = infoOffset = secondaryInfoOffset = -1;
             JunkListSizeOffset = JunkListSize = 0;
 
-            // Opened for read and write in both cases. When keepOpen is false the stream is
-            // released by closing the reader.
-            fs = File.Open(filename, FileMode.Open, FileAccess.ReadWrite, FileShare.ReadWrite);
+            // Opened for read and write only when kept open for a write. When keepOpen is false
+            // the stream is released by closing the reader.
+            fs = File.Open(filename, FileMode.Open, keepOpen ? FileAccess.ReadWrite : FileAccess.Read, FileShare.ReadWrite);
 
             br = new BinaryReader(fs, Encoding.UTF8);
             try

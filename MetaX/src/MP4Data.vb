@@ -1032,6 +1032,7 @@ Class MP4Data
         SetStringField(setChecked, TVSeriesDescriptionToggle, srcMpd.TVSeriesDescription, TVSeriesDescription)
         SetStringField(setChecked, ShortDescriptionToggle, srcMpd.ShortDescription, ShortDescription)
         SetStringField(setChecked, LongDescriptionToggle, srcMpd.LongDescription, LongDescription)
+        Dim coverWasToggled As Boolean = CoverToggle
         SetStringField(setChecked, CoverToggle, srcMpd.CoverArtURL, CoverArtURL)
         SetStringField(setChecked, HDToggle, CStr(srcMpd.HD), CStr(HD))
         If Not CNIDToggle Then
@@ -1043,8 +1044,9 @@ Class MP4Data
             If setChecked AndAlso srcMpd.IMDBID <> "" Then IMDBIDToggle = True
         End If
         ' With no cover and no URL in the source, the default cover is installed. A non-default
-        ' source cover is taken over. The default cover never turns the toggle on.
-        If Not CoverToggle Then
+        ' source cover is taken over. The default cover never turns the toggle on. The URL above may
+        ' have turned it on already; only a toggle set before the merge keeps the cover.
+        If Not coverWasToggled Then
             Dim defaultCover As Boolean
             If srcMpd.Cover IsNot Nothing Then defaultCover = CompareCovers(srcMpd.Cover, defaultCoverBytes)
             If srcMpd.Cover Is Nothing AndAlso srcMpd.CoverArtURL = "" Then

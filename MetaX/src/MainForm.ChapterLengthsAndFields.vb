@@ -27,7 +27,7 @@ Partial Public Class MainForm
                     Dim thisChap As chapterData
                     ' Appended chapters are numbered after the existing ones. For example, 5
                     ' existing plus 3 added gives numbers 6, 7 and 8.
-                    newChapNum = myFile.Chapters.Length
+                    newChapNum = If(myFile.Chapters Is Nothing, 0, myFile.Chapters.Length)
                     For i = 0 To addedChaps.Length - 1
                         ' Each element is copied out, renumbered and written back, so the change
                         ' lands in the array whether chapterData is a value or a reference type.
@@ -37,7 +37,7 @@ Partial Public Class MainForm
                     Next
                     ' The upper bound grows to old + added - 1, for example 5 + 3 - 1 = 7. The
                     ' copy then starts at index newChapNum, right after the last existing chapter.
-                    ReDim Preserve myFile.Chapters(myFile.Chapters.Length + addedChaps.Length - 1)
+                    ReDim Preserve myFile.Chapters(newChapNum + addedChaps.Length - 1)
                     Array.Copy(addedChaps, 0, myFile.Chapters, newChapNum, addedChaps.Length)
                 Else
                     ' Without Shift, the new chapters are merged into the existing list instead of

@@ -707,13 +707,13 @@ Partial Public Class MainForm
             If Control.ModifierKeys = Keys.Shift Then
                 'Append chapters to the end of existing list
                 Dim ch As chapterData
-                Dim chCount = mpd.Chapters.Length
+                Dim chCount = If(mpd.Chapters Is Nothing, 0, mpd.Chapters.Length)
                 For i As Integer = 0 To newch.Length - 1
                     ch = newch(i)
                     ch.number = chCount + i + 1
                     newch(i) = ch
                 Next
-                ReDim Preserve mpd.Chapters(mpd.Chapters.Length + newch.Length - 1)
+                ReDim Preserve mpd.Chapters(chCount + newch.Length - 1)
                 Array.Copy(newch, 0, mpd.Chapters, chCount, newch.Length)
             Else
                 'Merge chapters into the list
@@ -744,13 +744,13 @@ Partial Public Class MainForm
             If Control.ModifierKeys = Keys.Shift Then
                 'Append chapters to the end of existing list
                 Dim ch As chapterData
-                Dim chCount = mpd.Chapters.Length
+                Dim chCount = If(mpd.Chapters Is Nothing, 0, mpd.Chapters.Length)
                 For i As Integer = 0 To newch.Length - 1
                     ch = newch(i)
                     ch.number = chCount + i + 1
                     newch(i) = ch
                 Next
-                ReDim Preserve mpd.Chapters(mpd.Chapters.Length + newch.Length - 1)
+                ReDim Preserve mpd.Chapters(chCount + newch.Length - 1)
                 Array.Copy(newch, 0, mpd.Chapters, chCount, newch.Length)
             Else
                 'Merge chapters into the list
@@ -803,13 +803,13 @@ Partial Public Class MainForm
                 If Control.ModifierKeys = Keys.Shift Then
                     'Append chapters to the end of existing list
                     Dim ch As chapterData
-                    Dim chCount = mpd.Chapters.Length
+                    Dim chCount = If(mpd.Chapters Is Nothing, 0, mpd.Chapters.Length)
                     For i As Integer = 0 To newch.Length - 1
                         ch = newch(i)
                         ch.number = chCount + i + 1
                         newch(i) = ch
                     Next
-                    ReDim Preserve mpd.Chapters(mpd.Chapters.Length + newch.Length - 1)
+                    ReDim Preserve mpd.Chapters(chCount + newch.Length - 1)
                     Array.Copy(newch, 0, mpd.Chapters, chCount, newch.Length)
                 Else
                     'Merge chapters into the list

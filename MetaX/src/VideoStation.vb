@@ -321,11 +321,10 @@ Module VideoStation
                         mpd.TVEpisode = b
                     Case "TAG2_TV_SHOW_YEAR"
                         Dim n As Integer
-                        ' This overwrites MovieDate. WriteVideostationFile places group 2 after
-                        ' TAG_EPISODE_RELEASE_DATE, so for its files the full date read earlier is
-                        ' replaced by the bare year.
+                        ' The year fills MovieDate only when no full date was read before it;
+                        ' WriteVideostationFile places group 2 after TAG_EPISODE_RELEASE_DATE.
                         n = ReadUIntVS(br)
-                        mpd.MovieDate = n.ToString
+                        If mpd.MovieDate = "" Then mpd.MovieDate = n.ToString
                     Case "TAG2_RELEASE_DATE_TV_SHOW"
                         Dim td As String
                         td = ReadStringVS(br)
@@ -451,8 +450,7 @@ Module VideoStation
     End Function
 
     ''' <summary>
-    ''' A string is a varint byte count followed by that many ASCII bytes. Bytes above 127 decode as
-    ''' '?'.
+    ''' A string is a varint byte count followed by that many UTF-8 bytes.
     ''' </summary>
     Private Function ReadStringVS(br As BinaryReader) As String
         Dim buf As Byte() = {0}
@@ -460,7 +458,7 @@ Module VideoStation
         cnt = ReadUIntVS(br)
         Array.Resize(buf, cnt)
         buf = br.ReadBytes(cnt)
-        Return Encoding.ASCII.GetString(buf)
+        Return Encoding.UTF8.GetString(buf)
     End Function
 
     Public Function ReadULongVS(br As BinaryReader) As Long
@@ -661,9 +659,8 @@ Module VideoStation
     End Sub
 
     Private Sub WriteStringVS(bw As BinaryWriter, s As String)
-        ' Characters outside ASCII are encoded as '?', so the length prefix counts one byte per
-        ' character.
-        WriteBytesVS(bw, Encoding.ASCII.GetBytes(s))
+        ' UTF-8, so the length prefix counts bytes, not characters.
+        WriteBytesVS(bw, Encoding.UTF8.GetBytes(s))
     End Sub
 
     Private Sub WriteGroup1(bw As BinaryWriter, mpd As MP4Data)

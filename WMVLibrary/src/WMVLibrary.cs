@@ -594,7 +594,7 @@ namespace WMVLibrary
                 return;
             }
 
-            byte[] data = Encoding.Unicode.GetBytes(value);
+            byte[] data = Encoding.Unicode.GetBytes(value + "\0");
 
             coreWriteTag(name, data, WMT_ATTR_DATATYPE.WMT_TYPE_STRING);
         }

@@ -34,7 +34,10 @@ namespace CSharpTests
         public void WriteOneFieldKeepsTheRest()
         {
             var file = Avi(List("INFO", Chunk("INAM", A("Old\0")), Chunk("ISTR", A("Cast A\0")), Chunk("JUNK", new byte[100])));
-            var tags = AVILib.ReadAVITags(file);
+            AVILib.AVITags tags;
+            // Read while another program holds the file open for reading only.
+            using (new FileStream(file, FileMode.Open, FileAccess.Read, FileShare.Read))
+                tags = AVILib.ReadAVITags(file);
             Assert.Equal(new[] { "Old", "Cast A" }, new[] { tags.name, tags.cast });
             Assert.True(AVILib.WriteAVI(file, new AVILib.AVITags { studio = "Studio B", studioToggle = true }));
             tags = AVILib.ReadAVITags(file);

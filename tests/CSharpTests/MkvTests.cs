@@ -84,13 +84,21 @@ namespace CSharpTests
             var tags = MKVLib.ReadMKVTags(file);
             Assert.Equal(new[] { "Old Artist", "Old Title Info" }, new[] { tags.artist, tags.title });
             Assert.Equal(1000, tags.duration);
-            var chapters = new[] { new MKVLib.chapData { title = "One", endTime = 400 }, new MKVLib.chapData { title = "Two", startTime = 400, endTime = 1000 } };
+            var two = "Two, a title long enough that its chapter's size field takes two bytes " + new string('.', 26);
+            var chapters = new[] { new MKVLib.chapData { title = "One", endTime = 400 }, new MKVLib.chapData { title = two, startTime = 400, endTime = 1000 } };
             var cover = new MKVLib.coverData { filename = "cover.jpg", mimeType = "image/jpeg", data = B(0xFF, 0xD8, 1, 2, 3, 0xFF, 0xD9) };
             MKVLib.WriteMKV(file, new MKVLib.MKVTags { name = "New", nameToggle = true, chapters = chapters, chaptersToggle = true, coverArt = cover, coverArtToggle = true });
             Valid(file);
             tags = MKVLib.ReadMKVTags(file);
             Assert.Equal(new[] { "New", "Old Artist", "tt0001" }, new[] { tags.name, tags.artist, tags.IMDB });
-            Assert.Equal(new[] { "One 0-400", "Two 400-1000" }, tags.chapters.Select(c => $"{c.title} {c.startTime}-{c.endTime}"));
+            Assert.Equal(new[] { "One 0-400", two + " 400-1000" }, tags.chapters.Select(c => $"{c.title} {c.startTime}-{c.endTime}"));
+            Assert.Equal(cover.data, tags.coverArt.data);
+
+            // An NFO written alone keeps the cover.
+            var nfo = new MKVLib.coverData { filename = "kodi-metadata", mimeType = "text/xml", data = S("<movie/>") };
+            MKVLib.WriteMKV(file, new MKVLib.MKVTags { KodiNFO = nfo, KodiNFOToggle = true });
+            tags = MKVLib.ReadMKVTags(file);
+            Assert.Equal(nfo.data, tags.KodiNFO.data);
             Assert.Equal(cover.data, tags.coverArt.data);
             File.Delete(file);
         }
@@ -120,6 +128,21 @@ namespace CSharpTests
             MKVLib.WriteMKV(file, new MKVLib.MKVTags { name = "Ölđ Títlé Ínfo", nameToggle = true });
             Valid(file);
             Assert.Equal("Ölđ Títlé Ínfo", MKVLib.ReadMKVTags(file).name);
+            File.Delete(file);
+        }
+
+        // A title as long as the old one, whose size field is wider than it needs, is rewritten in place.
+        [Fact]
+        public void TitleWithAWideSizeField()
+        {
+            var file = Mkv();
+            var f = File.ReadAllBytes(file);
+            int at = Enumerable.Range(0, f.Length).First(i => f[i] == 0x7B && f[i + 1] == 0xA9) + 2;
+            B(1, 0, 0, 0, 0, 0, 0, 7).Concat(S("Old Tit")).ToArray().CopyTo(f, at);
+            File.WriteAllBytes(file, f);
+            MKVLib.WriteMKV(file, new MKVLib.MKVTags { name = "New Tit", nameToggle = true });
+            Valid(file);
+            Assert.Equal("New Tit", MKVLib.ReadMKVTags(file).name);
             File.Delete(file);
         }
 

@@ -61,17 +61,22 @@ Public Class HandlerTests
     End Sub
 
     ' Double-clicking a search result fills the selected entry and the fields from that result and
-    ' the details its source gives for it (TMDB's rating).
+    ' the details its source gives for it (TMDB's rating); the result's cover replaces the file's.
     <Fact>
     Public Sub ChosenResultFillsTheEntryAndFields()
         Dim f = MainWindow()
         Dim lvi = OpenInQueue(MakeMedia("mp4", "Harbor Lights"))
-        Search(SearchTypes.TMDB, 0, "Harbor Lights")
-        OnUI(Sub()
-                 f.lvResults.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "Harbor Lights (2015)").Selected = True
-                 Raise(f.lvResults, "MouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
-             End Sub)
         Dim mpd = CType(lvi.Tag, MP4Data)
+        mpd.Cover = BitmapToByteArray(New Drawing.Bitmap(8, 8))
+        Search(SearchTypes.TMDB, 0, "Harbor Lights")
+        Dim result = OnUI(Function()
+                              Dim r = f.lvResults.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "Harbor Lights (2015)")
+                              r.Selected = True
+                              Raise(f.lvResults, "MouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
+                              Return CType(r.Tag, MP4Data)
+                          End Function)
+        Assert.NotNull(result.Cover)
+        Assert.Equal(result.Cover, mpd.Cover)
         Assert.Equal("2015-06-12", mpd.MovieDate)
         Assert.Equal("PG-13", mpd.Rating)
         Assert.Equal(0, lvi.ImageIndex)
@@ -118,6 +123,29 @@ Public Class HandlerTests
              End Sub)
         Assert.Equal(TimeSpan.FromMilliseconds(700), CType(lvi.Tag, MP4Data).Chapters(0).duration)
         Assert.Equal(TimeSpan.FromMilliseconds(700), OnUI(Function() f.dgvChapters.Rows(0).Cells(2).Value))
+    End Sub
+
+    ' With Shift held, the chapters of the OGG file beside the video are appended, also to an entry
+    ' that has none yet. Mono's X11 driver answers Control.ModifierKeys from its key state table,
+    ' where Shift is set as held.
+    <Fact>
+    Public Sub OggChaptersAreAppendedWithShift()
+        Dim f = MainWindow()
+        Dim lvi = OpenInQueue(MakeMedia("mp4", "ogg"))
+        Dim mpd = CType(lvi.Tag, MP4Data)
+        Assert.Null(mpd.Chapters)
+        File.WriteAllLines(Path.ChangeExtension(mpd.Filename, ".ogg.txt"), {"CHAPTER01=00:00:00.000", "CHAPTER01NAME=Opening", "CHAPTER02=00:00:00.500", "CHAPTER02NAME=Middle"})
+        Dim kb = GetType(Control).Assembly.GetType("System.Windows.Forms.XplatUIX11").GetField("Keyboard", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+        Dim keyState = CType(kb.GetType().GetField("key_state_table", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(kb), Byte())
+        OnUI(Sub()
+                 keyState(&H10) = &H80
+                 Try
+                     Raise(f.btnOGG, "Click", EventArgs.Empty)
+                 Finally
+                     keyState(&H10) = 0
+                 End Try
+             End Sub)
+        Assert.Equal({"1 Opening", "2 Middle"}, mpd.Chapters.Select(Function(c) c.number & " " & c.title))
     End Sub
 
     ' Save as File puts the entry's cover beside the video, under the video's name.

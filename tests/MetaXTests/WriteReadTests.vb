@@ -127,6 +127,7 @@ Public Class WriteReadTests
         Dim f = MainWindow()
         Dim lvi = OpenInQueue(MakeMedia("mp4"))
         Dim mpd = Heat(DirectCast(lvi.Tag, MP4Data))
+        mpd.LongDescription = "Un braquage à Los Angeles" : mpd.LongDescriptionToggle = True
         Dim saved = {fileTagMovie, writeNFOFile, writeWDTVXMLFile, writeVsMetaFile}, format = fileTagMovieFormat
         Try
             fileTagMovie = True : fileTagMovieFormat = "%1 (%2)"
@@ -151,7 +152,7 @@ Public Class WriteReadTests
         Using held As New FileStream(mpd.Filename & ".vsmeta", FileMode.Open, FileAccess.Read, FileShare.Read)
             vs = OnUI(Function() VideoStation.ReadVideostationFile(mpd.Filename, "Movie", False))
         End Using
-        Assert.Equal({"Heat", "R", "Michael Mann"}, {vs.Title, vs.Rating, vs.Director})
+        Assert.Equal({"Heat", "R", "Michael Mann", "1995-12-15", "Un braquage à Los Angeles"}, {vs.Title, vs.Rating, vs.Director, vs.MovieDate, vs.LongDescription})
         For Each back In {nfo, xml}
             Assert.Equal({"Heat", "1995-12-15", "Crime, Drama", "R", "Michael Mann", "Al Pacino, Robert De Niro"},
                          {back.Title, back.MovieDate, back.Genre, back.Rating, back.Director, back.Actors})

@@ -472,7 +472,7 @@ namespace MKVLibrary
 
         static void Title(long len)
         {
-            titleOffset = br.BaseStream.Position - GetDataSizeLength(len);
+            titleOffset = br.BaseStream.Position - IDPlusLen + 2;
             title = ReadString(len);
         }
 
@@ -812,7 +812,7 @@ namespace MKVLibrary
         }
 
 
-        static void WriteString(long pos, string s)
+        static void WriteString(long pos, string s, bool newBlock = true)
         {
             byte[] da;
             UTF8Encoding ue = new UTF8Encoding();
@@ -821,7 +821,7 @@ namespace MKVLibrary
 
             da = ue.GetBytes(s.ToCharArray());
 
-            PutDataSize(da.Length, true);
+            PutDataSize(da.Length, newBlock);
             bw.Write(da);
         }
 
@@ -974,7 +974,7 @@ namespace MKVLibrary
             {
                 int nameLen = encoding.GetByteCount(tags.name), titleLen = encoding.GetByteCount(title ?? "");
                 if (titleOffset != -1 && nameLen == titleLen)
-                    WriteString(titleOffset, tags.name);
+                    WriteString(titleOffset, tags.name, false);
                 else if (titleOffset != -1 && nameLen + 3 <= titleLen)
                 {
                     WriteInfo(tags.name, segmentInfoOffset);
@@ -1610,8 +1610,8 @@ namespace MKVLibrary
             foreach (coverData cData in attachments)
             {
                 if (cData.data == null
-                       || cData.mimeType.StartsWith("image")
-                       || cData.filename == "kodi-metadata")
+                       || (tags.coverArtToggle && cData.mimeType.StartsWith("image"))
+                       || (tags.KodiNFOToggle && cData.filename == "kodi-metadata"))
                     continue;
 
                 tmpAttach = AddAttachment(cData);
@@ -2018,18 +2018,18 @@ namespace MKVLibrary
                 endTime = chapters[i].endTime * 1000000L;
                 nameBytes = encoding.GetBytes(chapters[i].title);
                 titleLengthBytes = CreateDataSizeField(nameBytes.Length);
-                fieldLenTitleBytes = CreateDataSizeField(nameBytes.Length + titleLengthBytes.Length + 1);
+                fieldLenTitleBytes = CreateDataSizeField(nameBytes.Length + titleLengthBytes.Length + 1 + 6);
                 startTimeSizeField = CreateDataSizeField(GetDataSizeLength(startTime));
                 endTimeSizeField = CreateDataSizeField(GetDataSizeLength(endTime));
 
                 len = (4 + titleLengthBytes.Length + fieldLenTitleBytes.Length
                     + startTimeSizeField.Length + GetDataSizeLength(startTime)
                     + endTimeSizeField.Length + GetDataSizeLength(endTime)
-                    + nameBytes.Length);
+                    + nameBytes.Length + 11 + 7 + 6);
 
                 fieldLenChapBytes = CreateDataSizeField(len);
 
-                chaptersLen += 1 + len + fieldLenChapBytes.Length + 11 + 7 + 6;
+                chaptersLen += 1 + len + fieldLenChapBytes.Length;
             }
 
             fieldLength = CreateDataSizeField(chaptersLen);
